@@ -1,0 +1,3 @@
+Partial Class frmProject
+    Inherits System.Windows.Forms.Form
+End Class

@@ -1,0 +1,179 @@
+Imports Brinolin.GUI.Helper
+Imports Brinolin.GUI.Controls
+Imports Brinolin.OLAP.Constants.Constant
+Imports Brinolin.OLAP.Data
+Imports Brinolin.General.Exceptions
+
+Imports System.IO
+
+
+Namespace GUI.OLAPControls
+
+	Public Class frmCopy
+
+		Private grid As OLAPGrid
+
+		''' <summary>
+		''' The designer lists Comma Separated, HTML Table, XML, Tab Separated in that order, so the
+		''' constructor's index 3 makes Tab Separated the default.
+		''' </summary>
+		Public Sub New(ByVal grid As OLAPGrid)
+			MyBase.New()
+
+			'This call is required by the Windows Form Designer.
+			InitializeComponent()
+
+			'Add any initialization after the InitializeComponent() call
+
+			'Set Copy As combobox selection
+			cmbCopyAs.SelectedIndex = 3
+
+			'Save a reference to the caller
+			Me.grid = grid
+
+		End Sub
+
+#Region " Event Handlers "
+
+		Private Sub cmdCopy_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdOK.Click
+
+			Try
+
+				'Check to see if we have to re-fetch data based on the user
+				'changing his request
+				If grid.OLAPData.DirtyFlag = True Then
+					' Refresh first so the checks below see the re-fetched state.
+					grid.GetOLAPData()
+				End If
+
+				'Make sure that the data has been fetched
+				If grid.DataFetched = False Then
+					MessageBox.Show("You must first retrieve data before you can export data.", _
+					  "Claudia 2005", MessageBoxButtons.OK, MessageBoxIcon.Information)
+					Return
+				End If
+
+				'Make sure the cellset is avaialble for use
+				If grid.CellSet Is Nothing Then
+					MessageBox.Show("You must first retrieve data before you can copy data.", _
+					  "Claudia 2005", MessageBoxButtons.OK, MessageBoxIcon.Information)
+					Return
+				End If
+
+
+				Dim copyFormat As CopyAs
+
+				' Matches on the item text, so an item renamed in the designer falls through and
+				' leaves copyFormat at the enum's zero value.
+				Select Case cmbCopyAs.SelectedItem
+					Case "Comma Separated"
+						copyFormat = CopyAs.CommaSeparated
+					Case "Tab Separated"
+						copyFormat = CopyAs.TabSeparated
+					Case "HTML Table"
+						copyFormat = CopyAs.HtmlTable
+					Case "XML"
+						copyFormat = CopyAs.XML
+				End Select
+
+				'Copy to report
+				CopyReport(copyFormat)
+
+			Catch exp As Exception
+
+				ClientHelper.HandleException(exp)
+
+			End Try
+
+
+		End Sub
+
+		Private Sub cmdClose_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdCancel.Click
+
+			Try
+				Me.Close()
+
+				Me.Dispose()
+
+				'This form is a child form of an PivotGrid
+				'Destroy the pointer back to avoid a memory leak
+				grid._frmCopy = Nothing
+
+			Catch exp As Exception
+
+				ClientHelper.HandleException(exp)
+
+			End Try
+
+		End Sub
+
+		Public Sub SaveToFile(ByVal text As String, ByVal extension As String)
+
+			Try
+
+				'Save to a file if this is the case
+				Dim saveDialogResult As DialogResult
+				Dim saveDialog As New SaveFileDialog
+
+				saveDialog.AddExtension = True
+				saveDialog.DefaultExt = extension
+				saveDialog.ValidateNames = True
+				saveDialog.Title = "Save To File"
+				' For extension "csv" the filter reads "csv files (*.csv)|*.csv".
+				saveDialog.Filter = extension & " files (*." & extension & ")|*." & extension
+
+				saveDialogResult = saveDialog.ShowDialog
+
+				If saveDialogResult = DialogResult.OK Then
+
+					Dim strFilename As String
+
+					Try
+
+						strFilename = saveDialog.FileName
+
+						' FileMode.Create overwrites an existing file the user picked.
+						Dim fs As New FileStream(strFilename, FileMode.Create)
+						Dim f As New StreamWriter(fs)
+						f.Write(text)
+						f.Close()
+
+						MessageBox.Show("File '" & strFilename & "' has been created.", _
+						  "Claudia 2005", MessageBoxButtons.OK, MessageBoxIcon.Information)
+
+					Catch exp As IOException
+
+						' Write failures are reported and swallowed, so the caller sees no
+						' exception.
+						MessageBox.Show("Data cannot be exported to file '" & strFilename & _
+						  "' because it is probably locked by another application.", "Claudia 2005", _
+						  MessageBoxButtons.OK, MessageBoxIcon.Information)
+						Return
+
+					Catch exp As Exception
+
+						MessageBox.Show(exp.GetBaseException.Message, "Claudia 2005", _
+								  MessageBoxButtons.OK, MessageBoxIcon.Information)
+						Return
+
+					End Try
+
+				End If
+
+			Catch exp As Exception
+
+				' Only failures while setting up or showing the dialog reach here; write errors
+				' are handled inside.
+				Throw New Exception(exp.Message, exp)
+
+			Finally
+
+			End Try
+
+		End Sub
+
+#End Region
+
+	End Class
+
+End Namespace
