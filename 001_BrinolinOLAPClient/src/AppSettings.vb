@@ -423,7 +423,7 @@ Public Class AppSettings
 
     Private Shared Function GetXMLDocument() As XmlDocument
         Try
-            Dim oDoc As XmlDocument = IsolatedStorageHelper.GetFile(IsolatedStorageHelper.FileType.Settings)
+            Dim oDoc As XmlDocument = IsolatedStorageHelper.GetFile(IsolatedStorageHelper.FileType.appSettings)
             Return oDoc
         Catch ex As Exception
             Throw New Exception(ex.Message, ex)
@@ -432,7 +432,7 @@ Public Class AppSettings
 
     Private Shared Sub SaveXMLDocument(ByVal doc As XmlDocument)
         Try
-            IsolatedStorageHelper.SaveFile(IsolatedStorageHelper.FileType.Settings, doc)
+            IsolatedStorageHelper.SaveFile(IsolatedStorageHelper.FileType.appSettings, doc)
         Catch ex As Exception
             Throw New Exception(ex.Message, ex)
         End Try

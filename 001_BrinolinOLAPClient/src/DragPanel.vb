@@ -224,18 +224,18 @@ Public Class DragPanel
                         ' A dimension and hierarchy pair already present anywhere in the
                         ' layout is not added again; a message is shown instead.
                         If .IsInLayoutManager(Me.Dimension, Me.Hierarchy) Then
-                            MessageBox.Show("The dimension already exists.", OLAPConstants.ClientApplicationName, MessageBoxButtons.OK, MessageBoxIcon.Information)
+                            MessageBox.Show("The dimension already exists.", Constant.FORMTEXT, MessageBoxButtons.OK, MessageBoxIcon.Information)
                         Else
-                            .AddDimension(Brinolin.OLAP.Constants.OLAPConstants.Axis.ROWS, Me.Dimension, Me.Hierarchy)
+                            .AddDimension(Brinolin.OLAP.Constants.OLAPConstants.Axis.Row, Me.Dimension, Me.Hierarchy)
                         End If
                     End If
 
                     p2 = .Cols.PointToClient(p)
                     If .Cols.Bounds.Contains(p2) Then
                         If .IsInLayoutManager(Me.Dimension, Me.Hierarchy) Then
-                            MessageBox.Show("The dimension already exists.", OLAPConstants.ClientApplicationName, MessageBoxButtons.OK, MessageBoxIcon.Warning)
+                            MessageBox.Show("The dimension already exists.", Constant.FORMTEXT, MessageBoxButtons.OK, MessageBoxIcon.Warning)
                         Else
-                            .AddDimension(Brinolin.OLAP.Constants.OLAPConstants.Axis.COLUMNS, Me.Dimension, Me.Hierarchy)
+                            .AddDimension(Brinolin.OLAP.Constants.OLAPConstants.Axis.Column, Me.Dimension, Me.Hierarchy)
                         End If
                         Return
                     End If
@@ -297,7 +297,7 @@ Public Class DragPanel
                         fiFormula.Formula = formula
 
                         ' 4.
-                        Dim f As New frmAddFormula(report, alDimensionGroups, fiFormula, frmAddFormula.FormulaMode.InsertModifyFormula)
+                        Dim f As New frmAddFormula(report, alDimensionGroups, fiFormula, frmAddFormula.FormulaMode.Edit)
 
                         ' Show is modeless, so this handler returns while the editor stays
                         ' open above the owning form.
@@ -324,7 +324,7 @@ Public Class DragPanel
                         End With
                     End If
 
-                    MessageBox.Show(sMsg, OLAPConstants.ClientApplicationName, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+                    MessageBox.Show(sMsg, Constant.FORMTEXT, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                 End If
             End If
 

@@ -35,7 +35,7 @@ Public Class OLAPMenuitem
                         ' The captions are matched exactly. The empty branch leaves IsDirty
                         ' unchanged, so saving does not mark the project as changed again.
                         ' Renaming either caption breaks this.
-                        Case "Save Project...", "Save Project As..."
+                        Case "Save Project", "Save Project As..."
                         Case Else
                             _frmMain._frmProject.IsDirty = True
                     End Select

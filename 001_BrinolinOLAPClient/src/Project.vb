@@ -309,7 +309,7 @@ Public Class Project
             nodeProject.AppendChild(node)
             node.InnerText = Main._frmMain._frmProject.usrfrmDimensionManager.HeightRelease
 
-            Dim page As Tabpage
+            Dim page As GUI.OLAPControls.Tabpage
             Dim tType As Type
             Dim nodeType As XmlNode
 
@@ -437,7 +437,7 @@ Public Class Project
 
                         nodeNamedSetList = xmlDoc.CreateElement("NamedSetList")
                         nodeDimension.AppendChild(nodeNamedSetList)
-                        Dim ns As NamedSet
+                        Dim ns As GUI.OLAPControls.NamedSet
                         For Each ns In CType(dim1.NamedSetList, ArrayList)
                             nodeNamedSet = xmlDoc.CreateElement("NamedSet")
                             GetProperties(xmlDoc, nodeNamedSet, ns, ns.GetType)
@@ -488,7 +488,7 @@ Public Class Project
                         correlAdded = xmlDoc.CreateElement("CorrelationLineAdded")
                         correlAdded.InnerText = perspective.CorrelationAdded.ToString
                         nodeReport.AppendChild(correlAdded)
-                    ElseIf rpt.OlapDataContainer.OLAPContent = OLAPConstants.OLAPContent.GRID Then
+                    ElseIf rpt.OlapDataContainer.OLAPContent = OLAPConstants.OLAPContent.Spreadsheet Then
                         ' Grid ColWidthList
                         Dim widthList As ArrayList
                         Dim cwItem As ColWidth
@@ -509,7 +509,7 @@ Public Class Project
                                 nodeColWidth.Attributes.Append(attr)
 
                                 attr = xmlDoc.CreateAttribute("ColWidth")
-                                attr.InnerText = cwItem.ColWidth.ToString
+                                attr.InnerText = cwItem.Width.ToString
                                 nodeColWidth.Attributes.Append(attr)
 
                                 attr = xmlDoc.CreateAttribute("UserSet")
@@ -849,7 +849,7 @@ Public Class Project
         Dim fontsize As Single
         Dim reportWidth As Integer
         Dim SelectedReport As Report
-        Dim SelectedTabpage As Tabpage
+        Dim SelectedTabpage As GUI.OLAPControls.Tabpage
         Dim rc As RelationCollection
         Dim rpt As Report
         Dim nodeReport, nodeChart, nodeOLAPData As XmlNode
@@ -896,7 +896,7 @@ Public Class Project
             Main._frmMain._frmProject.tabSheets.RemoveTabExt(1)
 
             Dim tabsPageCounter As Integer = 0
-            Dim selTabpage As Tabpage
+            Dim selTabpage As GUI.OLAPControls.Tabpage
             Dim nodeTabpage As XmlNode
             Dim text As String
             For Each nodeTabpage In xmlDoc.SelectNodes("XML/Project/Tabpage")
@@ -1002,10 +1002,10 @@ Public Class Project
                             SelectedReport = newReport
                         End If
 
-                        ' A released report gets its state first and then its saved bounds. Any
+                        ' A restored report gets its state first and then its saved bounds. Any
                         ' other state has docking cleared before the state is set, and the saved
                         ' Left, Top, Width and Height are not applied.
-                        If state = Report.ReportState.RELEASED Then
+                        If state = Report.ReportState.Restored Then
                             newReport.SetReportState(state)
                             newReport.Left = reportLeft
                             newReport.Top = reportTop
@@ -1070,7 +1070,7 @@ Public Class Project
                             End If
                         End If
 
-                        If reportContent = OLAPConstants.OLAPContent.GRID Then
+                        If reportContent = OLAPConstants.OLAPContent.Spreadsheet Then
                             SetProperties(container, nodeReport, newReport.OlapDataContainer.Content, newReport.OlapDataContainer.Content.GetType)
                             Dim nodeColWidthList As XmlNode = nodeReport.SelectSingleNode("./ColWidthList")
                             Dim nodeColWidthItem As XmlNode
@@ -1089,7 +1089,7 @@ Public Class Project
                             Next
                         End If
                         Select Case reportContent
-                            Case OLAPConstants.OLAPContent.GRID, OLAPConstants.OLAPContent.CHART, OLAPConstants.OLAPContent.EXPLORER, OLAPConstants.OLAPContent.GAUGE
+                            Case OLAPConstants.OLAPContent.Spreadsheet, OLAPConstants.OLAPContent.CHART, OLAPConstants.OLAPContent.EXPLORER, OLAPConstants.OLAPContent.GAUGE
                                 Main._frmMain.InformationPanel.Visible = Main._frmMain.StatusBar
                         End Select
 
@@ -1188,9 +1188,9 @@ Public Class Project
                             If Not dim1 Is Nothing Then
 
                                 If dim2.GetDimensionType = DimensionContainer.DimensionType.ROW Then
-                                    Main._frmMain._frmProject._layoutManager.AddDimension(OLAPConstants.Axis.ROWS, dim2.Dimension, dim2.Hierarchy)
-                                ElseIf dim2.GetDimensionType = DimensionContainer.DimensionType.COLUMN Then
-                                    Main._frmMain._frmProject._layoutManager.AddDimension(OLAPConstants.Axis.COLUMNS, dim2.Dimension, dim2.Hierarchy)
+                                    Main._frmMain._frmProject._layoutManager.AddDimension(OLAPConstants.Axis.Row, dim2.Dimension, dim2.Hierarchy)
+                                ElseIf dim2.GetDimensionType = DimensionContainer.DimensionType.Col Then
+                                    Main._frmMain._frmProject._layoutManager.AddDimension(OLAPConstants.Axis.Column, dim2.Dimension, dim2.Hierarchy)
                                 End If
                             End If
                         Next
@@ -1245,13 +1245,13 @@ Public Class Project
 
                                 dim1.Visible = bVisible
 
-                                Dim nsItem As NamedSet
+                                Dim nsItem As GUI.OLAPControls.NamedSet
                                 Dim nodeNamedSet As XmlNode
 
                                 ' Every NamedSet field is optional, and a missing one keeps the
                                 ' NamedSet default.
                                 For Each nodeNamedSet In nodeDimension.SelectNodes("./NamedSetList/NamedSet")
-                                    nsItem = New NamedSet
+                                    nsItem = New GUI.OLAPControls.NamedSet
                                     dim1.NamedSetList.Add(nsItem)
 
                                     Dim node1 As XmlNode
@@ -1272,7 +1272,7 @@ Public Class Project
 
                                     node1 = nodeNamedSet.SelectSingleNode("Location")
                                     If Not node1 Is Nothing Then
-                                        nsItem.Location = CType(CType(System.Enum.Parse(GetType(NamedSet.NamedSetLocation), node1.InnerText), NamedSet.NamedSetLocation), NamedSet.NamedSetLocation)
+                                        nsItem.Location = CType(CType(System.Enum.Parse(GetType(GUI.OLAPControls.NamedSet.NamedSetLocation), node1.InnerText), GUI.OLAPControls.NamedSet.NamedSetLocation), GUI.OLAPControls.NamedSet.NamedSetLocation)
                                     End If
 
                                     node1 = nodeNamedSet.SelectSingleNode("IsError")
@@ -1290,7 +1290,7 @@ Public Class Project
                         ' fetch.
                         newReport.OlapDataContainer.Content.getolapdata()
 
-                        If newReport.OlapDataContainer.OLAPContent = OLAPConstants.OLAPContent.GRID Then
+                        If newReport.OlapDataContainer.OLAPContent = OLAPConstants.OLAPContent.Spreadsheet Then
                             CType(newReport.OlapDataContainer.Content, OLAPGrid).ColWidthList.ResizeCols(CType(newReport.OlapDataContainer.Content, OLAPGrid))
                         End If
 
@@ -1379,7 +1379,7 @@ Public Class Project
                 ' reports are positioned again.
                 Main._frmMain._frmProject.reportContainer.SetLayoutType(projectLayout)
 
-                If projectLayout = ReportContainer.LayoutMode.AUTOMATIC Then
+                If projectLayout = ReportContainer.LayoutMode.Table Then
                     Main._frmMain._frmProject.reportContainer.PositionReports()
                 End If
 
@@ -1539,7 +1539,7 @@ Public Class Project
 
             ' Automatic layout positions the reports once more after the form's file and dirty
             ' state are set.
-            If Main._frmMain._frmProject.reportContainer.LayoutType = ReportContainer.LayoutMode.AUTOMATIC Then
+            If Main._frmMain._frmProject.reportContainer.LayoutType = ReportContainer.LayoutMode.Table Then
                 Main._frmMain._frmProject.reportContainer.PositionReports()
             End If
             Return True
@@ -1588,7 +1588,7 @@ Public Class Project
                     ' public setter, because GetSetMethod returns Nothing for a read-only one.
                     method = property1.GetGetMethod()
 
-                    If elemType = SaveAttribute.ElementType.ELEMENT Then
+                    If elemType = SaveAttribute.ElementType.Node Then
                         node = nodeParent.SelectSingleNode(sa.Name)
 
                         If Not node Is Nothing Then
@@ -1661,7 +1661,7 @@ Public Class Project
                     o = property1.GetGetMethod().Invoke(instance, Nothing)
                     If Not o Is Nothing Then
                         name = sa.Name
-                        If elemType = SaveAttribute.ElementType.ELEMENT Then
+                        If elemType = SaveAttribute.ElementType.Node Then
                             node = doc.CreateElement(name)
                             ' Color.ToString would give text like "Color [Red]", which FromName
                             ' cannot read, so the Name is written instead.

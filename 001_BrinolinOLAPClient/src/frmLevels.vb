@@ -95,7 +95,7 @@ Partial Public Class frmLevels
                 ' dimension.
                 If dimContainer Is Nothing Then
                     dimContainer = _od.DimensionList.Add(_sDimension, _
-                        _sHierarchy, DimensionContainer.DimensionType.Standard)
+                        _sHierarchy, DimensionContainer.DimensionType.Slicer)
                 End If
                 ' Clearing first makes the ticked levels replace the previous selection
                 ' instead of adding to it.

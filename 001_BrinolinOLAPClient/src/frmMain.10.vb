@@ -13,8 +13,6 @@ Imports System.String
 Imports System.IO
 Imports System.Math
 Imports System.Web
-Imports System.Web.HttpServerUtility
-Imports System.Web.HttpContext
 Partial Public Class frmMain
   Inherits System.Windows.Forms.Form
 
@@ -238,10 +236,10 @@ Partial Public Class frmMain
       If Not IsolatedStorageHelper.DirectoryExists() Then IsolatedStorageHelper.CreateDirectory()
 
       ' Each file is only created when missing, so data from earlier sessions is kept.
-      If Not IsolatedStorageHelper.FileExists(IsolatedStorageHelper.FileType.XMLReports) Then IsolatedStorageHelper.CreateFile(IsolatedStorageHelper.FileType.XMLReports)
-      If Not IsolatedStorageHelper.FileExists(IsolatedStorageHelper.FileType.XMLOlapData) Then IsolatedStorageHelper.CreateFile(IsolatedStorageHelper.FileType.XMLOlapData)
-      If Not IsolatedStorageHelper.FileExists(IsolatedStorageHelper.FileType.XMLCalculations) Then IsolatedStorageHelper.CreateFile(IsolatedStorageHelper.FileType.XMLCalculations)
-      If Not IsolatedStorageHelper.FileExists(IsolatedStorageHelper.FileType.XMLTextComments) Then IsolatedStorageHelper.CreateFile(IsolatedStorageHelper.FileType.XMLTextComments)
+      If Not IsolatedStorageHelper.FileExists(IsolatedStorageHelper.FileType.UDF) Then IsolatedStorageHelper.CreateFile(IsolatedStorageHelper.FileType.UDF)
+      If Not IsolatedStorageHelper.FileExists(IsolatedStorageHelper.FileType.appSettings) Then IsolatedStorageHelper.CreateFile(IsolatedStorageHelper.FileType.appSettings)
+      If Not IsolatedStorageHelper.FileExists(IsolatedStorageHelper.FileType.MDXFunctions) Then IsolatedStorageHelper.CreateFile(IsolatedStorageHelper.FileType.MDXFunctions)
+      If Not IsolatedStorageHelper.FileExists(IsolatedStorageHelper.FileType.MemberNames) Then IsolatedStorageHelper.CreateFile(IsolatedStorageHelper.FileType.MemberNames)
       ' The cache is set up after all four files exist.
       IsolatedStorageHelper.CreateCache()
     Catch ex As Exception
@@ -269,7 +267,7 @@ Partial Public Class frmMain
       If IsProjectOpen() Then
         If IsReportSelected() Then
           ' "ReportDesigner" content is stored as OLAPContent.Sheet.
-          If _frmProject.reportContainer.SelectedReport.OlapDataContainer.OLAPContent = OLAPConstants.OLAPContent.Sheet Then
+          If _frmProject.reportContainer.SelectedReport.OlapDataContainer.OLAPContent = OLAPConstants.OLAPContent.Spreadsheet Then
             Return True
           Else
             Return False
@@ -296,7 +294,7 @@ Partial Public Class frmMain
         If IsReportSelected() Then
           ' When no project or report is open this returns False, just as
           ' IsSelectedReportReportDesigner does, so the two are not simply each other's negation.
-          If _frmProject.reportContainer.SelectedReport.OlapDataContainer.OLAPContent = OLAPConstants.OLAPContent.Sheet Then
+          If _frmProject.reportContainer.SelectedReport.OlapDataContainer.OLAPContent = OLAPConstants.OLAPContent.Spreadsheet Then
             Return False
           Else
             Return True
@@ -321,7 +319,7 @@ Partial Public Class frmMain
     Try
       If IsProjectOpen() Then
         If IsReportSelected() Then
-          If _frmProject.reportContainer.SelectedReport.OlapDataContainer.OLAPContent = OLAPConstants.OLAPContent.Report Then
+          If _frmProject.reportContainer.SelectedReport.OlapDataContainer.OLAPContent = OLAPConstants.OLAPContent.ReportDesigner Then
             Return True
           Else
             Return False
@@ -348,11 +346,11 @@ Partial Public Class frmMain
       If IsProjectOpen() Then
         If IsReportSelected() Then
           Select Case _frmProject.reportContainer.SelectedReport.OlapDataContainer.OLAPContent
-            Case OLAPConstants.OLAPContent.Report, _
+            Case OLAPConstants.OLAPContent.ReportDesigner, _
                  OLAPConstants.OLAPContent.Chart, _
                  OLAPConstants.OLAPContent.Spreadsheet, _
                  OLAPConstants.OLAPContent.Textbox, _
-                 OLAPConstants.OLAPContent.IntelliChart
+                 OLAPConstants.OLAPContent.Chart
               Return True
             Case Else
               Return False
@@ -394,7 +392,7 @@ Partial Public Class frmMain
       If IsProjectOpen() Then
         If IsReportSelected() Then
           Select Case _frmProject.reportContainer.SelectedReport.OlapDataContainer.OLAPContent
-            Case OLAPConstants.OLAPContent.Spreadsheet, OLAPConstants.OLAPContent.Report
+            Case OLAPConstants.OLAPContent.Spreadsheet, OLAPConstants.OLAPContent.ReportDesigner
               Return True
             Case Else
               Return False
@@ -421,7 +419,7 @@ Partial Public Class frmMain
         If IsReportSelected() Then
           Select Case _frmProject.reportContainer.SelectedReport.OlapDataContainer.OLAPContent
             ' Accepts exactly the same kinds as IsSelectedReportWriteback.
-            Case OLAPConstants.OLAPContent.Spreadsheet, OLAPConstants.OLAPContent.Report
+            Case OLAPConstants.OLAPContent.Spreadsheet, OLAPConstants.OLAPContent.ReportDesigner
               Return True
             Case Else
               Return False

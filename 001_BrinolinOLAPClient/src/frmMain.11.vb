@@ -15,7 +15,6 @@ Imports Brinolin.GUI.Controls
 Partial Public Class frmMain
     Inherits System.Windows.Forms.Form
 
-    Public IntelliChart As Boolean
 
     Enum Calculation
         Add

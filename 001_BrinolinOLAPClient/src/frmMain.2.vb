@@ -61,7 +61,7 @@ Partial Public Class frmMain
       If IsDataRetrievedInOLAPDataConsumer() Then
         Dim selectedReport As Report = _frmProject.reportContainer.SelectedReport
         Select Case selectedReport.OlapDataContainer.OLAPContent
-          Case OLAPConstants.OLAPContent.Spreadsheet, OLAPConstants.OLAPContent.Chart, OLAPConstants.OLAPContent.Table
+          Case OLAPConstants.OLAPContent.Spreadsheet, OLAPConstants.OLAPContent.Chart, OLAPConstants.OLAPContent.Spreadsheet
             Return True
           Case OLAPConstants.OLAPContent.PerspectiveChart, OLAPConstants.OLAPContent.Gauge
             Return False
@@ -80,7 +80,7 @@ Partial Public Class frmMain
       If IsReportSelected() Then
         Dim selectedReport As Report = _frmProject.reportContainer.SelectedReport
         Select Case selectedReport.OlapDataContainer.OLAPContent
-          Case OLAPConstants.OLAPContent.Spreadsheet, OLAPConstants.OLAPContent.Chart, OLAPConstants.OLAPContent.Table
+          Case OLAPConstants.OLAPContent.Spreadsheet, OLAPConstants.OLAPContent.Chart, OLAPConstants.OLAPContent.Spreadsheet
             Return True
           Case OLAPConstants.OLAPContent.PerspectiveChart, OLAPConstants.OLAPContent.Gauge
             Return False
@@ -342,6 +342,31 @@ Partial Public Class frmMain
       ClientHelper.HandleException(ex)
     End Try
   End Sub
+
+  Public Sub PrintPreview()
+    Try
+      _frmProject.reportContainer.SelectedReport.PrintPreview(_frmProject._olapPrintingDocument)
+    Catch ex As Exception
+      ClientHelper.HandleException(ex)
+    End Try
+  End Sub
+
+  Public Sub Print()
+    Try
+      _frmProject.reportContainer.SelectedReport.Print(_frmProject._olapPrintingDocument)
+    Catch ex As Exception
+      ClientHelper.HandleException(ex)
+    End Try
+  End Sub
+
+#If CLAUDIASERVER Then
+  ''' <summary>
+  ''' Server edition only. There is no report server to publish to yet, so the user is told so.
+  ''' </summary>
+  Public Sub PublishReport()
+    MessageBox.Show("Publishing reports is not available.", Constant.FORMTEXT, MessageBoxButtons.OK, MessageBoxIcon.Information)
+  End Sub
+#End If
 
   Public Sub TransposeChart()
     Try

@@ -94,7 +94,7 @@ Partial Public Class frmMain
                     _formula.FormulaName = _funcName
                     _formula.Formula = _formulaText
 
-                    Dim _frmAddFormula As New frmAddFormula(_oControl, _myDimensionGroupList, _formula, Brinolin.GUI.OLAPControls.frmAddFormula.FormulaMode.NewFormula)
+                    Dim _frmAddFormula As New frmAddFormula(_oControl, _myDimensionGroupList, _formula, Brinolin.GUI.OLAPControls.frmAddFormula.FormulaMode.Add)
 
                     _frmAddFormula.Owner = _frmProject
 
@@ -182,13 +182,13 @@ Partial Public Class frmMain
                 If _olapData.FilterTuple.IndexOf(_f.GetUniqueName) >= 0 Then
                     ' The whole filter is cleared, not edited, whenever the function's unique
                     ' name appears anywhere in FilterTuple.
-                    _olapData.FilterType = OLAPData.FilterMode.Clear
+                    _olapData.FilterType = OLAPData.FilterMode.None
                 End If
 
                 If _olapData.SortTuple.IndexOf(_f.GetUniqueName) >= 0 Then
                     ' Same rule for sorting: any mention in SortTuple clears the sort
                     ' direction.
-                    _olapData.SortDir = OLAPData.SortDirection.Clear
+                    _olapData.SortDir = OLAPData.SortDirection.NONE
                 End If
 
                 Dim _referredToForumla As Boolean = False
@@ -252,11 +252,11 @@ Partial Public Class frmMain
                     'Fix for bug #1371
 
                     If od.FilterTuple.IndexOf(_f.GetUniqueName) >= 0 Then
-                        od.FilterType = OLAPData.FilterMode.Clear
+                        od.FilterType = OLAPData.FilterMode.None
                     End If
 
                     If od.SortTuple.IndexOf(_f.GetUniqueName) >= 0 Then
-                        od.SortDir = OLAPData.SortDirection.Clear
+                        od.SortDir = OLAPData.SortDirection.NONE
                     End If
 
                     For Each _fvar As FormulaVariable In _f.FormulaVariables
@@ -551,7 +551,7 @@ Partial Public Class frmMain
 
                 Dim _dimensionGroups As ArrayList = _frmProject._DimensionManager.GetDimensionGroups()
 
-                Dim _frmAddFormula As New frmAddFormula(_oControl, _dimensionGroups, _formula, Brinolin.GUI.OLAPControls.frmAddFormula.FormulaMode.EditFormula)
+                Dim _frmAddFormula As New frmAddFormula(_oControl, _dimensionGroups, _formula, Brinolin.GUI.OLAPControls.frmAddFormula.FormulaMode.Edit)
 
                 _frmAddFormula.Owner = _frmProject
 

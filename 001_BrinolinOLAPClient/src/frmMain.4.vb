@@ -333,6 +333,14 @@ Partial Public Class frmMain
             Throw New System.ApplicationException(Ex.Message, Ex)
         End Try
     End Sub
+
+    Public Sub RefreshOlapServers()
+        Try
+            _frmProject.olapBrowser.RefreshBrowser()
+        Catch Ex As Exception
+            Throw New System.ApplicationException(Ex.Message, Ex)
+        End Try
+    End Sub
 #End Region
 
 #Region "Sheets"
@@ -409,10 +417,10 @@ Partial Public Class frmMain
                     Case OLAPConstants.OLAPContent.None
                         ' if we change the olap data consumer in the future
                         ' we have to do it manually over here
-                    Case OLAPConstants.OLAPContent.OlapChart, _
-                         OLAPConstants.OLAPContent.OlapGrid, _
+                    Case OLAPConstants.OLAPContent.Chart, _
+                         OLAPConstants.OLAPContent.Spreadsheet, _
                          OLAPConstants.OLAPContent.OlapPivot, _
-                         OLAPConstants.OLAPContent.OlapPerspective
+                         OLAPConstants.OLAPContent.PerspectiveChart
                         currentReport.OlapDataContainer.Content.AutoExecute = autoExecute
                 End Select
             Next

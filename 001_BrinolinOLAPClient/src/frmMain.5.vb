@@ -41,6 +41,25 @@ Partial Public Class frmMain
 		End Try
 	End Sub
 
+	''' <summary>
+	''' Shows the selected report's filter on the filter slider, in the same steps as Project.Open.
+	''' </summary>
+	Friend Sub frmFilter_Changed(ByVal sender As Object, ByVal e As System.EventArgs)
+		Try
+			If Not IsSelectedReportOlapDataConsumer() OrElse _frmProject.olapFilterSlider Is Nothing Then Exit Sub
+			Dim od As OLAPData = _frmProject.reportContainer.SelectedReport.OlapDataContainer.Content.OLAPData
+			' The slider writes its own values back into od on every change, so the bounds are read first.
+			Dim fLower As Double = od.FilterLowerValue
+			Dim fUpper As Double = od.FilterUpperValue
+			Dim mode As OLAPData.FilterMode = od.GetFilterMode
+			_frmProject.olapFilterSlider.SetFilter(mode.ToString)
+			If mode <> OLAPData.FilterMode.None Then _frmProject.olapFilterSlider.clSlider.SetSliderMinValue(CDec(fLower))
+			If mode = OLAPData.FilterMode.Between Then _frmProject.olapFilterSlider.clSlider.SetSliderMaxValue(CDec(fUpper))
+		Catch ex As Exception
+			ClientHelper.HandleException(ex)
+		End Try
+	End Sub
+
 #End Region
 
 #Region "Dimension Manager Related"
@@ -50,7 +69,7 @@ Partial Public Class frmMain
 			If IsSelectedReportOlapDataConsumer() Then
 				' Perspective charts are refused here; other data consumers hand the swap to
 				' the layout manager.
-				If _frmProject.reportContainer.SelectedReport.OlapDataContainer.OLAPContent = OLAPConstants.OLAPContent.ChartPers Then
+				If _frmProject.reportContainer.SelectedReport.OlapDataContainer.OLAPContent = OLAPConstants.OLAPContent.PerspectiveChart Then
 					MessageBox.Show("You cannot switch dimensions in a report of type 'Perspective Chart'.", "Claudia 2005", MessageBoxButtons.OK, MessageBoxIcon.Information)
 				Else
 					_frmProject._layoutManager.SwitchDimensions()
@@ -95,7 +114,7 @@ Partial Public Class frmMain
 			' its reports repositioned after the panel is shown or hidden.
 			AppSettings.OLAPBrowser = Value
 			_frmProject.pnlBrowser.Visible = Value
-			If _frmProject.reportContainer.LayoutType = ReportContainer.LayoutMode.Dashboard Then
+			If _frmProject.reportContainer.LayoutType = ReportContainer.LayoutMode.FreePositioning Then
 				_frmProject.reportContainer.PositionReports()
 			End If
 		End Set
@@ -142,7 +161,7 @@ Partial Public Class frmMain
 			' Any layout other than Dataset counts as dashboard view; with no project open it
 			' is False.
 			If IsProjectOpen() Then
-				If _frmProject.reportContainer.LayoutType = ReportContainer.LayoutMode.Dataset Then
+				If _frmProject.reportContainer.LayoutType = ReportContainer.LayoutMode.Table Then
 					Return False
 				Else
 					Return True
@@ -155,9 +174,9 @@ Partial Public Class frmMain
 			' With no report selected, the assignment is ignored.
 			If IsReportSelected() Then
 				If Value Then
-					_frmProject.reportContainer.LayoutType = ReportContainer.LayoutMode.Dashboard
+					_frmProject.reportContainer.LayoutType = ReportContainer.LayoutMode.FreePositioning
 				Else
-					_frmProject.reportContainer.LayoutType = ReportContainer.LayoutMode.Dataset
+					_frmProject.reportContainer.LayoutType = ReportContainer.LayoutMode.Table
 				End If
 			End If
 		End Set
@@ -429,7 +448,7 @@ Partial Public Class frmMain
 						tmpSet = New MDXSet(ms.uniqueName, ms.uniqueName, DrillAction.KeepChildren, ms.LevelDepth)
 						arr.Add(tmpSet)
 					End If
-					tmpSet = New MDXSet(ms.uniqueName, ms.uniqueName & ".Children", DrillAction.AddChildren, ms.LevelDepth)
+					tmpSet = New MDXSet(ms.uniqueName, ms.uniqueName & ".Children", DrillAction.DrillDown, ms.LevelDepth)
 					arr.Add(tmpSet)
 				End If
 			Next

@@ -110,7 +110,7 @@ Partial Public Class frmMain
             If dc Is Nothing Then
                 dimensionInProject = _frmProject._DimensionManager.ActiveExplorer
                 If Not dimensionInProject Is Nothing Then
-                    dc = odMembers.DimensionList.Add(dimensionInProject.Dimension, dimensionInProject.Hierarchy)
+                    dc = odMembers.DimensionList.Add(dimensionInProject.Dimension, dimensionInProject.Hierarchy, DimensionContainer.DimensionType.Slicer)
                 End If
             End If
 
@@ -122,14 +122,14 @@ Partial Public Class frmMain
                 Dim odTemp As OLAPData = odMembers.GetOLAPDataCopy
                 ' KeepDimension is applied to odTemp, not to odMembers.
                 odTemp.KeepDimension(dimension, hierarchy)
-                cs = MDXBuilder.GETOLAPData(odTemp)
+                cs = MDXBuilder.GETOLAPData(odTemp, True)
                 mdxList = New MDXList
                 ' The level depth of the first returned member decides which level is filled. An
                 ' empty result throws here and is handled by the Catch below.
                 Dim firstMember As ADOMD.Member = cs.Axes(0).Positions(0).Members(0)
                 Dim um As String = firstMember.UniqueName
                 Dim ld As Integer = firstMember.LevelDepth
-                mdxList.Add(New MDXSet(um, um, OLAPConstants.DrillAction.Children, ld))
+                mdxList.Add(New MDXSet(um, um, OLAPConstants.DrillAction.DrillDown, ld))
             Else
                 mdxList = dimensionInProject.GetSelectedMembers
             End If

@@ -153,7 +153,7 @@ Partial Public Class frmMain
             ' The last argument is looked up by name with GetMethod, which finds only public
             ' members. The name must match a public method of this form exactly, or no
             ' enabled-state method is found.
-            mnuItem = New Brinolin.GUI.OLAPControls.OLAPMenuitem("Excel Exporter..", True, Me, Me.GetType.GetMethod("IsReportSelected"))
+            mnuItem = New OLAPMenuitem("Excel Exporter..", True, Me, Me.GetType.GetMethod("IsReportSelected"))
             mnuOptions.MenuItems.Add(mnuItem)
 
 
@@ -171,79 +171,79 @@ Partial Public Class frmMain
             ' TOOLS ===========================================================
             mnuOptions = New OLAPMenuitem("&Tools", False)
             mnuMain.MenuItems.Add(mnuOptions)
-            mnuItem = New Brinolin.GUI.OLAPControls.OLAPMenuitem("Filter...", True, Me, Me.GetType.GetMethod("IsReportSelected"))
+            mnuItem = New OLAPMenuitem("Filter...", True, Me, Me.GetType.GetMethod("IsReportSelected"))
             mnuOptions.MenuItems.Add(mnuItem)
-            mnuItem = New Brinolin.GUI.OLAPControls.OLAPMenuitem("Sort...", True, Me, Me.GetType.GetMethod("IsReportSelected"))
+            mnuItem = New OLAPMenuitem("Sort...", True, Me, Me.GetType.GetMethod("IsReportSelected"))
             mnuOptions.MenuItems.Add(mnuItem)
             mnuItem = New OLAPMenuitem("-", True)
             mnuOptions.MenuItems.Add(mnuItem)
 
-            mnuItem = New Brinolin.GUI.OLAPControls.OLAPMenuitem("Export To Office...", True, Me, Me.GetType.GetMethod("IsReportSelected"))
+            mnuItem = New OLAPMenuitem("Export To Office...", True, Me, Me.GetType.GetMethod("IsReportSelected"))
             mnuOptions.MenuItems.Add(mnuItem)
 
-            mnuItem = New Brinolin.GUI.OLAPControls.OLAPMenuitem("Export Selected Report To Excel", True, Me, Me.GetType.GetMethod("IsReportSelected"))
+            mnuItem = New OLAPMenuitem("Export Selected Report To Excel", True, Me, Me.GetType.GetMethod("IsReportSelected"))
             mnuOptions.MenuItems.Add(mnuItem)
             ' Image indexes are positions in imgList and shift if images are inserted before
             ' them.
             mnuItem.Image = imgList.Images(62)
 
-            mnuItem = New Brinolin.GUI.OLAPControls.OLAPMenuitem("Export Selected Report To Powerpoint", True, Me, Me.GetType.GetMethod("IsReportSelected"))
+            mnuItem = New OLAPMenuitem("Export Selected Report To Powerpoint", True, Me, Me.GetType.GetMethod("IsReportSelected"))
             mnuOptions.MenuItems.Add(mnuItem)
             mnuItem.Image = imgList.Images(63)
 
             mnuItem = New OLAPMenuitem("-", True)
             mnuOptions.MenuItems.Add(mnuItem)
-            mnuItem = New Brinolin.GUI.OLAPControls.OLAPMenuitem("View Presentation", True, Me, Me.GetType.GetMethod("IsProjectOpen"))
+            mnuItem = New OLAPMenuitem("View Presentation", True, Me, Me.GetType.GetMethod("IsProjectOpen"))
             mnuOptions.MenuItems.Add(mnuItem)
             mnuItem.Image = imgList.Images(64)
 
-            mnuItem = New Brinolin.GUI.OLAPControls.OLAPMenuitem("Presentation Images...", True, Me, Me.GetType.GetMethod("IsProjectOpen"))
+            mnuItem = New OLAPMenuitem("Presentation Images...", True, Me, Me.GetType.GetMethod("IsProjectOpen"))
             mnuOptions.MenuItems.Add(mnuItem)
 
-            mnuItem = New Brinolin.GUI.OLAPControls.OLAPMenuitem("Export Powerpoint Presentation As Images...", True, Me, Me.GetType.GetMethod("IsProjectOpen"))
-            mnuOptions.MenuItems.Add(mnuItem)
-
-            mnuItem = New OLAPMenuitem("-", True)
-            mnuOptions.MenuItems.Add(mnuItem)
-            mnuItem = New Brinolin.GUI.OLAPControls.OLAPMenuitem("Add Sheet...", True, Me, Me.GetType.GetMethod("IsProjectOpen"))
-            mnuOptions.MenuItems.Add(mnuItem)
-            mnuItem = New Brinolin.GUI.OLAPControls.OLAPMenuitem("Delete Sheet", True, Me, Me.GetType.GetMethod("IsProjectOpen"))
-            mnuOptions.MenuItems.Add(mnuItem)
-            mnuItem = New Brinolin.GUI.OLAPControls.OLAPMenuitem("Move Sheet...", True, Me, Me.GetType.GetMethod("IsProjectOpen"))
-            mnuOptions.MenuItems.Add(mnuItem)
-            mnuItem = New Brinolin.GUI.OLAPControls.OLAPMenuitem("Rename Sheet...", True, Me, Me.GetType.GetMethod("IsProjectOpen"))
-            mnuOptions.MenuItems.Add(mnuItem)
-            mnuItem = New OLAPMenuitem("-", True)
-            mnuOptions.MenuItems.Add(mnuItem)
-
-            mnuItem = New Brinolin.GUI.OLAPControls.OLAPMenuitem("IntelliMath", True, Me, Me.GetType.GetMethod("IsDataRetrievedInSpreadsheet"))
+            mnuItem = New OLAPMenuitem("Export Powerpoint Presentation As Images...", True, Me, Me.GetType.GetMethod("IsProjectOpen"))
             mnuOptions.MenuItems.Add(mnuItem)
 
             mnuItem = New OLAPMenuitem("-", True)
             mnuOptions.MenuItems.Add(mnuItem)
-            mnuItem = New Brinolin.GUI.OLAPControls.OLAPMenuitem("IntelliChart", True, Me, Me.GetType.GetMethod("IsReportSelected"))
+            mnuItem = New OLAPMenuitem("Add Sheet...", True, Me, Me.GetType.GetMethod("IsProjectOpen"))
+            mnuOptions.MenuItems.Add(mnuItem)
+            mnuItem = New OLAPMenuitem("Delete Sheet", True, Me, Me.GetType.GetMethod("IsProjectOpen"))
+            mnuOptions.MenuItems.Add(mnuItem)
+            mnuItem = New OLAPMenuitem("Move Sheet...", True, Me, Me.GetType.GetMethod("IsProjectOpen"))
+            mnuOptions.MenuItems.Add(mnuItem)
+            mnuItem = New OLAPMenuitem("Rename Sheet...", True, Me, Me.GetType.GetMethod("IsProjectOpen"))
+            mnuOptions.MenuItems.Add(mnuItem)
+            mnuItem = New OLAPMenuitem("-", True)
             mnuOptions.MenuItems.Add(mnuItem)
 
-            mnuItem = New Brinolin.GUI.OLAPControls.OLAPMenuitem("IntelliChart Options", True, Me, Me.GetType.GetMethod("IsDataRetrievedInIntelliChart"))
-            mnuOptions.MenuItems.Add(mnuItem)
-
-            mnuItem = New Brinolin.GUI.OLAPControls.OLAPMenuitem("Lock IntelliChart", True, Me, Me.GetType.GetMethod("IsIntelliChartVisible"))
+            mnuItem = New OLAPMenuitem("IntelliMath", True, Me, Me.GetType.GetMethod("IsDataRetrievedInSpreadsheet"))
             mnuOptions.MenuItems.Add(mnuItem)
 
             mnuItem = New OLAPMenuitem("-", True)
             mnuOptions.MenuItems.Add(mnuItem)
-            mnuItem = New Brinolin.GUI.OLAPControls.OLAPMenuitem("Export Dimension Members To Textfile...", True, Me, Me.GetType.GetMethod("IsSelectedReportNotReportDesigner"))
+            mnuItem = New OLAPMenuitem("IntelliChart", True, Me, Me.GetType.GetMethod("IsReportSelected"))
+            mnuOptions.MenuItems.Add(mnuItem)
+
+            mnuItem = New OLAPMenuitem("IntelliChart Options", True, Me, Me.GetType.GetMethod("IsDataRetrievedInIntelliChart"))
+            mnuOptions.MenuItems.Add(mnuItem)
+
+            mnuItem = New OLAPMenuitem("Lock IntelliChart", True, Me, Me.GetType.GetMethod("IsIntelliChartVisible"))
             mnuOptions.MenuItems.Add(mnuItem)
 
             mnuItem = New OLAPMenuitem("-", True)
             mnuOptions.MenuItems.Add(mnuItem)
-            mnuItem = New Brinolin.GUI.OLAPControls.OLAPMenuitem("MDX Editor...", True, Me, Me.GetType.GetMethod("IsSelectedReportOlapDataConsumer"))
+            mnuItem = New OLAPMenuitem("Export Dimension Members To Textfile...", True, Me, Me.GetType.GetMethod("IsSelectedReportNotReportDesigner"))
+            mnuOptions.MenuItems.Add(mnuItem)
+
+            mnuItem = New OLAPMenuitem("-", True)
+            mnuOptions.MenuItems.Add(mnuItem)
+            mnuItem = New OLAPMenuitem("MDX Editor...", True, Me, Me.GetType.GetMethod("IsSelectedReportOlapDataConsumer"))
             mnuItem.Shortcut = Shortcut.CtrlM
             mnuOptions.MenuItems.Add(mnuItem)
 
-            mnuItem = New Brinolin.GUI.OLAPControls.OLAPMenuitem("-", True)
+            mnuItem = New OLAPMenuitem("-", True)
             mnuOptions.MenuItems.Add(mnuItem)
-            mnuItem = New Brinolin.GUI.OLAPControls.OLAPMenuitem("Options...", True, Me, Me.GetType.GetMethod("IsProjectOpen"))
+            mnuItem = New OLAPMenuitem("Options...", True, Me, Me.GetType.GetMethod("IsProjectOpen"))
             mnuOptions.MenuItems.Add(mnuItem)
             mnuItem.Image = imgList.Images(53)
         Catch ex As Exception

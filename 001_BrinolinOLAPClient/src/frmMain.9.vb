@@ -40,7 +40,7 @@ Partial Public Class frmMain
 
             '~ Report ~'
             '----------'
-            Dim reportMenu As OLAPMenuitem = New Brinolin.OLAP.Controls.OLAPMenuitem("&Report", False)
+            Dim reportMenu As OLAPMenuitem = New OLAPMenuitem("&Report", False)
             ' The Report menu is attached before its entries are built. An exception partway
             ' through leaves a partly filled menu on the bar.
             mnuMain.MenuItems.Add(reportMenu)

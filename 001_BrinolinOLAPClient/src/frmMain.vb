@@ -404,12 +404,35 @@ Partial Public Class frmMain
     End Sub
 
     ''' <summary>
+    ''' Rebuilds the selected report's layout manager from od: the column dimensions first, then
+    ''' the row dimensions, each in list order.
+    ''' </summary>
+    Friend Sub DoLayoutManager(ByVal od As OLAPData)
+        Dim lm As LayoutManager = _frmProject._layoutManager
+        Dim dc As DimensionContainer
+        Try
+            lm.SuppressEvents = True
+            lm.RemoveDimensions()
+            For i As Integer = 0 To od.DimensionList.CountDimensions(DimensionContainer.DimensionType.Col) - 1
+                dc = od.DimensionList.GetDimension(i, DimensionContainer.DimensionType.Col)
+                lm.AddDimension(OLAPConstants.Axis.Column, dc.Dimension, dc.Hierarchy)
+            Next
+            For i As Integer = 0 To od.DimensionList.CountDimensions(DimensionContainer.DimensionType.Row) - 1
+                dc = od.DimensionList.GetDimension(i, DimensionContainer.DimensionType.Row)
+                lm.AddDimension(OLAPConstants.Axis.Row, dc.Dimension, dc.Hierarchy)
+            Next
+        Finally
+            lm.SuppressEvents = False
+        End Try
+    End Sub
+
+    ''' <summary>
     ''' Removes a named set from od when its dimension is loaded but that dimension has no named
     ''' set with both the same MDX and the same name. Named sets whose dimension is not found
     ''' are kept.
     ''' </summary>
     Friend Sub SynchronizeNamedSets(ByVal od As OLAPData)
-        Dim ns As NamedSet
+        Dim ns As OLAP.Data.NamedSet
         Dim i As Int32
         Dim dim1 As String
         Dim hier As String

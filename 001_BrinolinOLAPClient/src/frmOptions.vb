@@ -118,18 +118,18 @@ Public Class frmOptions
                         ' Default filters are added only when the report has no slicers yet. The
                         ' Exit For branches stop after the first dimension not already listed, so
                         ' at most one slicer is added per OK.
-                        If .DimensionList.GetDimensions(OLAP.Data.DimensionContainer.DimensionType.Slicers).Count = 0 Then
+                        If .DimensionList.GetDimensions(OLAP.Data.DimensionContainer.DimensionType.Slicer).Count = 0 Then
                             For Each dimension As GUI.OLAPControls.DimensionMemberContainer In Main._frmMain._frmProject._DimensionManager.GetDimensions
                                 If Not .DimensionList.ExistsDimension(dimension.Dimension, dimension.Hierarchy) Then
-                                    Dim slicer As OLAP.Data.DimensionContainer = .DimensionList.Add(dimension.Dimension, dimension.Hierarchy, OLAP.Data.DimensionContainer.DimensionType.Slicers)
+                                    Dim slicer As OLAP.Data.DimensionContainer = .DimensionList.Add(dimension.Dimension, dimension.Hierarchy, OLAP.Data.DimensionContainer.DimensionType.Slicer)
                                     If slicer.Hierarchy.Length = 0 Then
                                         ' Without a hierarchy the filter is "[Dim].DefaultMember".
                                         ' With one it is "[Dim].[Hier].DefaultMember".
-                                        slicer.MDXList.Add(New OLAP.Data.MDXSet("[" & slicer.Dimension & "].DefaultMember", "[" & slicer.Dimension & "].DefaultMember", OLAP.Constants.OLAPConstants.DrillAction.Filter, 0))
+                                        slicer.MDXList.Add(New OLAP.Data.MDXSet("[" & slicer.Dimension & "].DefaultMember", "[" & slicer.Dimension & "].DefaultMember", OLAP.Constants.OLAPConstants.DrillAction.DefaultMember, 0))
                                         Exit For
                                     Else
                                         If Not slicer.Hierarchy.Length = 0 Then
-                                            slicer.MDXList.Add(New OLAP.Data.MDXSet("[" & slicer.Dimension & "].[" & slicer.Hierarchy & "].DefaultMember", "[" & slicer.Dimension & "].[" & slicer.Hierarchy & "].DefaultMember", OLAP.Constants.OLAPConstants.DrillAction.Filter, 0))
+                                            slicer.MDXList.Add(New OLAP.Data.MDXSet("[" & slicer.Dimension & "].[" & slicer.Hierarchy & "].DefaultMember", "[" & slicer.Dimension & "].[" & slicer.Hierarchy & "].DefaultMember", OLAP.Constants.OLAPConstants.DrillAction.DefaultMember, 0))
                                         End If
                                         Exit For
                                     End If

@@ -29,18 +29,14 @@ Partial Public Class frmProject
         Try
             Dim Coord As OLAPMetaData.ACTION_COORDINATE
             Select Case ao
-                Case ActionEventArgs.ActionObject.CubeContent
-                    Coord = OLAPMetaData.ACTION_COORDINATE.COORD_CUBE_CONTENT
-                Case ActionEventArgs.ActionObject.Database
-                    Coord = OLAPMetaData.ACTION_COORDINATE.COORD_DATABASE
                 Case ActionEventArgs.ActionObject.Cube
-                    Coord = OLAPMetaData.ACTION_COORDINATE.COORD_CUBE
+                    Coord = OLAPMetaData.ACTION_COORDINATE.CUBE
                 Case ActionEventArgs.ActionObject.Dimension
-                    Coord = OLAPMetaData.ACTION_COORDINATE.COORD_DIMENSION
+                    Coord = OLAPMetaData.ACTION_COORDINATE.DIMENSION
                 Case ActionEventArgs.ActionObject.Level
-                    Coord = OLAPMetaData.ACTION_COORDINATE.COORD_LEVEL
+                    Coord = OLAPMetaData.ACTION_COORDINATE.LEVEL
                 Case ActionEventArgs.ActionObject.Member
-                    Coord = OLAPMetaData.ACTION_COORDINATE.COORD_MEMBER
+                    Coord = OLAPMetaData.ACTION_COORDINATE.MEMBER
             End Select
             Return Coord
         Catch ex As System.Exception
@@ -75,7 +71,7 @@ Partial Public Class frmProject
             ' state it had, and the rest of the menu still shows.
             Try
                 'Fill the Actions popup menu
-                rc = OLAPMetaData.GetActions(e.Database, e.Cube, Nothing, OLAPMetaData.ACTION_TYPE.ACTION_TYPE_URL, e.ActionObjectName, ac)
+                rc = OLAPMetaData.GetActions(e.Database, e.Cube, Nothing, OLAPMetaData.ACTION_TYPE.URL, e.ActionObjectName, ac)
 
                 If rc.RecordCount = 0 Then
                     root.Enabled = False
@@ -117,7 +113,7 @@ Partial Public Class frmProject
     ''' Sends the clicked named set's MDX and dimension to every open frmAddFormula owned by this
     ''' form or by the report container. The exact type is compared, so subclasses are not matched.
     ''' </summary>
-    Private Sub _olapGrid_NamedSetClicked(ByVal sender As Object, ByVal e As NamedSetEventArgs) Handles _olapGrid.NamedSetClicked
+    Private Sub _olapGrid_NamedSetClicked(ByVal sender As Object, ByVal e As GUI.OLAPControls.NamedSetEventArgs) Handles _olapGrid.NamedSetClicked
         Try
             Dim frm As Form
             For Each frm In OwnedForms
@@ -180,28 +176,28 @@ Partial Public Class frmProject
             Select Case node.NodeType
                 ' These are the same node types for which the Properties item is enabled. Every
                 ' other type leaves before any query runs.
-                Case OLAPNode.OLAPNodeType.OlapCube, OLAPNode.OLAPNodeType.OlapDimension, OLAPNode.OLAPNodeType.OlapMember, OLAPNode.OLAPNodeType.OlapLevel, OLAPNode.OLAPNodeType.Property
+                Case OLAPNode.OLAPNodeType.Cube, OLAPNode.OLAPNodeType.Dimension, OLAPNode.OLAPNodeType.Member, OLAPNode.OLAPNodeType.Level
                     cnt = olapBrowser.GetServer(node).Conn
                     Server = olapBrowser.GetServer(node).Text
                     db = olapBrowser.GetDatabase(node).Text
                     cube = olapBrowser.GetCube(node).Text
-                    If node.NodeType = OLAPNode.OLAPNodeType.OlapDimension Then
+                    If node.NodeType = OLAPNode.OLAPNodeType.Dimension Then
                         dimension = node.Dimension
                         hierarchy = node.Hierarchy
                     End If
-                    If node.NodeType = OLAPNode.OLAPNodeType.OlapLevel Or node.NodeType = OLAPNode.OLAPNodeType.OlapMember Or node.NodeType = OLAPNode.OLAPNodeType.Property Then
+                    If node.NodeType = OLAPNode.OLAPNodeType.Level Or node.NodeType = OLAPNode.OLAPNodeType.Member Then
                         dimension = olapBrowser.GetDimension(node).Dimension
                         hierarchy = olapBrowser.GetDimension(node).Hierarchy
                     End If
-                    If node.NodeType = OLAPNode.OLAPNodeType.OlapLevel Then
+                    If node.NodeType = OLAPNode.OLAPNodeType.Level Then
                         level = node.Text
                         levelDepth = node.LevelDepth
                     End If
-                    If node.NodeType = OLAPNode.OLAPNodeType.OlapMember Or node.NodeType = OLAPNode.OLAPNodeType.Property Then
+                    If node.NodeType = OLAPNode.OLAPNodeType.Member Then
                         uniqueName = node.UniqueName
                         levelDepth = node.LevelDepth
                     End If
-                Case OLAPNode.OLAPNodeType.OlapHierarchy, OLAPNode.OLAPNodeType.OlapMeasure, OLAPNode.OLAPNodeType.OlapNamedSet, OLAPNode.OLAPNodeType.OlapCalculatedMember
+                Case OLAPNode.OLAPNodeType.CalculatedMember
                     Exit Sub
                 Case Else
                     Exit Sub
@@ -213,18 +209,18 @@ Partial Public Class frmProject
 
             'Populate property grid
             Select Case node.NodeType
-                Case OLAPNode.OLAPNodeType.OlapCube
+                Case OLAPNode.OLAPNodeType.Cube
                     rc = OLAPMetaData.GetCubes(Server, db, cube)
-                Case OLAPNode.OLAPNodeType.OlapDimension
+                Case OLAPNode.OLAPNodeType.Dimension
                     rc = OLAPMetaData.GetDimensions(Server, db, cube, dimension)
-                Case OLAPNode.OLAPNodeType.OlapLevel
+                Case OLAPNode.OLAPNodeType.Level
                     ' An empty hierarchy selects the overload without a hierarchy argument.
                     If hierarchy.Length = 0 Then
                         rc = OLAPMetaData.GetLevels(Server, db, cube, dimension, level)
                     Else
                         rc = OLAPMetaData.GetLevels(Server, db, cube, dimension, hierarchy, level)
                     End If
-                Case OLAPNode.OLAPNodeType.OlapMember, OLAPNode.OLAPNodeType.Property
+                Case OLAPNode.OLAPNodeType.Member
                     If hierarchy.Length = 0 Then
                         rc = OLAPMetaData.GetMembers(Server, db, cube, dimension, levelDepth, uniqueName, 8)
                     Else
@@ -282,7 +278,7 @@ Partial Public Class frmProject
                 Exit Sub
             End If
             Select Case n.NodeType
-                Case OLAPNode.OLAPNodeType.OlapCube, OLAPNode.OLAPNodeType.OlapDimension, OLAPNode.OLAPNodeType.OlapLevel, OLAPNode.OLAPNodeType.OlapMember, OLAPNode.OLAPNodeType.Property
+                Case OLAPNode.OLAPNodeType.Cube, OLAPNode.OLAPNodeType.Dimension, OLAPNode.OLAPNodeType.Level, OLAPNode.OLAPNodeType.Member
                     menuItem.Enabled = True
                 Case Else
                     menuItem.Enabled = False

@@ -31,9 +31,9 @@ Partial Public Class frmProject
         Me.components = New System.ComponentModel.Container
         Dim resources As System.Resources.ResourceManager = New System.Resources.ResourceManager(GetType(frmProject))
         Me.pnlLeftViewer = New System.Windows.Forms.Panel
-        Me.vwCubeBrowser = New Brinolin.GUI.OLAPControls.ViewerPanel
-        Me.vwLayoutManager = New Brinolin.GUI.OLAPControls.ViewerPanel
-        Me.vwOLAPBrowser = New Brinolin.GUI.OLAPControls.ViewerPanel
+        Me.vwCubeBrowser = New ViewerPanel
+        Me.vwLayoutManager = New ViewerPanel
+        Me.vwOLAPBrowser = New ViewerPanel
         Me.pnlBrowser = New System.Windows.Forms.Panel
         Me.pnlReport = New System.Windows.Forms.Panel
         Me.Splitter3 = New System.Windows.Forms.Splitter
@@ -41,7 +41,7 @@ Partial Public Class frmProject
         Me.pnlSearchPanel = New System.Windows.Forms.Panel
         Me.imgList = New System.Windows.Forms.ImageList(Me.components)
         Me.pnlRightViewer = New System.Windows.Forms.Panel
-        Me.vwFilterSlider = New Brinolin.GUI.OLAPControls.ViewerPanel
+        Me.vwFilterSlider = New ViewerPanel
         Me.pnlOLAP = New System.Windows.Forms.Panel
         Me.pnlReports = New System.Windows.Forms.Panel
         Me.ClaudiaWinHelper = New Brinolin.GUI.OLAPControls.ClaudiaWinHelper

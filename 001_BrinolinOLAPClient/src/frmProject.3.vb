@@ -48,7 +48,7 @@ Partial Public Class frmProject
             _mathEvaluator.Dock = DockStyle.Fill
             Me.tfMathEvaluator.IsExpanded = False
 
-            _propGrid = New PropertyGrid
+            _propGrid = New PropertyListGrid
             _propGrid.Dock = DockStyle.Fill
             Me.tfProperties.Controls.Add(_propGrid)
 
@@ -251,7 +251,7 @@ Partial Public Class frmProject
 
             'dynamischer ReportTree uitgeschakeld: we starten met een rootnode: "My Report Servers"
             olapBrowser.Nodes.Clear()
-            olapBrowser.Nodes.Add(New OLAPNode("My Report Servers", OLAPNode.OLAPNodeType.ReportServerGroup))
+            olapBrowser.Nodes.Add(New OLAPNode("My Report Servers", OLAPNode.OLAPNodeType.Folder))
 
             Dim formServer As frmAddServer = New frmAddServer(olapBrowser)
             Dim sPathToCube As String = String.Empty
@@ -506,10 +506,10 @@ Partial Public Class frmProject
             repOlapData.UserMDX = False
             ' Axes other than Columns and Rows add nothing, but the data and the project are still
             ' marked dirty.
-            If e.Axis = OLAPConstants.Axis.Columns Then
-                repOlapData.DimensionList.Add(e.Dimension, e.Hierarchy, DimensionContainer.DimensionType.ColumnAxis)
-            ElseIf e.Axis = OLAPConstants.Axis.Rows Then
-                repOlapData.DimensionList.Add(e.Dimension, e.Hierarchy, DimensionContainer.DimensionType.RowAxis)
+            If e.Axis = OLAPConstants.Axis.Column Then
+                repOlapData.DimensionList.Add(e.Dimension, e.Hierarchy, DimensionContainer.DimensionType.Col)
+            ElseIf e.Axis = OLAPConstants.Axis.Row Then
+                repOlapData.DimensionList.Add(e.Dimension, e.Hierarchy, DimensionContainer.DimensionType.Row)
             End If
             reportContainer.SelectedReport.OlapDataContainer.Content.olapdata.Dirtyflag = True
 
@@ -557,8 +557,8 @@ Partial Public Class frmProject
 
             objolapData = GetOlapData()
             For Each objDimensionContainer In objolapData.DimensionList
-                If (objDimensionContainer.DimType = Brinolin.OLAP.Data.DimensionContainer.DimensionType.RowAxis) Or _
-                       (objDimensionContainer.DimType = Brinolin.OLAP.Data.DimensionContainer.DimensionType.ColumnAxis) Then
+                If (objDimensionContainer.DimType = Brinolin.OLAP.Data.DimensionContainer.DimensionType.Row) Or _
+                       (objDimensionContainer.DimType = Brinolin.OLAP.Data.DimensionContainer.DimensionType.Col) Then
                     If _DimensionManager.IsDimensionVisible(objDimensionContainer.Dimension, objDimensionContainer.Hierarchy) = False Then
                         objDimensionGroup = New Brinolin.GUI.OLAPControls.DimensionGroup(objDimensionContainer.Dimension, objDimensionContainer.Hierarchy)
                         list.Add(objDimensionGroup)
@@ -590,15 +590,15 @@ Partial Public Class frmProject
 
                 ' Any axis other than Columns is treated as the row axis, for both source and
                 ' target.
-                If e.AxisFrom = OLAPConstants.Axis.Columns Then
-                    typeFrom = DimensionContainer.DimensionType.ColumnAxis
+                If e.AxisFrom = OLAPConstants.Axis.Column Then
+                    typeFrom = DimensionContainer.DimensionType.Col
                 Else
-                    typeFrom = DimensionContainer.DimensionType.RowAxis
+                    typeFrom = DimensionContainer.DimensionType.Row
                 End If
-                If e.AxisTo = OLAPConstants.Axis.Columns Then
-                    typeTo = DimensionContainer.DimensionType.ColumnAxis
+                If e.AxisTo = OLAPConstants.Axis.Column Then
+                    typeTo = DimensionContainer.DimensionType.Col
                 Else
-                    typeTo = DimensionContainer.DimensionType.RowAxis
+                    typeTo = DimensionContainer.DimensionType.Row
                 End If
 
                 reportContainer.SelectedReport.OlapDataContainer.Content.selectedItem.OLAPData.UserMDX = False

@@ -33,10 +33,10 @@ Partial Public Class frmProject
 		Try
 			Dim odata As OLAPData = CType(reportContainer.SelectedReport.OlapDataContainer.Content.selecteditem.OLAPData, OLAPData)
 			Dim axistype As DimensionContainer.DimensionType
-			If e.Axis = OLAPConstants.Axis.Columns Then
-				axistype = DimensionContainer.DimensionType.Columns
-			ElseIf e.Axis = OLAPConstants.Axis.Rows Then
-				axistype = DimensionContainer.DimensionType.Rows
+			If e.Axis = OLAPConstants.Axis.Column Then
+				axistype = DimensionContainer.DimensionType.Col
+			ElseIf e.Axis = OLAPConstants.Axis.Row Then
+				axistype = DimensionContainer.DimensionType.Row
 			End If
 
 			' Remove dimension
@@ -136,7 +136,7 @@ Partial Public Class frmProject
 			' IF CONTENT IS A GRID OR CHART, THEN STOP WRITEBACK
 			'----------------------------------------------------
 			Select Case reportContainer.SelectedReport.OlapDataContainer.OLAPContent
-				Case OLAPConstants.OLAPContent.Grid, OLAPConstants.OLAPContent.Chart
+				Case OLAPConstants.OLAPContent.Spreadsheet, OLAPConstants.OLAPContent.Chart
 					' Writeback is ended without committing, and only for grids and charts that
 					' have one open.
 					If CBool(reportContainer.SelectedReport.OlapDataContainer.Content.GetBeginWriteBack()) = True Then
@@ -148,7 +148,7 @@ Partial Public Class frmProject
 			' SET DIRTYFLAG TO TRUE
 			'----------------------------------------
 			Select Case reportContainer.SelectedReport.OlapDataContainer.OLAPContent
-				Case OLAPConstants.OLAPContent.Grid, OLAPConstants.OLAPContent.Chart, OLAPConstants.OLAPContent.Gauge, OLAPConstants.OLAPContent.ClusterChart, OLAPConstants.OLAPContent.Pivot
+				Case OLAPConstants.OLAPContent.Spreadsheet, OLAPConstants.OLAPContent.Chart, OLAPConstants.OLAPContent.Gauge, OLAPConstants.OLAPContent.ClusterChart, OLAPConstants.OLAPContent.Pivot
 					' Content is refreshed only when the flag goes from False to True. A report
 					' that is already dirty is not refreshed again.
 					If odata.DirtyFlag = False Then
@@ -297,7 +297,7 @@ Partial Public Class frmProject
 				Select Case reportContainer.SelectedReport.OlapDataContainer.OLAPContent
 					' Only these content types react to the slider. Others ignore it and the dirty
 					' flag stays as it was.
-					Case OLAPConstants.OLAPContent.Grid, OLAPConstants.OLAPContent.Chart, OLAPConstants.OLAPContent.Pivot, OLAPConstants.OLAPContent.Crosstab
+					Case OLAPConstants.OLAPContent.Spreadsheet, OLAPConstants.OLAPContent.Chart, OLAPConstants.OLAPContent.Pivot, OLAPConstants.OLAPContent.Crosstab
 						Dim odata As OLAPData = CType(reportContainer.SelectedReport.OlapDataContainer.Content.OLAPData, OLAPData)
 						' The selected filter text has its spaces removed and is parsed as a
 						' FilterMode name, for example "Top N" becomes "TopN". Enum.Parse is
@@ -328,13 +328,11 @@ Partial Public Class frmProject
 						Select Case fildervalue
 							' Top/Bottom counts round to whole numbers, e.g. 7.6 becomes 8.
 							' Math.Round uses banker's rounding, so 2.5 becomes 2.
-							Case OLAPConstants.FilterMode.TopN, OLAPConstants.FilterMode.BottomN
+							Case OLAPConstants.FilterMode.TopCount, OLAPConstants.FilterMode.BottomCount
 								val = ClientHelper.ParseDouble(olapFilterSlider.Slider.GetSliderMinValue(), System.Globalization.NumberStyles.Float)
 								odata.FilterLowerValue = Math.Round(val, 0)
-							Case OLAPConstants.FilterMode.Equals, OLAPConstants.FilterMode.NotEquals, _
-								OLAPConstants.FilterMode.GreaterThan, _
-								OLAPConstants.FilterMode.GreaterThanEq, OLAPConstants.FilterMode.LessThan, _
-								OLAPConstants.FilterMode.LessThanEq, OLAPConstants.FilterMode.None
+							Case OLAPConstants.FilterMode.Above, OLAPConstants.FilterMode.Below, _
+								OLAPConstants.FilterMode.None
 								val = ClientHelper.ParseDouble(olapFilterSlider.Slider.GetSliderMinValue(), System.Globalization.NumberStyles.Float)
 								' Value filters keep four decimals, e.g. 0.123456 becomes 0.1235.
 								' Only Between writes FilterUpperValue, so other modes leave the
@@ -514,11 +512,11 @@ Partial Public Class frmProject
 					' Matches exact, case-sensitive display text. Any other text leaves searchMode
 					' at the enum's default value.
 					If e.SearchType = "Starts With" Then
-						searchMode = Constant.SearchMode.StartsWith
+						searchMode = Constant.SearchMode.Left
 					ElseIf e.SearchType = "Ends With" Then
-						searchMode = Constant.SearchMode.EndsWith
+						searchMode = Constant.SearchMode.Right
 					ElseIf e.SearchType = "Contains" Then
-						searchMode = Constant.SearchMode.Contains
+						searchMode = Constant.SearchMode.Instr
 					End If
 
 					_DimensionManager.ActiveExplorer.Search(e.SearchText, searchMode, e.ClearSearch)
@@ -538,14 +536,13 @@ Partial Public Class frmProject
 		'----------------------------------------
 		Try
 			Select Case e.Action
-				Case HelperEventArgs.ActionType.ConnectDimensionBrowser
+				Case HelperEventArgs.ActionType.ConnectToServer
 					olapBrowser.ConnectExt()
-				Case HelperEventArgs.ActionType.CreateNewSpreadsheet
+				Case HelperEventArgs.ActionType.CreateReport
 					Main._frmMain.NewSpreadsheet()
-				Case HelperEventArgs.ActionType.LearnClaudia
-				Case HelperEventArgs.ActionType.OpenExistingProject
+				Case HelperEventArgs.ActionType.OpenProject
 					Main._frmMain.OpenProject()
-				Case HelperEventArgs.ActionType.ShowMovie
+				Case HelperEventArgs.ActionType.WatchEducationMovie
 					Main._frmMain.EducationMovie()
 			End Select
 		Catch ex As Exception
@@ -659,7 +656,7 @@ Partial Public Class frmProject
 						cm.Image = Main._frmMain.imgList.Images(48)
 					Case OLAPConstants.OLAPContent.ClusterChart
 						cm.Image = Main._frmMain.imgList.Images(61)
-					Case OLAPConstants.OLAPContent.Grid
+					Case OLAPConstants.OLAPContent.Spreadsheet
 						cm.Image = Main._frmMain.imgList.Images(38)
 				End Select
 
@@ -684,6 +681,24 @@ Partial Public Class frmProject
 			Throw New Exception(ex.Message, ex)
 		End Try
 
+	End Sub
+
+	''' <summary>
+	''' Fills Report > Add Selection To Report with one item per report. The item's caption is
+	''' the report name that AddSelectionToReport looks up.
+	''' </summary>
+	Public Sub AddReportToMenuItem()
+		Try
+			Dim entry As OLAPMenuitem = Main._frmMain._mnuItemAddSelectionToReport
+			entry.MenuItems.Clear()
+			For Each rpt As Report In reportContainer.GetReports()
+				Dim item As New OLAPMenuitem(rpt.Text, True)
+				AddHandler item.Click, AddressOf Main._frmMain.AddSelectionToReport
+				entry.MenuItems.Add(item)
+			Next
+		Catch ex As Exception
+			Throw New Exception(ex.Message, ex)
+		End Try
 	End Sub
 
 	Private Sub WindowMenuItem_CheckedEvent(ByVal sender As Object, ByVal e As Brinolin.GUI.Controls.CheckedEventArgs)

@@ -295,7 +295,7 @@ Partial Public Class frmProject
                 e.Report.Visible = True
                 e.Report.OlapDataContainer.Content.olapdata = od
                 e.Report.OlapDataContainer.Content.Reset()
-                If e.Report.OlapDataContainer.OLAPContent = OLAP.Constants.OLAPConstants.OLAPContent.ChartView Then
+                If e.Report.OlapDataContainer.OLAPContent = OLAP.Constants.OLAPConstants.OLAPContent.Chart Then
                     e.Report.OlapDataContainer.RecreateContent()
                 End If
 
@@ -315,15 +315,15 @@ Partial Public Class frmProject
             SetGUI(True)
 
             'set the conditional colorer of the colorslider as colorer for effected chart or grid
-            If e.OLAPDatacontainer.OLAPContent = OLAP.Constants.OLAPConstants.OLAPContent.ChartView Then
+            If e.OLAPDatacontainer.OLAPContent = OLAP.Constants.OLAPConstants.OLAPContent.Chart Then
                 ' relations is either the collection just created or the one moved from
                 ' _relationCached, so its ColorSlider is this report's slider.
                 DirectCast(e.OLAPDatacontainer.Content.SelectedItem, GUI.OLAPControls.OLAPChart).ConditionalColorer = relations.ColorSlider
             End If
-            If e.OLAPDatacontainer.OLAPContent = OLAP.Constants.OLAPConstants.OLAPContent.GridView Then
+            If e.OLAPDatacontainer.OLAPContent = OLAP.Constants.OLAPConstants.OLAPContent.Spreadsheet Then
                 DirectCast(e.OLAPDatacontainer.Content.SelectedItem, GUI.OLAPControls.OLAPGrid).ConditionalColorer = relations.ColorSlider
             End If
-            If e.OLAPDatacontainer.OLAPContent = OLAP.Constants.OLAPConstants.OLAPContent.PerspectiveChartView Then
+            If e.OLAPDatacontainer.OLAPContent = OLAP.Constants.OLAPConstants.OLAPContent.PerspectiveChart Then
                 ' Dimensions cannot be moved in the layout manager of a perspective chart.
                 layoutMgr.DimensionsCanBeMoved = False
             End If
@@ -331,7 +331,7 @@ Partial Public Class frmProject
             Select Case e.Report.OlapDataContainer.OLAPContent
                 ' Only grid, chart, treemap and gauge content follows the main form's
                 ' AutoExecute setting.
-                Case OLAP.Constants.OLAPConstants.OLAPContent.GridView, OLAP.Constants.OLAPConstants.OLAPContent.ChartView, OLAP.Constants.OLAPConstants.OLAPContent.TreeMapView, OLAP.Constants.OLAPConstants.OLAPContent.GaugeView
+                Case OLAP.Constants.OLAPConstants.OLAPContent.Spreadsheet, OLAP.Constants.OLAPConstants.OLAPContent.Chart, OLAP.Constants.OLAPConstants.OLAPContent.Treemap, OLAP.Constants.OLAPConstants.OLAPContent.Gauge
                     e.Report.OlapDataContainer.Content.AutoExecute = Main._frmMain.AutoExecute
             End Select
 
@@ -451,7 +451,7 @@ Partial Public Class frmProject
 
                     For i = 0 To cellset.Axes(0).Positions.Count - 1
                         s = cellset.Axes(0).Positions(i).Members(0).UniqueName
-                        od.AddSet("Measures", "", s, s, OLAP.Data.OLAPData.DrillAction.Clicked, 0)
+                        od.AddSet("Measures", "", s, s, OLAP.Data.OLAPData.DrillAction.NoDrill, 0)
                         ' Exiting at i = 1 adds at most the first two measures of level 0; a
                         ' cube with one measure adds just that one.
                         If i = 1 Then
@@ -472,7 +472,7 @@ Partial Public Class frmProject
             If Not rpt Is Nothing Then
                 ' Colour selection on the slider is enabled only for grid content; a Nothing
                 ' report leaves the slider unchanged.
-                If rpt.OlapDataContainer.OLAPContent = OLAP.Constants.OLAPConstants.OLAPContent.GridView Then
+                If rpt.OlapDataContainer.OLAPContent = OLAP.Constants.OLAPConstants.OLAPContent.Spreadsheet Then
                     olapFilterSlider.Slider.ColorSelectionEnabled = True
                 Else
                     olapFilterSlider.Slider.ColorSelectionEnabled = False
@@ -499,18 +499,18 @@ Partial Public Class frmProject
 
             _relations.SetSelectedReport(tabSheets.GetSelectedTabpage, e.Report)
 
-            If e.OLAPDatacontainer.OLAPContent = OLAP.Constants.OLAPConstants.OLAPContent.ChartView Then
+            If e.OLAPDatacontainer.OLAPContent = OLAP.Constants.OLAPConstants.OLAPContent.Chart Then
                 _olapChart = e.OLAPDatacontainer.Content
 
 
-            ElseIf e.OLAPDatacontainer.OLAPContent = OLAP.Constants.OLAPConstants.OLAPContent.GridView Then
+            ElseIf e.OLAPDatacontainer.OLAPContent = OLAP.Constants.OLAPConstants.OLAPContent.Spreadsheet Then
                 _olapGrid = e.OLAPDatacontainer.Content
                 ' The grid selection is passed to SetIntelliMathData each time a grid report
                 ' is selected.
                 SetIntelliMathData(_olapGrid.Selection)
-            ElseIf e.OLAPDatacontainer.OLAPContent = OLAP.Constants.OLAPConstants.OLAPContent.PerspectiveChartView Then
+            ElseIf e.OLAPDatacontainer.OLAPContent = OLAP.Constants.OLAPConstants.OLAPContent.PerspectiveChart Then
                 _perspectiveChart = e.OLAPDatacontainer.Content
-            ElseIf e.OLAPDatacontainer.OLAPContent = OLAP.Constants.OLAPConstants.OLAPContent.GaugeView Then
+            ElseIf e.OLAPDatacontainer.OLAPContent = OLAP.Constants.OLAPConstants.OLAPContent.Gauge Then
                 _olapGauge = e.OLAPDatacontainer.Content
             End If
 
@@ -587,22 +587,22 @@ Partial Public Class frmProject
 
             Select Case content
 
-                Case OLAP.Constants.OLAPConstants.OLAPContent.ChartView
+                Case OLAP.Constants.OLAPConstants.OLAPContent.Chart
                     Main._frmMain._mnuChart.Enabled = True
 
-                Case OLAP.Constants.OLAPConstants.OLAPContent.GaugeView
+                Case OLAP.Constants.OLAPConstants.OLAPContent.Gauge
                     Main._frmMain._mnuGauge.Enabled = True
 
-                Case OLAP.Constants.OLAPConstants.OLAPContent.ReportView
+                Case OLAP.Constants.OLAPConstants.OLAPContent.ReportDesigner
                     Main._frmMain._mnuReportDesigner.Enabled = True
 
-                Case OLAP.Constants.OLAPConstants.OLAPContent.GridView
+                Case OLAP.Constants.OLAPConstants.OLAPContent.Spreadsheet
                     Main._frmMain._mnuSpreadsheet.Enabled = True
 
-                Case OLAP.Constants.OLAPConstants.OLAPContent.TreeMapView
+                Case OLAP.Constants.OLAPConstants.OLAPContent.Treemap
                     Main._frmMain._mnuTreemap.Enabled = True
 
-                Case OLAP.Constants.OLAPConstants.OLAPContent.PerspectiveChartView
+                Case OLAP.Constants.OLAPConstants.OLAPContent.PerspectiveChart
                     Main._frmMain._mnuPerspectiveChart.Enabled = True
 
             End Select

@@ -60,14 +60,14 @@ Partial Public Class frmProject
          ' Columns are added before rows, each in list order. With 2 column and 3 row dimensions
          ' the calls are Cols 0, 1, then Rows 0, 1, 2. With no dimensions on an axis its loop does
          ' not run.
-         For iCnt = 0 To reportOlapData.DimensionList.CountDimensions(DimensionContainer.DimensionType.Columns) - 1
-            dc = reportOlapData.DimensionList.GetDimension(iCnt, DimensionContainer.DimensionType.Columns)
-            relLayoutManager.AddDimension(OLAPConstants.Axis.Cols, dc.Dimension, dc.Hierarchy)
+         For iCnt = 0 To reportOlapData.DimensionList.CountDimensions(DimensionContainer.DimensionType.Col) - 1
+            dc = reportOlapData.DimensionList.GetDimension(iCnt, DimensionContainer.DimensionType.Col)
+            relLayoutManager.AddDimension(OLAPConstants.Axis.Column, dc.Dimension, dc.Hierarchy)
          Next
 
-         For iCnt = 0 To reportOlapData.DimensionList.CountDimensions(DimensionContainer.DimensionType.Rows) - 1
-            dc = reportOlapData.DimensionList.GetDimension(iCnt, DimensionContainer.DimensionType.Rows)
-            relLayoutManager.AddDimension(OLAPConstants.Axis.Rows, dc.Dimension, dc.Hierarchy)
+         For iCnt = 0 To reportOlapData.DimensionList.CountDimensions(DimensionContainer.DimensionType.Row) - 1
+            dc = reportOlapData.DimensionList.GetDimension(iCnt, DimensionContainer.DimensionType.Row)
+            relLayoutManager.AddDimension(OLAPConstants.Axis.Row, dc.Dimension, dc.Hierarchy)
          Next
 
       Catch ex As Exception
@@ -80,6 +80,7 @@ Partial Public Class frmProject
    Private Sub ReportContainer_ReportTitleChanged(ByVal sender As Object, ByVal e As Brinolin.GUI.OLAPControls.ReportEventArgs) Handles reportContainer.ReportTitleChanged
       Try
          CreateWindowMenu()
+         AddReportToMenuItem()
       Catch ex As Exception
          ClientHelper.HandleException(ex)
       End Try
@@ -229,7 +230,7 @@ Partial Public Class frmProject
    Private Sub Splitter1_SplitterMoved(ByVal sender As System.Object, ByVal e As System.Windows.Forms.SplitterEventArgs) Handles Splitter1.SplitterMoved
       ' Only the tile layout sizes reports from the available area, so other layouts need no
       ' repositioning.
-      If reportContainer.LayoutType = ReportContainer.LayoutMode.Tile Then reportContainer.PositionReports()
+      If reportContainer.LayoutType = ReportContainer.LayoutMode.Table Then reportContainer.PositionReports()
    End Sub
 
 #Region "_DimensionManager"
@@ -246,14 +247,14 @@ Partial Public Class frmProject
          mouseLoc.Offset(_layoutManager.Rows.Left, 0)
          If _layoutManager.Rows.Bounds.Contains(mouseLoc) = True Then
             If _layoutManager.IsInLayoutManager(e.DimensionMemberContainer.Dimension, e.DimensionMemberContainer.Hierarchy) = False Then
-               _layoutManager.AddDimension(OLAPConstants.Axis.Rows, e.DimensionMemberContainer.Dimension, e.DimensionMemberContainer.Hierarchy)
+               _layoutManager.AddDimension(OLAPConstants.Axis.Row, e.DimensionMemberContainer.Dimension, e.DimensionMemberContainer.Hierarchy)
             End If
          End If
 
          mouseLoc = _layoutManager.Cols.PointToClient(Control.MousePosition)
          If _layoutManager.Cols.Bounds.Contains(mouseLoc) = True Then
             If _layoutManager.IsInLayoutManager(e.DimensionMemberContainer.Dimension, e.DimensionMemberContainer.Hierarchy) = False Then
-               _layoutManager.AddDimension(OLAPConstants.Axis.Cols, e.DimensionMemberContainer.Dimension, e.DimensionMemberContainer.Hierarchy)
+               _layoutManager.AddDimension(OLAPConstants.Axis.Column, e.DimensionMemberContainer.Dimension, e.DimensionMemberContainer.Hierarchy)
             End If
          End If
 
@@ -352,17 +353,17 @@ Partial Public Class frmProject
          If Me._layoutManager.IsInLayoutManager(dimension, hierarchy) = False Then
             Select Case sAction
                Case "Add To Columns"
-                  _layoutManager.AddDimension(OLAPConstants.Axis.Rows, dimension, hierarchy)
+                  _layoutManager.AddDimension(OLAPConstants.Axis.Row, dimension, hierarchy)
                Case "Add To Rows"
-                  _layoutManager.AddDimension(OLAPConstants.Axis.Cols, dimension, hierarchy)
+                  _layoutManager.AddDimension(OLAPConstants.Axis.Column, dimension, hierarchy)
             End Select
          Else
             Select Case sAction
                Case "Remove"
                   ' The item does not record which axis holds the dimension, so removal is asked
                   ' of both.
-                  _layoutManager.RemoveDimension(OLAPConstants.Axis.Cols, dimension, hierarchy, MouseButtons.None)
-                  _layoutManager.RemoveDimension(OLAPConstants.Axis.Rows, dimension, hierarchy, MouseButtons.None)
+                  _layoutManager.RemoveDimension(OLAPConstants.Axis.Column, dimension, hierarchy, MouseButtons.None)
+                  _layoutManager.RemoveDimension(OLAPConstants.Axis.Row, dimension, hierarchy, MouseButtons.None)
             End Select
          End If
       Catch ex As Exception
@@ -542,7 +543,7 @@ Partial Public Class frmProject
                ' skipped, and no duplicate check is made here.
                For Each rep As Report In reportContainer.GetReports
                   Select Case rep.OlapDataContainer.OLAPContent
-                     Case OLAPConstants.OLAPContent.GridReport, OLAPConstants.OLAPContent.FreeReport
+                     Case OLAPConstants.OLAPContent.GridReport, OLAPConstants.OLAPContent.ReportDesigner
                         If Not mn Is Nothing Then
                            Dim mnl As MemberNameList
                            mnl = CType(rep.OlapDataContainer.Content.GetMemberNameList(), MemberNameList)

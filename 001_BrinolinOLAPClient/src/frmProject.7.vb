@@ -23,7 +23,7 @@ Partial Public Class frmProject
         Try
             Dim od As Data.OLAPData = reportContainer.SelectedReport.OlapDataContainer.Content.olapdata
             If reportContainer.SelectedReport.OlapDataContainer.OLAPContent = OLAPConstants.OLAPContent.PerspectiveChart Then
-                If e.AxisTo = OLAPConstants.Axis.ColumnsAxis Then
+                If e.AxisTo = OLAPConstants.Axis.Column Then
                     If e.Dimension.Equals("Measures") Then
                         MessageBox.Show("The dimension 'Measures' is not allowed.", "Claudia 2005", _
                         MessageBoxButtons.OK, MessageBoxIcon.Information)
@@ -37,7 +37,7 @@ Partial Public Class frmProject
                         e.Cancel = True
                     End If
                 End If
-                If e.AxisTo = OLAPConstants.Axis.RowsAxis Then
+                If e.AxisTo = OLAPConstants.Axis.Row Then
                     ' Once rows hold a dimension, any further one is refused, including a second
                     ' Measures.
                     If _layoutManager.Rows.DimensionList.Count <> 0 Then
@@ -218,7 +218,7 @@ Partial Public Class frmProject
                         If dimensionContainer Is Nothing Then
                             ' A dimension missing from this report's OLAPData is added as a
                             ' slicer, so the sets below always have a container.
-                            dimensionContainer = selectedOLAPData.DimensionList.Add(dimensionMemberList.Dimension, dimensionMemberList.Hierarchy, DimensionContainer.DimensionType.SlicerDimension)
+                            dimensionContainer = selectedOLAPData.DimensionList.Add(dimensionMemberList.Dimension, dimensionMemberList.Hierarchy, DimensionContainer.DimensionType.Slicer)
                         End If
 
                         Dim ns As GUI.OLAPControls.NamedSet
@@ -227,7 +227,7 @@ Partial Public Class frmProject
                             ' can be resolved. If its axis returns more than one position, the
                             ' named set is replaced by its first member as a plain set, and the
                             ' loop stops there. This keeps the slicer at a single measure.
-                            If dimensionContainer.Dimension = "Measures" And dimensionContainer.GetDimensionType = DimensionContainer.DimensionType.SlicerDimension Then
+                            If dimensionContainer.Dimension = "Measures" And dimensionContainer.GetDimensionType = DimensionContainer.DimensionType.Slicer Then
                                 Try
                                     selectedOLAPData.NamedSetList.Add(New Data.NamedSet(ns.Name, ns.Location, dimensionMemberList.Dimension, dimensionMemberList.Hierarchy, ns.MDX))
                                     ' GetNamedSetCellSet runs against selectedOLAPData. The named
@@ -238,7 +238,7 @@ Partial Public Class frmProject
                                         selectedOLAPData.NamedSetList.Remove(ns.Name)
                                         ' it is a list of measures, add as a member
                                         Dim m As ADOMD.Member = axisSet.Axes(0).Positions(0).Members(0)
-                                        selectedOLAPData.AddSet(dimensionContainer.Dimension, dimensionContainer.Hierarchy, m.UniqueName, m.UniqueName, OLAPData.DrillAction.Include, m.LevelDepth)
+                                        selectedOLAPData.AddSet(dimensionContainer.Dimension, dimensionContainer.Hierarchy, m.UniqueName, m.UniqueName, OLAPData.DrillAction.NoDrill, m.LevelDepth)
                                         Exit For
                                     End If
 
@@ -265,7 +265,7 @@ Partial Public Class frmProject
                                 selectedOLAPData.NamedSetList.Add(New Data.NamedSet(ns.Name, ns.Location, dimensionMemberList.Dimension, dimensionMemberList.Hierarchy, ns.MDX))
                             End If
                         Next ns
-                        If dimensionContainer.Dimension = "Measures" And dimensionContainer.GetDimensionType = DimensionContainer.DimensionType.SlicerDimension Then
+                        If dimensionContainer.Dimension = "Measures" And dimensionContainer.GetDimensionType = DimensionContainer.DimensionType.Slicer Then
 
                             If dimensionMemberList.GetSelectedMembers.Count > 0 Then
                                 ' A Measures slicer can hold only one member. When it is a slicer,
@@ -291,7 +291,7 @@ Partial Public Class frmProject
                             Dim reportOLAPData As Brinolin.OLAP.Data.OLAPData = olapReport.OlapDataContainer.Content.selectedItem.OLAPData
                             Dim oDimensionContainer As DimensionContainer = reportOLAPData.DimensionList.GetDimension(dimensionMemberList.Dimension, dimensionMemberList.Hierarchy)
                             If oDimensionContainer Is Nothing Then
-                                oDimensionContainer = reportOLAPData.DimensionList.Add(dimensionMemberList.Dimension, dimensionMemberList.Hierarchy, DimensionContainer.DimensionType.SlicerDimension)
+                                oDimensionContainer = reportOLAPData.DimensionList.Add(dimensionMemberList.Dimension, dimensionMemberList.Hierarchy, DimensionContainer.DimensionType.Slicer)
                             End If
                             ' The target dimension is emptied before copying, so a linked report
                             ' holds only the current selection and nothing from earlier passes.
@@ -306,7 +306,7 @@ Partial Public Class frmProject
                                     For Each Pos In namedSetCells.Axes(0).Positions
                                         Dim Mem As Member = Pos.Members(0)
                                         ' I have to disconnect the lists!
-                                        oDimensionContainer.MDXList.Add(New Brinolin.OLAP.Data.MDXSet(Mem.UniqueName, Mem.UniqueName, OLAPConstants.DrillAction.Include, Mem.LevelDepth))
+                                        oDimensionContainer.MDXList.Add(New Brinolin.OLAP.Data.MDXSet(Mem.UniqueName, Mem.UniqueName, OLAPConstants.DrillAction.NoDrill, Mem.LevelDepth))
                                     Next Pos
                                     hasData = True
                                 Next ns
@@ -327,7 +327,7 @@ Partial Public Class frmProject
 
                                 ' The same single-measure rule as the source applies when the
                                 ' linked report has Measures as a slicer.
-                                If oDimensionContainer.Dimension = "Measures" And oDimensionContainer.GetDimensionType = DimensionContainer.DimensionType.SlicerDimension Then
+                                If oDimensionContainer.Dimension = "Measures" And oDimensionContainer.GetDimensionType = DimensionContainer.DimensionType.Slicer Then
                                     oDimensionContainer.MDXList.RemoveRange(1, oDimensionContainer.MDXList.Count - 1)
                                 End If
 
@@ -340,7 +340,7 @@ Partial Public Class frmProject
                                         Dim oDimension As DimensionContainer
                                         For Each oDimension In reportOLAPData.DimensionList
                                             If oDimension.Dimension <> oDimensionContainer.Dimension And _
-                                            Not oDimension.DimType = DimensionContainer.DimensionType.SlicerDimension Then
+                                            Not oDimension.DimType = DimensionContainer.DimensionType.Slicer Then
                                                 Dim oDimensionMemberList As GUI.OLAPControls.DimensionMemberContainer = Relations.FindDimensionManager(olapReport).GetDimension(oDimension.Dimension, oDimension.Hierarchy)
                                                 If oDimensionMemberList.Maximized Then
                                                     Relations.FindDimensionManager(olapReport).OLAPDataChangedImpl(oDimension.Dimension, oDimension.Hierarchy)
@@ -366,6 +366,21 @@ Partial Public Class frmProject
                 End If
             Next
 
+        Catch ex As Exception
+            Brinolin.GUI.Controls.ClientHelper.HandleException(ex)
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Keeps IntelliMath and, unless it is locked, the IntelliChart on the grid's selection.
+    ''' </summary>
+    Friend Sub _olapGrid_AfterSelChange(ByVal sender As Object, ByVal e As RangeEventArgs) Handles _olapGrid.AfterSelChange
+        Try
+            SetIntelliMathData(e.NewRange)
+            If Main._frmMain.IntelliChart AndAlso Not _bLockIntelliChart AndAlso _olapGrid.DataFetched Then
+                _intelliChart.OLAPData = _olapGrid.GetOLAPDataFromSelection()
+                _intelliChart.GetOLAPData()
+            End If
         Catch ex As Exception
             Brinolin.GUI.Controls.ClientHelper.HandleException(ex)
         End Try

@@ -525,7 +525,7 @@ Partial Public Class frmProject
                 e.Cancel = False
             End If
 
-            If reportContainer.SelectedReport.OlapDataContainer.OLAPContent = OLAPConstants.OLAPContent.DataGrid Then
+            If reportContainer.SelectedReport.OlapDataContainer.OLAPContent = OLAPConstants.OLAPContent.Spreadsheet Then
                 CType(reportContainer.SelectedReport.OlapDataContainer.Content, OLAPGrid).OLAPDataOld = CType(reportContainer.SelectedReport.OlapDataContainer.Content, OLAPGrid).OLAPData.GetOLAPDataCopy
             End If
 

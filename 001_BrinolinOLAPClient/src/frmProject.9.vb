@@ -608,18 +608,18 @@ Partial Public Class frmProject
 
             dimensionGroups = Me._DimensionManager.GetDimensionGroups
             For Each layoutDim In Me._layoutManager.Cols.DimensionList
-                If Not Me._DimensionManager.IsDimensionVisible(layoutDim.Dimension, layoutDim.Hierarchy) Then
+                If Not Me._DimensionManager.IsDimensionVisible(layoutDim.d, layoutDim.Hierarchy) Then
                     ' Each hidden dimension is inserted at index 0, so the order comes out
                     ' reversed and row dimensions end up ahead of column dimensions. Example:
                     ' hidden columns A, B and hidden row C give C, B, A, then the groups
                     ' GetDimensionGroups returned.
-                    dimensionGroups.Insert(0, New Brinolin.GUI.OLAPControls.DimensionGroup(layoutDim.Dimension, layoutDim.Hierarchy))
+                    dimensionGroups.Insert(0, New Brinolin.GUI.OLAPControls.DimensionGroup(layoutDim.d, layoutDim.Hierarchy))
                 End If
             Next
 
             For Each layoutDim In Me._layoutManager.Rows.DimensionList
-                If Not Me._DimensionManager.IsDimensionVisible(layoutDim.Dimension, layoutDim.Hierarchy) Then
-                    dimensionGroups.Insert(0, New Brinolin.GUI.OLAPControls.DimensionGroup(layoutDim.Dimension, layoutDim.Hierarchy))
+                If Not Me._DimensionManager.IsDimensionVisible(layoutDim.d, layoutDim.Hierarchy) Then
+                    dimensionGroups.Insert(0, New Brinolin.GUI.OLAPControls.DimensionGroup(layoutDim.d, layoutDim.Hierarchy))
                 End If
             Next
 

@@ -28,7 +28,7 @@ Partial Public Class frmProject
     Private _relCacheCurrent As RelationCollection
 
     Friend WithEvents pnlLeftViewer As System.Windows.Forms.Panel
-    Private _propGrid As PropertyGrid
+    Private _propGrid As PropertyListGrid
     ''' <remarks>Keeping track of what is cached in the DM.</remarks>
     Private _sServerCache As String
     Private _sDBCache As String

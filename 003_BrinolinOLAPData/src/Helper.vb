@@ -9,7 +9,7 @@ Imports System.Data
 Imports System.Xml.XPath
 Imports System.Xml.Schema
 Imports Brinolin.XML.Helper
-Imports Brinolin.OLAP.Constants.Constants
+Imports Brinolin.OLAP.Constants.Constant
 Imports Brinolin.GUI.Helper
 
 Public Class Helper

@@ -648,7 +648,7 @@ Partial Public Class MDXBuilder
     ''' Each is an AGGREGATE over the selected members and the named set members, optionally divided
     ''' and formatted. It also changes the slicer dimensions' MDXLists.
     ''' </summary>
-    Private Shared Function GetCalculatedMemberSlicerMDX(ByVal olapData As Interfaces.IOLAPData) As String
+    Private Shared Function GetCalculatedMemberSlicerMDX(ByVal olapData As OLAPData) As String
         Dim sb As New System.Text.StringBuilder
         Dim [dim] As Brinolin.OLAP.Data.DimensionContainer
         Dim mdxSet As Brinolin.OLAP.Data.MDXSet
@@ -787,7 +787,7 @@ Partial Public Class MDXBuilder
                 sb.Append("{")
             End If
             For Each prp In od.PropertyList
-                sb.Append("[Measures].[" + prp.Name + "],")
+                sb.Append("[Measures].[" + prp._property + "],")
             Next
             If od.PropertyList.Count <> 0 Then
                 sb = sb.Remove(sb.Length - 1, 1)
@@ -825,13 +825,13 @@ Partial Public Class MDXBuilder
 
 
             calculateMember = includeCalculatedMember
-            If axis = Constants.OLAPConstants.Axis.Col Then
+            If axis = Constants.OLAPConstants.Axis.Column Then
                 dimensionList = olapData.DimensionList.GetDimensions(DimensionContainer.DimensionType.Col)
             ElseIf axis = Constants.OLAPConstants.Axis.Row Then
                 dimensionList = olapData.DimensionList.GetDimensions(DimensionContainer.DimensionType.Row)
             End If
 
-            If axis = Constants.OLAPConstants.Axis.Col Then
+            If axis = Constants.OLAPConstants.Axis.Column Then
                 If olapData.RemoveEmptyCols = True Then
                     sb.Append(" NON EMPTY ")
                 End If
@@ -846,13 +846,13 @@ Partial Public Class MDXBuilder
             If olapData.VisualTotals = True Then
                 sb.Append("{VisualTotals({")
             End If
-            If axis = Constants.OLAPConstants.Axis.Col Then
+            If axis = Constants.OLAPConstants.Axis.Column Then
                 If olapData.GetSortDirection <> olapData.SortDirection.None Then
                     sb.Append("{ORDER(")
                 End If
             End If
 
-            If axis = Constants.OLAPConstants.Axis.Col Then
+            If axis = Constants.OLAPConstants.Axis.Column Then
                 If olapData.GetFilterMode <> Brinolin.OLAP.Data.OLAPData.FilterMode.None Then
                     Select Case olapData.GetFilterMode
                         Case Brinolin.OLAP.Data.OLAPData.FilterMode.Above, Brinolin.OLAP.Data.OLAPData.FilterMode.Below, _
@@ -878,7 +878,7 @@ Partial Public Class MDXBuilder
             For y = 0 To dimensionList.Count - 1
                 addCalcMember = True
 
-                If axis = Constants.OLAPConstants.Axis.Col Then
+                If axis = Constants.OLAPConstants.Axis.Column Then
                     [dim] = olapData.DimensionList.GetDimension(y, DimensionContainer.DimensionType.Col)
                 ElseIf axis = Constants.OLAPConstants.Axis.Row Then
                     [dim] = olapData.DimensionList.GetDimension(y, DimensionContainer.DimensionType.Row)
@@ -980,7 +980,7 @@ Partial Public Class MDXBuilder
             ' Drops the last comma and closes the HIERARCHIZE opened before the dimension loop.
             sb = sb.Remove(sb.Length - 1, 1)
             sb.Append("})}")
-            If axis = Constants.OLAPConstants.Axis.Col Then
+            If axis = Constants.OLAPConstants.Axis.Column Then
                 If olapData.GetFilterMode <> Brinolin.OLAP.Data.OLAPData.FilterMode.None Then
 
                     Dim sMeasure As String
@@ -1033,7 +1033,7 @@ Partial Public Class MDXBuilder
                 End If
             End If
             'add order here
-            If axis = Constants.OLAPConstants.Axis.Col Then
+            If axis = Constants.OLAPConstants.Axis.Column Then
                 If olapData.GetSortDirection <> olapData.SortDirection.None Then
                     Dim sMeasure As String
                     Dim order As String
@@ -1084,7 +1084,7 @@ Partial Public Class MDXBuilder
             Dim found As Boolean = False
             Dim prp As _Property
             For Each prp In od.PropertyList
-                If sortTuple.IndexOf("[Measures].[" & prp.Name & "]") >= 0 Then
+                If sortTuple.IndexOf("[Measures].[" & prp._property & "]") >= 0 Then
                     found = True
                     Exit For
                 End If
@@ -1149,7 +1149,7 @@ Partial Public Class MDXBuilder
     ''' every formula on Measures counts, whatever its hierarchy. Members with a ParentMember are
     ''' named under that parent. Returns an empty string when none match.
     ''' </summary>
-    Public Shared Function GetCalculatedMemberSet(ByVal olapData As Interfaces.IOLAPData, _
+    Public Shared Function GetCalculatedMemberSet(ByVal olapData As OLAPData, _
     ByVal dimension As String, ByVal hierarchy As String) As String
         Dim sb As System.Text.StringBuilder
         Dim formula As Formula
@@ -1185,7 +1185,14 @@ Partial Public Class MDXBuilder
             Throw New Exception(ex.Message, ex)
         End Try
     End Function
-    Public Shared Function GetCalculatedMemberMDX(ByVal olapData As Interfaces.IOLAPData) As String
+    ''' <summary>
+    ''' A disabled formula stays defined in the WITH part but is not listed on the axis.
+    ''' </summary>
+    Private Shared Function IncludeCalculatedMember(ByVal olapData As OLAPData, ByVal dimension As String, _
+    ByVal hierarchy As String, ByVal formula As Formula) As Boolean
+        Return formula.Enabled
+    End Function
+    Public Shared Function GetCalculatedMemberMDX(ByVal olapData As OLAPData) As String
         Dim sb As New System.Text.StringBuilder
         Dim formula As Formula
         Dim mdx As String
@@ -1207,7 +1214,7 @@ Partial Public Class MDXBuilder
     ''' When CELL PROPERTIES is given, MDX returns only the listed properties, so any property read
     ''' from the cellset must be in this list.
     ''' </summary>
-    Public Shared Function GetCellPropertiesMDX(ByVal olapData As Interfaces.IOLAPData) As String
+    Public Shared Function GetCellPropertiesMDX(ByVal olapData As OLAPData) As String
         Try
             Dim sb As New System.Text.StringBuilder
             If olapData.IncludeCellProperties = True Then
@@ -1343,15 +1350,15 @@ Partial Public Class MDXBuilder
                         End If
                         sb.Append(" MEMBER ")
                         sb.Append("[Measures].[")
-                        sb.Append(prp.Name + "] AS '")
+                        sb.Append(prp._property + "] AS '")
                         sb.Append(prp.Dimension + ".CurrentMember.Properties(")
-                        sb.Append("""" + AdjustSingleQuot(prp.Name) + """")
+                        sb.Append("""" + AdjustSingleQuot(prp._property) + """")
                         sb.Append(")'")
                     Next
                 End If
 
                 sb.Append(" SELECT ")
-                sb.Append(GetAxisMDX(Constants.OLAPConstants.Axis.Col, olapdata, includeAddCalculatedMembers, String.Empty, String.Empty))
+                sb.Append(GetAxisMDX(Constants.OLAPConstants.Axis.Column, olapdata, includeAddCalculatedMembers, String.Empty, String.Empty))
                 sb.Append(" on axis(0)")
                 If olapdata.DimensionList.GetDimensions(DimensionContainer.DimensionType.Row).Count <> 0 Then
                     sb.Append(",")
@@ -1391,6 +1398,21 @@ Partial Public Class MDXBuilder
 
         Catch ex As Exception
             Throw New Exception(ex.Message, ex)
+        End Try
+    End Function
+
+    ''' <summary>
+    ''' Evaluates a typed expression such as 10.5*2 through the cube, as the value of a calculated
+    ''' measure. Returns False, leaving value unchanged, when the query fails or gives no number.
+    ''' </summary>
+    Public Shared Function GetCalculatedValue(ByVal od As OLAPData, ByRef value As Double, ByVal expression As String) As Boolean
+        Try
+            Dim cs As ADOMD.Cellset = GetCellSet(od, "WITH MEMBER [Measures].[CalculatedValue] AS '" & AdjustSingleQuot(expression) & _
+            "' SELECT {[Measures].[CalculatedValue]} on axis(0) FROM [" & od.Cube & "]")
+            value = Convert.ToDouble(cs.Item(0).Value, Helper.GetNumberFormatInfo)
+            Return True
+        Catch ex As Exception
+            Return False
         End Try
     End Function
 
@@ -1617,17 +1639,17 @@ Partial Public Class MDXBuilder
                         End If
                         sb.Append(" MEMBER ")
                         sb.Append("[Measures].[")
-                        sb.Append(prp.Name + "] AS '")
+                        sb.Append(prp._property + "] AS '")
                         ' Each property becomes a calculated measure that reads the member
                         ' property. The name is quote-doubled because it sits inside the quoted
                         ' definition.
                         sb.Append(AdjustSingleQuot(prp.Dimension & IIf(prp.hierarchy.Length = 0, String.Empty, "." & prp.hierarchy)) + ".CurrentMember.Properties(" & _
-                        """" + AdjustSingleQuot(prp.Name) + """" + ")'")
+                        """" + AdjustSingleQuot(prp._property) + """" + ")'")
                     Next
                 End If
 
                 sb.Append(" SELECT ")
-                sb.Append(GetAxisMDX(Constants.OLAPConstants.Axis.Col, olapData, includeAddCalculatedMember, interSectSet, interSectDimension))
+                sb.Append(GetAxisMDX(Constants.OLAPConstants.Axis.Column, olapData, includeAddCalculatedMember, interSectSet, interSectDimension))
                 sb.Append(" on axis(0)")
                 If interSectDimension.Length <> 0 Then
                     ' Intersect applies to the column axis only, so the values are cleared before

@@ -196,8 +196,8 @@ Partial Public Class OLAPData
     End Enum
 
     ''' <summary>
-    ''' Declaration order gives DrillDown 0, DrillUp 1, NoDrill 2 and Level 3, so reordering
-    ''' changes the values.
+    ''' Declaration order gives DrillDown 0, DrillUp 1, NoDrill 2, Level 3, DefaultMember 4 and
+    ''' KeepChildren 5, so reordering changes the values.
     ''' </summary>
     Public Enum DrillAction
         ' Must be consistent with Member Constants
@@ -205,6 +205,8 @@ Partial Public Class OLAPData
         DrillUp
         NoDrill
         Level
+        DefaultMember
+        KeepChildren
     End Enum
 #End Region
 
@@ -753,6 +755,33 @@ Partial Public Class OLAPData
     End Sub
 
     ''' <summary>
+    ''' Expand mode: removes the children set of uniqueName and the sets of its descendants
+    ''' (unique names that start with uniqueName and a dot). DrillUp collapses the member this
+    ''' way, and DrillDown clears what an earlier expansion left before adding the children again.
+    ''' </summary>
+    Private Sub RemoveMembers(ByVal drill As DrillAction, ByVal dimContainer As DimensionContainer, _
+    ByVal uniqueName As String, ByVal levelDepth As Integer)
+        Dim mdxSet1 As MDXSet
+        For ix As Integer = dimContainer.MDXList.Count - 1 To 0 Step -1
+            mdxSet1 = CType(dimContainer.MDXList(ix), MDXSet)
+            If mdxSet1.DrillAction = DrillAction.DrillDown And (mdxSet1.uniqueName = uniqueName _
+            Or mdxSet1.uniqueName.StartsWith(uniqueName & ".")) Then
+                dimContainer.MDXList.Remove(mdxSet1)
+            End If
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' Report > Reset Report: every default of a new definition again, with fresh lists. Server,
+    ''' database, cube and connection stay.
+    ''' </summary>
+    Public Sub Reset()
+        RaiseEvent BeforeOLAPDataChanged(Me, New OLAPDataChangedEventArgs(Nothing, Nothing))
+        Initialize()
+        RaiseEvent OLAPDataChanged(Me, New OLAPDataChangedEventArgs(Nothing, Nothing))
+    End Sub
+
+    ''' <summary>
     ''' Acts only when the dimension exists. With an empty hierarchy, it removes only other
     ''' dimensions that have no hierarchy, so every container with a hierarchy survives. With a
     ''' hierarchy, it keeps just the exact dimension and hierarchy pair. The kept container then
@@ -913,10 +942,10 @@ Partial Public Class OLAPData
     End Property
 
     ''' <summary>
-    ''' Private interface implementation that behaves like SetFilterMode, raising events with no
+    ''' Interface implementation that behaves like SetFilterMode, raising events with no
     ''' dimension named.
     ''' </summary>
-    Private Property IOLAPData_FilterMode() As FilterMode Implements Interfaces.IOLAPData.FilterMode
+    Public Property FilterType() As FilterMode Implements Interfaces.IOLAPData.FilterMode
         Get
             Return _enmFilterMode
         End Get

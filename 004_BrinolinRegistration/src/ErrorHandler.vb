@@ -38,7 +38,8 @@ Public Class ErrorHandler
             oMail.Body = sMessage
             oMail.Subject = "Error"
             oMail.BodyFormat = MailFormat.Text
-            SmtpMail.SmtpServer = "mail.company.example"
+            ' BRINOLIN_MAIL_SERVER names the mail server on this machine; unset, it is this machine.
+            SmtpMail.SmtpServer = If(Environment.GetEnvironmentVariable("BRINOLIN_MAIL_SERVER"), "localhost")
             SmtpMail.Send(oMail)
         Catch ey As Exception
 

@@ -8,7 +8,11 @@ Public Class VersionControl
 
     Private Const iPORT As Integer = 80
 
-    Private Const sSERVER As String = "updates.company.example"
+    ' The update server: BRINOLIN_UPDATE_SERVER names its root on this machine (an http URL, or a
+    ' file URL of a folder laid out the same way); unset, it is this machine's web server.
+    Private Shared Function UpdateServerRoot() As String
+        Return If(Environment.GetEnvironmentVariable("BRINOLIN_UPDATE_SERVER"), "http://localhost:" & iPORT).TrimEnd("/"c)
+    End Function
     Private Const sFILEPATH As String = "/UpdateServer/Files/"
     Private Const sPATH_XML As String = "/UpdateServer/VersionControl.aspx"
     Private Const sUSER_NAME As String = "YOUR_USER_NAME"
@@ -76,10 +80,10 @@ Public Class VersionControl
         Dim CredCache As New CredentialCache
         Dim oStrReader As IO.Stream
         Dim sbPageContent As String
-        CredCache.Add(New Uri("http://" & sSERVER), "Basic", _
+        CredCache.Add(New Uri(UpdateServerRoot), "Basic", _
                  New NetworkCredential(sUSER_NAME, sPASS))
 
-        Dim oServerReq As HttpWebRequest = CType(WebRequest.Create("http://" & sSERVER & ":" & iPORT & sPATH_XML), HttpWebRequest)
+        Dim oServerReq As WebRequest = WebRequest.Create(UpdateServerRoot & sPATH_XML)
         oServerReq.Credentials = CredCache
         oServerReq.Timeout = 20000
         oStrReader = oServerReq.GetResponse.GetResponseStream
@@ -112,12 +116,12 @@ Public Class VersionControl
         Dim RecvBytes(2550) As Byte
         Dim oStrReader As IO.Stream
         Dim CredCache As New CredentialCache
-        CredCache.Add(New Uri("http://" & sSERVER), "Basic", _
+        CredCache.Add(New Uri(UpdateServerRoot), "Basic", _
                  New NetworkCredential(sUSER_NAME, sPASS))
-        Dim oServerReq As HttpWebRequest = CType(WebRequest.Create("http://" & sSERVER & ":" & iPORT & sFILEPATH & sFileName), HttpWebRequest)
+        Dim oServerReq As WebRequest = WebRequest.Create(UpdateServerRoot & sFILEPATH & sFileName)
         oServerReq.Timeout = 12000
         oServerReq.Credentials = CredCache
-        Dim oServerRes As HttpWebResponse = oServerReq.GetResponse
+        Dim oServerRes As WebResponse = oServerReq.GetResponse
         oStrReader = oServerRes.GetResponseStream
 
 

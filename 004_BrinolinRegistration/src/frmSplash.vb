@@ -76,6 +76,22 @@ Public Class frmSplash
         AddHandler Me.Load, AddressOf frmSplash_Load
     End Sub
 
+    ''' <summary>
+    ''' Runs the version check on a worker thread while the splash shows; its BeforeDownLoad and
+    ''' ItemDownLoaded events drive the progress bar. When the check is done, UpdateFinished runs on
+    ''' the form's thread and starts the client. A failed check has already been reported by
+    ''' VersionControl, so the client starts either way.
+    ''' </summary>
+    Private Sub frmSplash_Load(ByVal sender As Object, ByVal e As EventArgs)
+        Try
+            _VersionControl = New VersionControl
+            Dim oUpdate As New UpdateApp(AddressOf _VersionControl.CheckVersion)
+            oUpdate.BeginInvoke(Sub(ar) Me.BeginInvoke(New AsyncCallback(AddressOf UpdateFinished), ar), Nothing)
+        Catch ex As Exception
+            Throw New Exception(ex.Message, ex)
+        End Try
+    End Sub
+
     Private Sub StartClient()
 
         Dim sToLaunch As String

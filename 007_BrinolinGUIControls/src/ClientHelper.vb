@@ -84,4 +84,14 @@ Public Class ClientHelper
         End Try
     End Function
 
+    ''' <summary>
+    ''' Gives every control of the collection, and all controls inside them, the cursor.
+    ''' </summary>
+    Public Shared Sub SetMousePointer(ByVal controls As Control.ControlCollection, ByVal cursor As Cursor)
+        For Each c As Control In controls
+            c.Cursor = cursor
+            SetMousePointer(c.Controls, cursor)
+        Next
+    End Sub
+
 End Class

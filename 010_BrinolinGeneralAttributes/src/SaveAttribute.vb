@@ -14,9 +14,9 @@ Public Class SaveAttribute
     End Enum
     ''' <summary>
     ''' Argument order is name, save, element type; unlike the other attributes the values stay
-    ''' writable.
+    ''' writable. Left out, save is True and the element type is Attribute.
     ''' </summary>
-    Public Sub New(ByVal name As String, ByVal save As Boolean, ByVal elementType As ElementType)
+    Public Sub New(ByVal name As String, Optional ByVal save As Boolean = True, Optional ByVal elementType As ElementType = ElementType.Attribute)
         _bSave = save
         _enmElementType = elementType
         _sName = name

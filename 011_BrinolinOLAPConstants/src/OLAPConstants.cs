@@ -16,7 +16,9 @@ namespace Brinolin.OLAP.Constants
 			DrillDown=0,
 			DrillUp=1,
 			NoDrill=2,
-            Level=3
+            Level=3,
+			DefaultMember=4,
+			KeepChildren=5
 		}
 	
 		/// <summary>
@@ -42,7 +44,12 @@ namespace Brinolin.OLAP.Constants
 			Treemap=2,
 			Gauge=3,
 			ReportDesigner=4,
-            PerspectiveChart=5
+            PerspectiveChart=5,
+			// None: no content yet. The rest are types the client only names in its checks and icon
+			// lists; no view is built for them.
+			None=-1,
+			ClusterChart=6, Crosstab=7, DataNotRequired=8, EXPLORER=9, GridReport=10, Image=11, OLAPCustomData=12,
+			OLAPData=13, OlapPivot=14, OWCGrid=15, Pivot=16, PivotChart=17, PivotTable=18, Textbox=19
 		}
 
 		public enum SortDirection

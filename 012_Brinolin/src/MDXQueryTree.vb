@@ -183,7 +183,7 @@ Partial Public Class MDXQueryTree
     End Sub
 End Class
 
-Public Class Member
+Public Class MDXQueryMember
     Private _sName As String
     Private _sUniqueName As String
     Private _iLevelDepth As Int32

@@ -230,11 +230,11 @@ Public Class frmMemberProperty
                 ' This must run before PropertyList.Clear. Every previously listed property resets
                 ' sorting and filtering, even if it is still ticked.
                 If _od.SortTuple.IndexOf("[Measures].[" & p._Property & "]") >= 0 Then
-                    _od.SetSortDirection(OLAPData.SortDirection.SortNone)
+                    _od.SetSortDirection(OLAPData.SortDirection.NONE)
                     _od.SortTuple = String.Empty
                 End If
                 If _od.FilterTuple.IndexOf("[Measures].[" & p._Property & "]") >= 0 Then
-                    _od.FilterType = OLAPData.FilterMode.FilterNone
+                    _od.FilterType = OLAPData.FilterMode.None
                     _od.FilterTuple = String.Empty
                 End If
             Next p

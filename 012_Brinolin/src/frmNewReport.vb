@@ -64,7 +64,7 @@ Public Class frmNewReport
             For nCube = 0 To cubes.Count - 1
                 Me.flxCubes.Rows.Add()
                 objCube = cubes(nCube)
-                Me.flxCubes.SetData(nCube + 1, 0, objCube.Name)
+                Me.flxCubes.SetData(nCube + 1, 0, objCube.Cube)
                 Me.flxCubes.SetData(nCube + 1, 1, objCube.Database)
                 Me.flxCubes.SetData(nCube + 1, 2, objCube.Server)
                 Me.flxCubes.SetData(nCube + 1, 3, objCube.Provider)
@@ -118,7 +118,7 @@ Public Class frmNewReport
                 Me.Close()
                 Dim report As Report
                 Dim sReportName As String
-                If enmContent = OLAPContent.ReportingDesigner Then
+                If enmContent = OLAPContent.ReportDesigner Then
                     sReportName = "Reporting Designer"
                 Else
                     sReportName = sCubeName

@@ -57,31 +57,31 @@ Public Class frmPercentage
             ' This runs for every choice, not just None. IndexOf only finds the fully bracketed
             ' spelling.
             If _od.SortTuple.IndexOf("[Measures].[Ratio]") >= 0 Then
-                _od.SetSortDirection(OLAPData.SortDirection.SortNone)
+                _od.SetSortDirection(OLAPData.SortDirection.NONE)
                 _od.SortTuple = String.Empty
             End If
             If _od.FilterTuple.IndexOf("[Measures].[Ratio]") >= 0 Then
-                _od.FilterType = OLAPData.FilterMode.NoFilter
+                _od.FilterType = OLAPData.FilterMode.None
                 _od.FilterTuple = String.Empty
             End If
 
 
             If Me.optColumn.Checked Then
-                _od.PercentageCalc = OLAPData.PercentageCalculation.PercentageColumn
+                _od.PercentageCalc = OLAPData.PercentageCalculation.Column
             ElseIf Me.optRow.Checked Then
-                _od.PercentageCalc = OLAPData.PercentageCalculation.PercentageRow
+                _od.PercentageCalc = OLAPData.PercentageCalculation.Row
             ElseIf Me.optTotal.Checked Then
-                _od.PercentageCalc = OLAPData.PercentageCalculation.PercentageTotal
+                _od.PercentageCalc = OLAPData.PercentageCalculation.Total
             Else
-                _od.PercentageCalc = OLAPData.PercentageCalculation.NoPercentage
+                _od.PercentageCalc = OLAPData.PercentageCalculation.None
                 _od.RemoveEliminatedMembers("Measures", String.Empty, "[Measures].[Ratio]")
                 _od.RemoveEliminatedMembers("Measures", "Measures", "[Measures].[Ratio]")
             End If
             ' If nothing is selected, PercRelation keeps its previous value.
             If Me.cmbRelation.SelectedItem = "Parent" Then
-                _od.PercRelation = OLAPData.PercentageRelation.PercentageParent
+                _od.PercRelation = OLAPData.PercentageRelation.Parent
             ElseIf Me.cmbRelation.SelectedItem = "Top Member" Then
-                _od.PercRelation = OLAPData.PercentageRelation.PercentageTopMember
+                _od.PercRelation = OLAPData.PercentageRelation.TopMember
             End If
 
             ' Only reached when the settings were applied; Cancel and a refused None leave the
@@ -102,18 +102,18 @@ Public Class frmPercentage
             ' There is no Case Else, so an unlisted value keeps the Column default from
             ' Initialize.
             Select Case Me._od.PercentageCalc
-                Case OLAPData.PercentageCalculation.PercentageColumn
+                Case OLAPData.PercentageCalculation.Column
                     Me.optColumn.Checked = True
-                Case OLAPData.PercentageCalculation.NoPercentage
+                Case OLAPData.PercentageCalculation.None
                     Me.optNone.Checked = True
-                Case OLAPData.PercentageCalculation.PercentageRow
+                Case OLAPData.PercentageCalculation.Row
                     Me.optRow.Checked = True
-                Case OLAPData.PercentageCalculation.PercentageTotal
+                Case OLAPData.PercentageCalculation.Total
                     Me.optTotal.Checked = True
             End Select
 
             ' Any relation other than Parent is shown as Top Member.
-            If Me._od.PercRelation = OLAPData.PercentageRelation.PercentageParent Then Me.cmbRelation.SelectedItem = "Parent" Else Me.cmbRelation.SelectedItem = "Top Member"
+            If Me._od.PercRelation = OLAPData.PercentageRelation.Parent Then Me.cmbRelation.SelectedItem = "Parent" Else Me.cmbRelation.SelectedItem = "Top Member"
 
         Catch exc As Exception
             Call ClientHelper.HandleException(exc)

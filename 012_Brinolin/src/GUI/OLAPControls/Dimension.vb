@@ -193,12 +193,12 @@ Namespace GUI.OLAPControls
                 If (e.X > Me.Width - 13) Then
                     ' Exact type match, so a subclass of Rows or Cols does not count.
                     If CType(Me.Parent, Object).GetType Is GetType(Rows) Then
-                        Me.GetLayoutManager.RemoveDimension(Axis.Rows, Me.d, Me.Hierarchy, e.Button)
+                        Me.GetLayoutManager.RemoveDimension(Axis.Row, Me.d, Me.Hierarchy, e.Button)
                         Exit Sub
                     End If
 
                     If CType(Me.Parent, Object).GetType Is GetType(Cols) Then
-                        Me.GetLayoutManager.RemoveDimension(Axis.Cols, Me.d, Me.Hierarchy, e.Button)
+                        Me.GetLayoutManager.RemoveDimension(Axis.Column, Me.d, Me.Hierarchy, e.Button)
                         Exit Sub
                     End If
 
@@ -276,7 +276,7 @@ Namespace GUI.OLAPControls
                     Me.Refresh()
 
                     ' We're now going to dock the Dimension to a new control.
-                    Dim dimens As Dimension = Me.GetLayoutManager.FindDimension(Axis.Cols, Me.d, Me.Hierarchy)
+                    Dim dimens As Dimension = Me.GetLayoutManager.FindDimension(Axis.Column, Me.d, Me.Hierarchy)
 
                     If Not (dimens Is Nothing) Then
                         parent = Me.GetLayoutManager.Cols
@@ -378,13 +378,13 @@ Namespace GUI.OLAPControls
                         If index < 0 Then
 
                             If isRow Then
-                                If Me.GetLayoutManager.FindDimension(Axis.Rows, Me.d, Me.Hierarchy) Is Nothing Then
-                                    Me.GetLayoutManager.MoveDimension(Axis.Cols, Axis.Rows, Me.GetLayoutManager.Cols.DimensionList.IndexOf(Me), Me.GetLayoutManager.Rows.DimensionList.Count, False)
+                                If Me.GetLayoutManager.FindDimension(Axis.Row, Me.d, Me.Hierarchy) Is Nothing Then
+                                    Me.GetLayoutManager.MoveDimension(Axis.Column, Axis.Row, Me.GetLayoutManager.Cols.DimensionList.IndexOf(Me), Me.GetLayoutManager.Rows.DimensionList.Count, False)
                                 End If
 
                             Else
-                                If Me.GetLayoutManager.FindDimension(Axis.Cols, Me.d, Me.Hierarchy) Is Nothing Then
-                                    Me.GetLayoutManager.MoveDimension(Axis.Rows, Axis.Cols, Me.GetLayoutManager.Rows.DimensionList.IndexOf(Me), Me.GetLayoutManager.Cols.DimensionList.Count, False)
+                                If Me.GetLayoutManager.FindDimension(Axis.Column, Me.d, Me.Hierarchy) Is Nothing Then
+                                    Me.GetLayoutManager.MoveDimension(Axis.Row, Axis.Column, Me.GetLayoutManager.Rows.DimensionList.IndexOf(Me), Me.GetLayoutManager.Cols.DimensionList.Count, False)
                                 End If
 
                             End If
@@ -417,9 +417,9 @@ Namespace GUI.OLAPControls
                                     Dim currDimensionIndex As Integer = parent.DimensionList.IndexOf(dimens)
 
                                     If isRow Then 'IS ON ROWS
-                                        Me.GetLayoutManager.MoveDimension(Axis.Rows, Axis.Rows, index, currDimensionIndex, False)
+                                        Me.GetLayoutManager.MoveDimension(Axis.Row, Axis.Row, index, currDimensionIndex, False)
                                     Else
-                                        Me.GetLayoutManager.MoveDimension(Axis.Cols, Axis.Cols, index, currDimensionIndex, False)
+                                        Me.GetLayoutManager.MoveDimension(Axis.Column, Axis.Column, index, currDimensionIndex, False)
                                     End If
 
                                     Me.GetLayoutManager.ArrangeDimensions()

@@ -261,7 +261,7 @@ Public Class DimensionManager
 
     Private Sub tabControl_SelectedIndexChanged(ByVal sender As Object, ByVal e As EventArgs)
         Try
-            Dim tp As TabPage = _tabCtrl.SelectedTab
+            Dim tp As System.Windows.Forms.TabPage = _tabCtrl.SelectedTab
             If tp Is Nothing Then Exit Sub
             Dim ctl As Control
             For Each ctl In tp.Controls
@@ -314,10 +314,10 @@ Public Class DimensionManager
                 _tabCtrl.Dock = DockStyle.Fill
 
                 Dim dmc As DimensionMemberContainer
-                Dim tp As TabPage
+                Dim tp As System.Windows.Forms.TabPage
                 For Each dmc In _dimensions
                     If dmc.Visible Then
-                        tp = New TabPage(dmc.Dimension)
+                        tp = New System.Windows.Forms.TabPage(dmc.Dimension)
                         _tabCtrl.TabPages.Add(tp)
                         ' A control has one parent, so adding a container to a tab page takes it
                         ' out of this panel. Only visible containers get a page.
@@ -334,7 +334,7 @@ Public Class DimensionManager
             Else
                 _tabCtrl.Visible = False
                 Dim ctl As Control
-                Dim tp As TabPage
+                Dim tp As System.Windows.Forms.TabPage
                 For Each tp In _tabCtrl.TabPages
                     For Each ctl In tp.Controls
                         ' Containers go back to this panel undocked so that PositionDimensions can
@@ -623,7 +623,7 @@ Public Class DimensionManager
     ''' </summary>
     Public Sub PositionDimensions()
         Try
-            GUI.Helper.ContainerArranger.SetLayoutMode(Me, _dimensions, 250, GUI.Helper.ContainerArranger.LayoutMode.Horizontal)
+            GUI.Helper.ContainerArranger.SetLayoutMode(Me, _dimensions, 250, GUI.Helper.ContainerArranger.LayoutMode.Row)
         Catch ex As Exception
             Throw New Exception(ex.Message, ex)
         End Try
@@ -1048,12 +1048,12 @@ Public Class DimensionManager
                         ' at that member's level depth.
                         For Each pos As ADOMD.Position In dmc._csMembersFiltered.Axes(0).Positions
                             Dim mem As ADOMD.Member = pos.Members.Item(0)
-                            alSets.Add(New OLAP.Data.MDXSet(mem.UniqueName, mem.UniqueName, OLAP.Constants.OLAPConstants.DrillAction.DiscoverChildren, mem.LevelDepth))
+                            alSets.Add(New OLAP.Data.MDXSet(mem.UniqueName, mem.UniqueName, OLAP.Constants.OLAPConstants.DrillAction.DrillDown, mem.LevelDepth))
                         Next
                     Else
                         For Each pos As ADOMD.Position In dmc._csMembersFiltered.Axes(0).Positions
                             Dim mem As ADOMD.Member = pos.Members.Item(0)
-                            alSets.Add(New OLAP.Data.MDXSet(mem.UniqueName, mem.UniqueName, OLAP.Constants.OLAPConstants.DrillAction.DiscoverChildren, mem.LevelDepth))
+                            alSets.Add(New OLAP.Data.MDXSet(mem.UniqueName, mem.UniqueName, OLAP.Constants.OLAPConstants.DrillAction.DrillDown, mem.LevelDepth))
                         Next
                     End If
                     dmc.AddMembers(alSets)
@@ -1181,10 +1181,10 @@ Public Class DimensionManager
                     ' data test uses only that measure.
                     dim_temp = od.DimensionList.GetDimension("Measures", String.Empty)
                     If dim_temp Is Nothing Then
-                        od.AddSet("Measures", String.Empty, _sIntelliSelectMeasure, _sIntelliSelectMeasure, OLAP.Data.OLAPData.DrillAction.DiscoverChildren, 0)
+                        od.AddSet("Measures", String.Empty, _sIntelliSelectMeasure, _sIntelliSelectMeasure, OLAP.Data.OLAPData.DrillAction.DrillDown, 0)
                     Else
                         CType(dim_temp.MDXList, ArrayList).Clear()
-                        od.AddSet("Measures", String.Empty, _sIntelliSelectMeasure, _sIntelliSelectMeasure, OLAP.Data.OLAPData.DrillAction.DiscoverChildren, 0)
+                        od.AddSet("Measures", String.Empty, _sIntelliSelectMeasure, _sIntelliSelectMeasure, OLAP.Data.OLAPData.DrillAction.DrillDown, 0)
                     End If
 
                     ' The filtered cellset is what marks members with data, and it is what

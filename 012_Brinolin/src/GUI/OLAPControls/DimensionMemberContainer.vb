@@ -52,7 +52,7 @@ Public Class DimensionMemberContainer
 			_olapData.Conn = CType(container._connObject.Clone, Brinolin.OLAP.Data.Connection)
 			_olapData.KeepExpandedMembers = True
 
-			Dim dimContainer As New Brinolin.OLAP.Data.DimensionContainer(Dimension, Hierarchy, Brinolin.OLAP.Data.DimensionContainer.DimensionType.Member)
+			Dim dimContainer As New Brinolin.OLAP.Data.DimensionContainer(Dimension, Hierarchy, Brinolin.OLAP.Data.DimensionContainer.DimensionType.Col)
 			_olapData.DimensionList.Add(dimContainer)
 
 			_namedSetList = New NamedSetList
@@ -162,13 +162,13 @@ Public Class DimensionMemberContainer
 			DrawTitleText(oGraphics)
 
 			'Draw icon in titlebar
-            If _container.OLAPData.DimensionList.ExistsDimension(Me.Dimension, Me.Hierarchy, Brinolin.OLAP.Data.DimensionContainer.DimensionType.Member) Then
+            If _container.OLAPData.DimensionList.ExistsDimension(Me.Dimension, Me.Hierarchy, Brinolin.OLAP.Data.DimensionContainer.DimensionType.Col) Then
                 iIcon = Me.imgList.Images.Item(0)
                 _imageIndex = 0
-            ElseIf _container.OLAPData.DimensionList.ExistsDimension(Me.Dimension, Me.Hierarchy, Brinolin.OLAP.Data.DimensionContainer.DimensionType.Page) Then
+            ElseIf _container.OLAPData.DimensionList.ExistsDimension(Me.Dimension, Me.Hierarchy, Brinolin.OLAP.Data.DimensionContainer.DimensionType.Slicer) Then
                 iIcon = Me.imgList.Images.Item(0)
                 _imageIndex = 0
-            ElseIf _container.OLAPData.DimensionList.ExistsDimension(Me.Dimension, Me.Hierarchy, Brinolin.OLAP.Data.DimensionContainer.DimensionType.Measure) Then
+            ElseIf _container.OLAPData.DimensionList.ExistsDimension(Me.Dimension, Me.Hierarchy, Brinolin.OLAP.Data.DimensionContainer.DimensionType.Row) Then
                 _imageIndex = 1
                 iIcon = Me.imgList.Images.Item(1)
             Else
@@ -713,7 +713,7 @@ Public Class DimensionMemberContainer
         End Set
     End Property
 
-    Public Property Maximized() As Boolean
+    Public Property Maximized() As Boolean Implements ILayoutControl.Maximized
         Get
             Return _bMaximized
         End Get
@@ -734,7 +734,7 @@ Public Class DimensionMemberContainer
         End Set
     End Property
 
-    Public ReadOnly Property Dragging() As Boolean
+    Public ReadOnly Property Dragging() As Boolean Implements ILayoutControl.Dragging
         Get
             Return _bdragging
         End Get

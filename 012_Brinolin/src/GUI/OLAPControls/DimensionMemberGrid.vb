@@ -124,7 +124,7 @@ Namespace GUI.OLAPControls
                 For r = 0 To cs.Axes(0).Positions.Count - 1
                     p = cs.Axes(0).Positions.Item(r)
                     m = p.Members(0)
-                    Me._Explorer._olapData.AddSet(Me._Explorer.Dimension, Me._Explorer.Hierarchy, m.UniqueName, m.UniqueName, OLAPData.DrillAction.Expand, 0)
+                    Me._Explorer._olapData.AddSet(Me._Explorer.Dimension, Me._Explorer.Hierarchy, m.UniqueName, m.UniqueName, OLAPData.DrillAction.DrillDown, 0)
                     Me.Rows.Add()
                 Next
                 'Get the result
@@ -863,7 +863,7 @@ Namespace GUI.OLAPControls
                                     Me._Explorer.RemoveMember(d, t)
                                 Else
                                     'Add sets to explorer-object
-                                    Me._Explorer.AddMember(New MDXSet(d, d, OLAPConstants.DrillAction.Include, t))
+                                    Me._Explorer.AddMember(New MDXSet(d, d, OLAPConstants.DrillAction.NoDrill, t))
                                 End If
                             Else
                                 'Shift was depressed
@@ -882,7 +882,7 @@ Namespace GUI.OLAPControls
                                             m = CType(Me._Explorer.GetValue(ii), ADOMD.Member)
                                             d = m.UniqueName
                                             t = m.LevelDepth
-                                            Dim set1 As MDXSet = New MDXSet(d, d, OLAPConstants.DrillAction.Include, t)
+                                            Dim set1 As MDXSet = New MDXSet(d, d, OLAPConstants.DrillAction.NoDrill, t)
                                             ar.Add(set1)
                                         ElseIf (Convert.ToString(tempEmailAddress)).StartsWith("Named Set") Then
                                             namedSet = Me._Explorer.NamedSetList().GetNamedSet(ii - Me._Explorer.GetMemberCellSet(True).Axes(0).Positions.Count() - _Explorer.SearchResultList.GetRows())
@@ -897,7 +897,7 @@ Namespace GUI.OLAPControls
                                             m = CType(Me._Explorer.GetValue(ii), ADOMD.Member)
                                             d = m.UniqueName
                                             t = m.LevelDepth
-                                            Dim set1 As MDXSet = New MDXSet(d, d, OLAPConstants.DrillAction.Include, t)
+                                            Dim set1 As MDXSet = New MDXSet(d, d, OLAPConstants.DrillAction.NoDrill, t)
                                             ar.Add(set1)
                                         ElseIf (Convert.ToString(tempEmailAddress)).StartsWith("Named Set") Then
                                             namedSet = Me._Explorer.NamedSetList().GetNamedSet(ii - Me._Explorer.GetMemberCellSet(True).Axes(0).Positions.Count() - _Explorer.SearchResultList.GetRows())
@@ -958,7 +958,7 @@ Namespace GUI.OLAPControls
                                             m = CType(Me._Explorer.GetValue(ii), ADOMD.Member)
                                             d = m.UniqueName
                                             t = m.LevelDepth
-                                            Dim set1 As MDXSet = New MDXSet(d, d, OLAPConstants.DrillAction.Include, t)
+                                            Dim set1 As MDXSet = New MDXSet(d, d, OLAPConstants.DrillAction.NoDrill, t)
                                             ar.Add(set1)
                                         ElseIf (Convert.ToString(tempEmailAddress)).StartsWith("Named Set") Then
                                             Me._Explorer.NamedSetsSelected.Add(namedSet)
@@ -972,7 +972,7 @@ Namespace GUI.OLAPControls
                                             m = CType(Me._Explorer.GetValue(ii), ADOMD.Member)
                                             d = m.UniqueName
                                             t = m.LevelDepth
-                                            Dim set1 As MDXSet = New MDXSet(d, d, OLAPConstants.DrillAction.Include, t)
+                                            Dim set1 As MDXSet = New MDXSet(d, d, OLAPConstants.DrillAction.NoDrill, t)
                                             ar.Add(set1)
                                         ElseIf (Convert.ToString(tempEmailAddress)).StartsWith("Named Set") Then
                                             Me._Explorer.NamedSetsSelected.Add(namedSet)
@@ -1186,7 +1186,7 @@ Namespace GUI.OLAPControls
                                     m = CType(Me._Explorer.GetValue(LoopCounter), ADOMD.Member)
                                     UniqueName = m.UniqueName
                                     iLevelDepth = m.LevelDepth()
-                                    dimm = New MDXSet(UniqueName, UniqueName, OLAPConstants.DrillAction.Include, iLevelDepth)
+                                    dimm = New MDXSet(UniqueName, UniqueName, OLAPConstants.DrillAction.NoDrill, iLevelDepth)
                                     'Add set to explr-object
                                     lstHasHelper.Add(dimm)
                                 ElseIf (Convert.ToString(obj)).StartsWith("Named Set") Then
@@ -1202,7 +1202,7 @@ Namespace GUI.OLAPControls
                                         m = CType(Me._Explorer.GetValue(LoopCounter), ADOMD.Member)
                                         UniqueName = m.UniqueName
                                         iLevelDepth = m.LevelDepth()
-                                        dimm = New MDXSet(UniqueName, UniqueName, OLAPConstants.DrillAction.Include, iLevelDepth)
+                                        dimm = New MDXSet(UniqueName, UniqueName, OLAPConstants.DrillAction.NoDrill, iLevelDepth)
                                         'Add set to explr-object
                                         lstHasHelper.Add(dimm)
                                     ElseIf (Convert.ToString(obj)).StartsWith("Named Set") Then
@@ -1219,7 +1219,7 @@ Namespace GUI.OLAPControls
                                         m = CType(Me._Explorer.GetValue(LoopCounter), ADOMD.Member)
                                         UniqueName = m.UniqueName
                                         iLevelDepth = m.LevelDepth()
-                                        dimm = New MDXSet(UniqueName, UniqueName, OLAPConstants.DrillAction.Include, iLevelDepth)
+                                        dimm = New MDXSet(UniqueName, UniqueName, OLAPConstants.DrillAction.NoDrill, iLevelDepth)
                                         'Add set to explr-object
                                         lstHasHelper.Add(dimm)
                                     ElseIf (Convert.ToString(obj)).StartsWith("Named Set") Then

@@ -1,8 +1,9 @@
 Namespace GUI.OLAPControls
 ''' <summary>
-''' Separate from System.EventArgs. The UDF store always passes an empty Path.
+''' Event data of the UDF store's DocumentChanged. The UDF store always passes an empty Path.
 ''' </summary>
-Public Class EventArgs
+Public Class UDFEventArgs
+    Inherits System.EventArgs
 
     Private _sPath As String
 

@@ -193,7 +193,7 @@ Namespace GUI.OLAPControls
                 Dim cellset As ADOMD.Cellset
                 Dim data As New OLAPData
                 Dim dimension As DimensionContainer
-                dimension = data.DimensionList.Add("Measures", "", DimensionContainer.DimensionType.Measure)
+                dimension = data.DimensionList.Add("Measures", "", DimensionContainer.DimensionType.Row)
 
                 Dim variables As ArrayList
                 variables = formula.GetVariables()

@@ -172,14 +172,14 @@ Public Class LayoutManager
             ' If FindDimension returns a match on either axis, nothing is added and DimensionAdded
             ' is not raised.
             If dim_ Is Nothing Then
-                If axis = OLAPConstants.Axis.Columns Then 'Create dimension in columns
+                If axis = OLAPConstants.Axis.Column Then 'Create dimension in columns
                     dim_ = New GUI.OLAPControls.Dimension(Cols, dimension, hierarchy)
                     Cols.Controls.Add(dim_)
                     Cols.DimensionList.Add(dim_)
                     ' After Add the new dimension is last, so index is the final position in that
                     ' axis.
                     index = Cols.DimensionList.IndexOf(dim_)
-                ElseIf axis = OLAPConstants.Axis.Rows Then
+                ElseIf axis = OLAPConstants.Axis.Row Then
                     dim_ = New GUI.OLAPControls.Dimension(Rows, dimension, hierarchy)
                     Rows.Controls.Add(dim_)
                     Rows.DimensionList.Add(dim_)
@@ -187,7 +187,7 @@ Public Class LayoutManager
                 End If
                 ArrangeDimensions()
                 ' Not raised when SuppressEvents is True.
-                If Not _bSuppressEvents Then RaiseEvent DimensionAdded(Me, New LayoutManagerEventArgs(axis, dim_.Dimension, dim_.Hierarchy, index, MouseButtons.None))
+                If Not _bSuppressEvents Then RaiseEvent DimensionAdded(Me, New LayoutManagerEventArgs(axis, dim_.d, dim_.Hierarchy, index, MouseButtons.None))
             End If 'If dimension was null
         Catch ex As Exception
             Throw New Exception(ex.Message, ex)
@@ -215,7 +215,7 @@ Public Class LayoutManager
             isFound = False
             For Each ctl In Cols.DimensionList
                 If ctl.GetType() Is GetType(Dimension) Then
-                    If CType(ctl, Dimension).Dimension = dimension And CType(ctl, Dimension).Hierarchy = hierarchy Then
+                    If CType(ctl, Dimension).d = dimension And CType(ctl, Dimension).Hierarchy = hierarchy Then
                         isFound = True : Exit For
                     End If
                 End If
@@ -224,7 +224,7 @@ Public Class LayoutManager
             If Not isFound Then
                 For Each ctl In Rows.DimensionList
                     If ctl.GetType() Is GetType(Dimension) Then
-                        If CType(ctl, Dimension).Dimension = dimension And CType(ctl, Dimension).Hierarchy = hierarchy Then
+                        If CType(ctl, Dimension).d = dimension And CType(ctl, Dimension).Hierarchy = hierarchy Then
                             isFound = True : Exit For
                         End If
                     End If
@@ -243,7 +243,7 @@ Public Class LayoutManager
         Dim count As Integer
 
         Try
-            If axis = OLAPConstants.Axis.Columns Then
+            If axis = OLAPConstants.Axis.Column Then
                 count = Cols.DimensionList.Count
             Else
                 count = Rows.DimensionList.Count
@@ -280,20 +280,20 @@ Public Class LayoutManager
                     d_.Visible = False
                 Next
                 ' Both counts are read before any move, because each move changes the list sizes.
-                nCols = GetDimensionCount(OLAPConstants.Axis.Columns)
-                nRows = GetDimensionCount(OLAPConstants.Axis.Rows)
+                nCols = GetDimensionCount(OLAPConstants.Axis.Column)
+                nRows = GetDimensionCount(OLAPConstants.Axis.Row)
                 k = nRows
                 ' Every move takes index 0 of the source, since the removal shifts the rest down.
                 ' Columns are appended after the existing rows. Example: Cols [A,B], Rows [C]
                 ' gives Rows [C,A,B]. The rows loop then moves C to Cols [C], leaving Rows [A,B],
                 ' and the order is kept.
                 For j = 0 To nCols - 1 'Move cols to rows
-                    MoveDimension(OLAPConstants.Axis.Columns, OLAPConstants.Axis.Rows, 0, k, True)
+                    MoveDimension(OLAPConstants.Axis.Column, OLAPConstants.Axis.Row, 0, k, True)
                     k += 1
                 Next
                 k = 0
                 For j = 0 To nRows - 1 'Move rows to cols
-                    MoveDimension(OLAPConstants.Axis.Rows, OLAPConstants.Axis.Columns, 0, k, True)
+                    MoveDimension(OLAPConstants.Axis.Row, OLAPConstants.Axis.Column, 0, k, True)
                     k += 1
                 Next
                 For Each d_ In Cols.DimensionList 'Show cols
@@ -380,20 +380,20 @@ Public Class LayoutManager
         Try
             dimension_ = FindDimension(axis, dimension, hierarchy)
             If dimension_ Is Nothing Then Exit Sub
-            If axis = OLAPConstants.Axis.Columns Then
+            If axis = OLAPConstants.Axis.Column Then
                 ' The index is read before removal, so DimensionRemoved reports the position the
                 ' dimension had.
                 index = Cols.DimensionList.IndexOf(dimension_)
                 Cols.DimensionList.Remove(dimension_)
                 Cols.Controls.Remove(dimension_)
-            ElseIf axis = OLAPConstants.Axis.Rows Then
+            ElseIf axis = OLAPConstants.Axis.Row Then
                 index = Rows.DimensionList.IndexOf(dimension_)
                 Rows.DimensionList.Remove(dimension_)
                 Rows.Controls.Remove(dimension_)
             End If
             dimension_.Dispose()
             ArrangeDimensions()
-            If Not _bSuppressEvents Then RaiseEvent DimensionRemoved(Me, New LayoutManagerEventArgs(axis, dimension_.Dimension, dimension_.Hierarchy, index, mouseBtns))
+            If Not _bSuppressEvents Then RaiseEvent DimensionRemoved(Me, New LayoutManagerEventArgs(axis, dimension_.d, dimension_.Hierarchy, index, mouseBtns))
         Catch e As Exception
             Throw New Exception(e.Message, e)
         End Try
@@ -412,17 +412,17 @@ Public Class LayoutManager
             ' positions in the shortened list.
             index = indexTo
             d_ = FindDimension(axisFrom, indexFrom)
-            If axisFrom = OLAPConstants.Axis.Columns Then
+            If axisFrom = OLAPConstants.Axis.Column Then
                 Cols.DimensionList.Remove(d_)
                 If add Then Cols.Controls.Remove(d_)
-            ElseIf axisFrom = OLAPConstants.Axis.Rows Then
+            ElseIf axisFrom = OLAPConstants.Axis.Row Then
                 Rows.DimensionList.Remove(d_)
                 If add Then Rows.Controls.Remove(d_)
             End If
-            If axisTo = OLAPConstants.Axis.Columns Then
+            If axisTo = OLAPConstants.Axis.Column Then
                 Cols.DimensionList.Insert(indexTo, d_)
                 If add Then Cols.Controls.Add(d_)
-            ElseIf axisTo = OLAPConstants.Axis.Rows Then
+            ElseIf axisTo = OLAPConstants.Axis.Row Then
                 Rows.DimensionList.Insert(indexTo, d_)
                 If add Then Rows.Controls.Add(d_)
             End If
@@ -447,9 +447,9 @@ Public Class LayoutManager
         Dim o_ As Object
         Try
             al = New ArrayList()
-            If axis = OLAPConstants.Axis.Columns Then
+            If axis = OLAPConstants.Axis.Column Then
                 o_ = Cols
-            ElseIf axis = OLAPConstants.Axis.Rows Then
+            ElseIf axis = OLAPConstants.Axis.Row Then
                 o_ = Rows
             End If
             For Each ctl In o_.DimensionList
@@ -471,9 +471,9 @@ Public Class LayoutManager
     Public Function FindDimension(ByVal axis As OLAPConstants.Axis, ByVal index As Integer) As GUI.OLAPControls.Dimension
         Dim d_ As Dimension
         Try
-            If axis = OLAPConstants.Axis.Columns Then
+            If axis = OLAPConstants.Axis.Column Then
                 d_ = Cols.DimensionList.Item(index)
-            ElseIf axis = OLAPConstants.Axis.Rows Then
+            ElseIf axis = OLAPConstants.Axis.Row Then
                 d_ = Rows.DimensionList.Item(index)
             End If
             Return d_
@@ -489,8 +489,8 @@ Public Class LayoutManager
     Public Function IsValid() As Boolean
         Try
             IsValid = True
-            If GetDimensionCount(OLAPConstants.Axis.Columns) = 0 Then IsValid = False
-            If GetDimensionCount(OLAPConstants.Axis.Rows) = 0 Then IsValid = False
+            If GetDimensionCount(OLAPConstants.Axis.Column) = 0 Then IsValid = False
+            If GetDimensionCount(OLAPConstants.Axis.Row) = 0 Then IsValid = False
         Catch e As Exception
             Throw New Exception(e.Message, e)
         End Try
@@ -508,7 +508,7 @@ Public Class LayoutManager
             For Each ctl As Control In Cols.DimensionList
                 If ctl.GetType Is GetType(Dimension) Then
                     d_ = CType(ctl, Dimension)
-                    If (d_.Dimension = dimension And d_.Hierarchy = hierarchy) Then
+                    If (d_.d = dimension And d_.Hierarchy = hierarchy) Then
                         IsFound = True : Exit For
                     End If
                 End If
@@ -517,7 +517,7 @@ Public Class LayoutManager
                 For Each ctl As Control In Rows.DimensionList
                     If ctl.GetType Is GetType(Dimension) Then
                         d_ = CType(ctl, Dimension)
-                        If d_.Dimension = dimension Then
+                        If d_.d = dimension Then
                             IsFound = True : Exit For
                         End If
                     End If
@@ -543,15 +543,15 @@ Public Class LayoutManager
 
         Try
             IsFound = False
-            If axis = OLAPConstants.Axis.Columns Then
+            If axis = OLAPConstants.Axis.Column Then
                 o_ = Cols
-            ElseIf axis = OLAPConstants.Axis.Rows Then
+            ElseIf axis = OLAPConstants.Axis.Row Then
                 o_ = Rows
             End If
             For Each ctl As Control In o_.dimensionList
                 If ctl.GetType Is GetType(Dimension) Then
                     d_ = CType(ctl, Dimension)
-                    If d_.Dimension = dimension And d_.Hierarchy = hierarchy Then
+                    If d_.d = dimension And d_.Hierarchy = hierarchy Then
                         IsFound = True : Exit For
                     End If
                 End If

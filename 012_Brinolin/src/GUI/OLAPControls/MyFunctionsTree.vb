@@ -509,7 +509,7 @@ Partial Public Class MyFunctionsTree
             functionToEdit = node.Attributes.GetNamedItem("Name").InnerText
             ' The category is the Name of the element enclosing the UDF node.
             category = node.ParentNode.Attributes.GetNamedItem("Name").InnerText
-            advanced = Boolean.Parse(node.ParentNode.Attributes.GetNamedItem("Advanced").InnerText)
+            advanced = Boolean.Parse(node.Attributes.GetNamedItem("Advanced").InnerText)
 
             ' Built-in functions cannot be edited either; the same name check as for deletion is
             ' reused.

@@ -45,7 +45,7 @@ Public Class NamedSet
 
 #Region "Properties"
 
-    <Attributes.SaveAttribute("IsExpanded", True, Attributes.SaveAttribute.ElementType.SaveValue)> _
+    <Attributes.SaveAttribute("IsExpanded", True, Attributes.SaveAttribute.ElementType.Node)> _
     Public Property IsExpanded() As Boolean
         Get
             Return _bIsExpanded
@@ -55,7 +55,7 @@ Public Class NamedSet
         End Set
     End Property
 
-    <Attributes.SaveAttribute("MDX", True, Attributes.SaveAttribute.ElementType.SaveValue)> _
+    <Attributes.SaveAttribute("MDX", True, Attributes.SaveAttribute.ElementType.Node)> _
     Public Property MDX() As String
         Get
             Return _sMDX
@@ -65,7 +65,7 @@ Public Class NamedSet
         End Set
     End Property
 
-    <Attributes.SaveAttribute("Name", True, Attributes.SaveAttribute.ElementType.SaveValue)> _
+    <Attributes.SaveAttribute("Name", True, Attributes.SaveAttribute.ElementType.Node)> _
     Public Property Name() As String
         Get
             Return _sName
@@ -75,7 +75,7 @@ Public Class NamedSet
         End Set
     End Property
 
-    <Attributes.SaveAttribute("Location", True, Attributes.SaveAttribute.ElementType.SaveValue)> _
+    <Attributes.SaveAttribute("Location", True, Attributes.SaveAttribute.ElementType.Node)> _
     Public Property Location() As NamedSetLocation
         Get
             Return _enmNamedSetLocation
@@ -85,7 +85,7 @@ Public Class NamedSet
         End Set
     End Property
 
-    <Attributes.SaveAttribute("IsError", True, Attributes.SaveAttribute.ElementType.SaveValue)> _
+    <Attributes.SaveAttribute("IsError", True, Attributes.SaveAttribute.ElementType.Node)> _
     Public Property IsError() As Boolean
         Get
             Return _bIsError

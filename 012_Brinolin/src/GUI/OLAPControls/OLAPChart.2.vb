@@ -29,7 +29,7 @@ Namespace GUI.OLAPControls
         ''' message and the original as inner exception. The cleanup in those Finally blocks is
         ''' inside the same conditional, so it exists only in release builds.
         ''' </summary>
-        Public Event OLAPDataConsumerCreated(ByVal sender As Object, ByVal e As System.EventArgs) Implements Brinolin.OLAP.Helper.IOLAPDataConsumer.OLAPDataConsumerCreated
+        Public Event OLAPDataConsumerCreated(ByVal sender As Object, ByVal e As OLAPDataConsumerEventArgs) Implements Brinolin.OLAP.Helper.IOLAPDataConsumer.OLAPDataConsumerCreated
 
 
         Public Event SeriesAdded(ByVal sender As Object, ByVal e As System.EventArgs)
@@ -329,12 +329,12 @@ Namespace GUI.OLAPControls
                 Dim sets As ArrayList = New ArrayList
                 ' CountDimensions minus 1 picks the last Dimension-type container. Drill and
                 ' Isolate use the same container, so all member actions work on that hierarchy.
-                Dim container As DimensionContainer = _OLAPData.DimensionList.GetDimension(_OLAPData.DimensionList.CountDimensions(DimensionContainer.DimensionType.Dimension) - 1, DimensionContainer.DimensionType.Dimension)
+                Dim container As DimensionContainer = _OLAPData.DimensionList.GetDimension(_OLAPData.DimensionList.CountDimensions(DimensionContainer.DimensionType.Col) - 1, DimensionContainer.DimensionType.Col)
                 For Each dp In list
                     If cnt = 0 Then
                         uniqueNameSetStart = container.Dimension
                     End If
-                    [set] = New MDXSet(dp.UniqueName, dp.UniqueName, OLAP.Constants.OLAPConstants.DrillAction.Eliminate, dp.LevelDepth)
+                    [set] = New MDXSet(dp.UniqueName, dp.UniqueName, OLAP.Constants.OLAPConstants.DrillAction.NoDrill, dp.LevelDepth)
                     sets.Add([set])
                     cnt += 1
                 Next
@@ -389,7 +389,7 @@ Namespace GUI.OLAPControls
                 Dim sets As ArrayList = New ArrayList
                 Dim hierarchyNameStart As String
 
-                Dim container As DimensionContainer = _OLAPData.DimensionList.GetDimension(_OLAPData.DimensionList.CountDimensions(DimensionContainer.DimensionType.Dimension) - 1, DimensionContainer.DimensionType.Dimension)
+                Dim container As DimensionContainer = _OLAPData.DimensionList.GetDimension(_OLAPData.DimensionList.CountDimensions(DimensionContainer.DimensionType.Col) - 1, DimensionContainer.DimensionType.Col)
                 For Each dp In list
                     If cnt = 0 Then
                         ' The dimension is cleared only once, on the first selected point, before
@@ -399,7 +399,7 @@ Namespace GUI.OLAPControls
                         hierarchyNameStart = container.Hierarchy
                     End If
                     If Not _OLAPData.FormulaList.ExistsByUniqueName(dp.UniqueName) And Not _OLAPData.PropertyList.ExistsByUniqueName(dp.UniqueName) Then
-                        [set] = New MDXSet(dp.UniqueName, dp.UniqueName, OLAP.Constants.OLAPConstants.DrillAction.Eliminate, dp.LevelDepth)
+                        [set] = New MDXSet(dp.UniqueName, dp.UniqueName, OLAP.Constants.OLAPConstants.DrillAction.NoDrill, dp.LevelDepth)
                         sets.Add([set])
                     End If
                     cnt += 1
@@ -560,7 +560,7 @@ Namespace GUI.OLAPControls
 #End If
         End Sub
 
-        Public Sub Reset() Implements IOLAPDataConsumer.Reset
+        Public Sub Reset()
 #If Not debug Then
             Try
 #End If
@@ -583,7 +583,7 @@ Namespace GUI.OLAPControls
 #End If
         End Sub
 
-        Public Sub BeginWriteback() Implements IOLAPDataConsumer.BeginWriteback
+        Public Sub BeginWriteback()
 #If Not debug Then
             Try
 #End If
@@ -699,7 +699,7 @@ Namespace GUI.OLAPControls
 #End If
         End Sub
 
-        Public Function GetMemberNameList() As MemberNameList Implements IOLAPDataConsumer.GetMemberNameList
+        Public Function GetMemberNameList() As MemberNameList
             Return _OLAPData.MemberNameList
         End Function
 
@@ -722,7 +722,7 @@ Namespace GUI.OLAPControls
             End Set
         End Property
 
-        Public Function GetOLAPDataFromSelection() As OLAPData
+        Public Function GetOLAPDataFromSelection() As OLAPData Implements IOLAPDataConsumer.GetOLAPDataFromSelection
 #If Not debug Then
             Try
 #End If
@@ -858,7 +858,7 @@ Namespace GUI.OLAPControls
             End Set
         End Property
 
-        Public ReadOnly Property Database() As String Implements IOLAPDataConsumer.Database
+        Public ReadOnly Property Database() As String
             Get
                 Return _OLAPData.Database
             End Get
@@ -905,7 +905,7 @@ Namespace GUI.OLAPControls
             End Set
         End Property
 
-        Public Property CellSet() As ADOMD.Cellset Implements IOLAPDataConsumer.CellSet
+        Public Property CellSet() As ADOMD.Cellset
             Get
                 ' If read before any fetch, the cell set is built on demand with True as the
                 ' second argument. The fetches elsewhere pass False.
@@ -950,10 +950,10 @@ Namespace GUI.OLAPControls
 #End If
 
                 Dim bCanRetrieveData As Boolean = True
-                If Me.OLAPData.DimensionList.GetDimensions(DimensionContainer.DimensionType.Dimension).Count = 0 Then
+                If Me.OLAPData.DimensionList.GetDimensions(DimensionContainer.DimensionType.Col).Count = 0 Then
                     bCanRetrieveData = False
                 End If
-                If Me.OLAPData.DimensionList.GetDimensions(DimensionContainer.DimensionType.Measure).Count = 0 Then
+                If Me.OLAPData.DimensionList.GetDimensions(DimensionContainer.DimensionType.Row).Count = 0 Then
                     bCanRetrieveData = False
                 End If
                 Return bCanRetrieveData
@@ -1370,7 +1370,7 @@ Namespace GUI.OLAPControls
 #End If
         End Sub
 
-        Public Property AutoExecute() As Boolean Implements IOLAPDataConsumer.AutoExecute
+        Public Property AutoExecute() As Boolean
             Get
                 Return _bAutoExecute
             End Get
@@ -1528,7 +1528,7 @@ Namespace GUI.OLAPControls
                 End If
                 If hasChildren Then
                     Me.MemberUniqueName = dp.UniqueName
-                    Dim lhsContainer As DimensionContainer = _OLAPData.DimensionList.GetDimension(_OLAPData.DimensionList.CountDimensions(DimensionContainer.DimensionType.Dimension) - 1, DimensionContainer.DimensionType.Dimension)
+                    Dim lhsContainer As DimensionContainer = _OLAPData.DimensionList.GetDimension(_OLAPData.DimensionList.CountDimensions(DimensionContainer.DimensionType.Col) - 1, DimensionContainer.DimensionType.Col)
                     If enmDrillAction = OLAPConstants.DrillAction.DrillDown Then
                         _OLAPData.DirtyFlag = True
                         _OLAPData.DrillDown(lhsContainer.Dimension, lhsContainer.Hierarchy, dp.UniqueName, dp.LevelDepth)
@@ -2113,7 +2113,7 @@ Namespace GUI.OLAPControls
                         cap = GetCaption(p)
                         pos = Me.CellSet.Axes(1).Positions(p)
                         m = pos.Members(pos.Members.Count - 1)
-                        fldSelected = _olapData.DimensionList.GetDimension(pos.Members.Count - 1, DimensionContainer.DimensionType.Measure)
+                        fldSelected = _olapData.DimensionList.GetDimension(pos.Members.Count - 1, DimensionContainer.DimensionType.Row)
                         If Not fldSelected Is Nothing Then
                             dim_ = fldSelected.Dimension
                             hier = fldSelected.Hierarchy
@@ -2142,8 +2142,8 @@ Namespace GUI.OLAPControls
                         ' index, as the last member of its tuple. The member count of position 0
                         ' is taken to hold for every position.
                         m = cs.Axes(0).Positions(ht.PointIndex).Members(cs.Axes(0).Positions(0).Members.Count - 1)
-                        dim_ = Me.OLAPData.DimensionList.GetDimension(0, DimensionContainer.DimensionType.Dimension).Dimension
-                        hier = Me.OLAPData.DimensionList.GetDimension(0, DimensionContainer.DimensionType.Dimension).Hierarchy
+                        dim_ = Me.OLAPData.DimensionList.GetDimension(0, DimensionContainer.DimensionType.Col).Dimension
+                        hier = Me.OLAPData.DimensionList.GetDimension(0, DimensionContainer.DimensionType.Col).Hierarchy
                         If Me._formulaEditor.Visible Then
                             Me._formulaEditor.AddMember(dim_, m)
                             Me._formulaEditor.Focus()
@@ -2156,7 +2156,7 @@ Namespace GUI.OLAPControls
                         End If
 
                         Dim fldSelected As Brinolin.OLAP.Data.DimensionContainer
-                        fldSelected = Me._OLAPData.DimensionList.GetDimension(cs.Axes(0).Positions(0).Members.Count - 1, DimensionContainer.DimensionType.Dimension)
+                        fldSelected = Me._OLAPData.DimensionList.GetDimension(cs.Axes(0).Positions(0).Members.Count - 1, DimensionContainer.DimensionType.Col)
                         If Not fldSelected Is Nothing Then
                             dim_ = fldSelected.Dimension
                             hier = fldSelected.Hierarchy
@@ -2300,7 +2300,7 @@ Namespace GUI.OLAPControls
                         p = Me.Series.IndexOf(Me.Series(li.Name))
 
                         Dim dimContainer As Brinolin.OLAP.Data.DimensionContainer
-                        dimContainer = _OLAPData.DimensionList.GetDimension(0, DimensionContainer.DimensionType.Measure)
+                        dimContainer = _OLAPData.DimensionList.GetDimension(0, DimensionContainer.DimensionType.Row)
                         ' Right-clicking a legend item opens the sort menu for that series' row
                         ' tuple.
                         Dim ctx As ContextMenu = SortMenuHelper.GetSortMenu(_OLAPData, Me, CStr(GetTuple(p)))

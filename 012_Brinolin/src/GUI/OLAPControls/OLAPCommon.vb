@@ -359,9 +359,9 @@ Public Class OLAPMetaData
 			conn.CommandTimeout = COMMAND_TIMEOUT
 			conn.Open()
 			' And does not short-circuit, so initialCatalog.Length is read for every provider. A
-			' Nothing catalog fails here even when the type is not MicrosoftOlap. GetDatabases
+			' Nothing catalog fails here even when the type is not Server. GetDatabases
 			' passes String.Empty, which skips setting DefaultDatabase.
-			If c.ConnType = Brinolin.OLAP.Data.Connection.ConnectionType.MicrosoftOlap And Not initialCatalog.Length = 0 Then
+			If c.ConnType = Brinolin.OLAP.Data.Connection.ConnectionType.Server And Not initialCatalog.Length = 0 Then
 				conn.DefaultDatabase = initialCatalog
 			End If
 			Return conn

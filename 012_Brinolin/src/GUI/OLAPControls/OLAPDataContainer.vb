@@ -85,7 +85,7 @@ Public Class OLAPDataContainer
             Select Case content
                 Case OLAPConstants.OLAPContent.Chart
                     _content = New OLAPChart
-                Case OLAPConstants.OLAPContent.Grid
+                Case OLAPConstants.OLAPContent.Spreadsheet
                     _content = New OLAPGrid
             End Select
             _enmOLAPContent = content
@@ -115,12 +115,12 @@ Public Class OLAPDataContainer
                     od = _content.OLAPData
                     _content = New OLAPChart
                     _content.OLAPData = od
-                Case OLAPConstants.OLAPContent.Grid
+                Case OLAPConstants.OLAPContent.Spreadsheet
                     _content = New OLAPGrid
                     od = New OLAPData
                     _content.OLAPData = od
                 Case OLAPConstants.OLAPContent.PerspectiveChart
-                    _content = New OLAP.Statistics.PerspectiveChart()
+                    _content = New PerspectiveChart()
                     od = New OLAPData
                     _content.OLAPData = od
                 Case OLAPConstants.OLAPContent.Gauge
@@ -156,12 +156,12 @@ Public Class OLAPDataContainer
                     _content = New OLAPChart
                     od = New OLAPData
                     _content.OLAPData = od
-                Case OLAPConstants.OLAPContent.Grid
+                Case OLAPConstants.OLAPContent.Spreadsheet
                     _content = New OLAPGrid
                     od = New OLAPData
                     _content.OLAPData = od
                 Case OLAPConstants.OLAPContent.PerspectiveChart
-                    _content = New OLAP.Statistics.PerspectiveChart()
+                    _content = New PerspectiveChart()
                     od = New OLAPData
                     _content.OLAPData = od
                 Case OLAPConstants.OLAPContent.Gauge
@@ -198,14 +198,14 @@ Public Class OLAPDataContainer
                 Case OLAPConstants.OLAPContent.Chart
                     _content = New OLAPChart
                     _content.OLAPData = od
-                Case OLAPConstants.OLAPContent.Grid
+                Case OLAPConstants.OLAPContent.Spreadsheet
                     _content = New OLAPGrid
                     _content.OLAPData = od
                 Case OLAPConstants.OLAPContent.Gauge
                     _content = New OLAPGauge
                     _content.OLAPData = od
                 Case OLAPConstants.OLAPContent.PerspectiveChart
-                    _content = New OLAP.Statistics.PerspectiveChart()
+                    _content = New PerspectiveChart()
                     _content.OLAPData = od
             End Select
 
@@ -214,12 +214,12 @@ Public Class OLAPDataContainer
 
             'This should be hidden when initialized because the dimension widget will come up automatically on mouse move.
             'Sometimes you do not want this i.e. if there is a selected item already dragged on the control.
-            If olapContent = OLAPConstants.OLAPContent.Perspective Then CType(_content, Control).Visible = True Else CType(_content, Control).Visible = False
+            If olapContent = OLAPConstants.OLAPContent.PerspectiveChart Then CType(_content, Control).Visible = True Else CType(_content, Control).Visible = False
             CType(_content, Control).Dock = DockStyle.Fill
 
             'Event raised once the control is created.
             RaiseEvent OLAPDataConsumerContainerCreated(Me, New OLAPDataConsumerEventArgs(Me, _content))
-            If olapContent <> OLAPConstants.OLAPContent.Perspective Then RaiseEvent OLAPDataConsumerCreated(Me, New OLAPDataConsumerEventArgs(Me, _content))
+            If olapContent <> OLAPConstants.OLAPContent.PerspectiveChart Then RaiseEvent OLAPDataConsumerCreated(Me, New OLAPDataConsumerEventArgs(Me, _content))
 
             Return _content
         Catch ex As Exception

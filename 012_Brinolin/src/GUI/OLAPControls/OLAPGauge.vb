@@ -540,7 +540,43 @@ Partial Public Class OLAPGauge : Inherits GaugeContainer
 	Public Function LinkedReports() As ArrayList
 		Return _linkedReports
 	End Function
-	Public Shadows Property OLAPData() As OLAPData
+
+    ''' <summary>
+    ''' Smallest numeric cell value of the retrieved cellset, or Double.MaxValue (the "nothing
+    ''' recorded" sentinel SetValue tests for) when there is none.
+    ''' </summary>
+    Public Function GetMinValue() As Double
+        Dim dMin As Double = Double.MaxValue
+        For Each d As Double In GetValues()
+            If d < dMin Then dMin = d
+        Next
+        Return dMin
+    End Function
+
+    ''' <summary>
+    ''' Largest numeric cell value of the retrieved cellset, or Double.MinValue when there is none.
+    ''' </summary>
+    Public Function GetMaxValue() As Double
+        Dim dMax As Double = Double.MinValue
+        For Each d As Double In GetValues()
+            If d > dMax Then dMax = d
+        Next
+        Return dMax
+    End Function
+
+    Private Function GetValues() As List(Of Double)
+        Dim values As New List(Of Double)
+        Dim v As Object
+        If _cs Is Nothing Then Return values
+        For r As Integer = 0 To _cs.Axes(0).Positions.Count - 1
+            For c As Integer = 0 To _cs.Axes(1).Positions.Count - 1
+                v = _cs.Item(r, c).Value
+                If IsNumeric(v) Then values.Add(CDbl(v))
+            Next
+        Next
+        Return values
+    End Function
+	Public Shadows Property OLAPData() As OLAPData Implements Brinolin.OLAP.Helper.IOLAPDataConsumer.OLAPData
 		Get
 			Return _od
 		End Get
@@ -553,8 +589,8 @@ Partial Public Class OLAPGauge : Inherits GaugeContainer
 		Try
 			Dim canget As Boolean = True
 			' Data is fetched only when there is at least one column and one row dimension.
-			If Me.OLAPData.DimensionList.GetDimensions(DimensionContainer.DimensionType.ColumnDimension).Count = 0 Then canget = False
-			If Me.OLAPData.DimensionList.GetDimensions(DimensionContainer.DimensionType.RowDimension).Count = 0 Then canget = False
+			If Me.OLAPData.DimensionList.GetDimensions(DimensionContainer.DimensionType.Col).Count = 0 Then canget = False
+			If Me.OLAPData.DimensionList.GetDimensions(DimensionContainer.DimensionType.Row).Count = 0 Then canget = False
 			Return canget
 		Catch ex As Exception
 			Throw New Exception(ex.Message, ex)
@@ -667,11 +703,11 @@ Partial Public Class OLAPGauge : Inherits GaugeContainer
 		End Try
 	End Sub
 	
-	Public Function GetOLAPDataFromSelection() As OLAPData
+	Public Function GetOLAPDataFromSelection() As OLAPData Implements Brinolin.OLAP.Helper.IOLAPDataConsumer.GetOLAPDataFromSelection
 		Return _od.GetOLAPDataCopy
 	End Function
 
-	Public ReadOnly Property SelectedItem() As Object
+	Public ReadOnly Property SelectedItem() As Object Implements Brinolin.OLAP.Helper.IOLAPDataConsumer.SelectedItem
 		Get
 			Return Me
 		End Get

@@ -113,7 +113,7 @@ Namespace GUI.OLAPControls
         Public Event NamedSetClicked(ByVal sender As Object, ByVal e As NamedSetEventArgs)
         Public Event DataRetrieved(ByVal sender As Object, ByVal e As EventArgs) Implements IOLAPDataConsumer.DataRetrieved
         Public Event BeforeContextMenuIsShown(ByVal sender As Object, ByVal e As CustomMenuItemEventArgs) Implements IOLAPDataConsumer.BeforeContextMenuIsShown
-        Public Event OLAPDataConsumerCreated(ByVal sender As Object, ByVal e As OLAPDataConsumerCreatedEventArgs) Implements IOLAPDataConsumer.OLAPDataConsumerCreated
+        Public Event OLAPDataConsumerCreated(ByVal sender As Object, ByVal e As OLAPDataConsumerEventArgs) Implements IOLAPDataConsumer.OLAPDataConsumerCreated
         Private Event OLAPDataConsumerselected(ByVal sender As Object, ByVal e As OLAPDataConsumerEventArgs) Implements IOLAPDataConsumer.OLAPDataConsumerSelected
 
         'variabler hoorende bij de chart
@@ -368,7 +368,7 @@ Namespace GUI.OLAPControls
                     End If
                     ' Formula and property members are not put in the set.
                     If Not _olapData.FormulaList.ExistsByUniqueName(oSelectedMember.UniqueName) And Not _olapData.PropertyList.ExistsByUniqueName(oSelectedMember.UniqueName) Then
-                        oMDXSet = New MDXSet(oSelectedMember.UniqueName, oSelectedMember.UniqueName, OLAPConstants.DrillAction.Select, oSelectedMember.LevelDepth)
+                        oMDXSet = New MDXSet(oSelectedMember.UniqueName, oSelectedMember.UniqueName, OLAPConstants.DrillAction.NoDrill, oSelectedMember.LevelDepth)
                         oSets.Add(oMDXSet)
                     End If
                     iCount += 1
@@ -421,7 +421,7 @@ Namespace GUI.OLAPControls
                         sDimension = oSelectedMember.Dimension
                         sHierarchy = oSelectedMember.Hierarchy
                     End If
-                    oMDXSet = New MDXSet(oSelectedMember.UniqueName, oSelectedMember.UniqueName, OLAPConstants.DrillAction.Select, oSelectedMember.LevelDepth)
+                    oMDXSet = New MDXSet(oSelectedMember.UniqueName, oSelectedMember.UniqueName, OLAPConstants.DrillAction.NoDrill, oSelectedMember.LevelDepth)
                     oSets.Add(oMDXSet)
                     iCount += 1
                 Next
@@ -747,7 +747,7 @@ Namespace GUI.OLAPControls
             End Get
         End Property
 
-        Public ReadOnly Property SelectedItem() As Object
+        Public ReadOnly Property SelectedItem() As Object Implements IOLAPDataConsumer.SelectedItem
             Get
                 Return Me
             End Get
@@ -771,7 +771,7 @@ Namespace GUI.OLAPControls
 
 #Region " ConditionalColoring "
 
-        Public Property ConditionalColorer() As IConditionalColoring Implements IOLAPDataConsumer.ConditionalColorer
+        Public Property ConditionalColorer() As IConditionalColoring
             Get
                 Return _slider
             End Get
@@ -782,7 +782,7 @@ Namespace GUI.OLAPControls
 
 #End Region
 
-        <SaveAttribute("ColorSelectedMemberFG", True, SaveAttribute.ElementType.Value)> _
+        <SaveAttribute("ColorSelectedMemberFG", True, SaveAttribute.ElementType.Node)> _
         Public Property ColorSelectedMemberFG() As Color
             Get
                 Try
@@ -802,7 +802,7 @@ Namespace GUI.OLAPControls
             End Set
         End Property
 
-        <SaveAttribute("ColorSelectionFG", True, SaveAttribute.ElementType.Value)> _
+        <SaveAttribute("ColorSelectionFG", True, SaveAttribute.ElementType.Node)> _
         Public Property ColorSelectionFG() As Color
             Get
                 Try
@@ -822,7 +822,7 @@ Namespace GUI.OLAPControls
             End Set
         End Property
 
-        <SaveAttribute("ColorBarFG", True, SaveAttribute.ElementType.Value)> _
+        <SaveAttribute("ColorBarFG", True, SaveAttribute.ElementType.Node)> _
         Public Property ColorBarFG() As Color
             Get
                 Try
@@ -842,7 +842,7 @@ Namespace GUI.OLAPControls
             End Set
         End Property
 
-        <SaveAttribute("ColorMemberFG", True, SaveAttribute.ElementType.Value)> _
+        <SaveAttribute("ColorMemberFG", True, SaveAttribute.ElementType.Node)> _
         Public Property ColorMemberFG() As Color
             Get
                 Try
@@ -864,7 +864,7 @@ Namespace GUI.OLAPControls
 
 #Region " FontChanges "
 
-        <SaveAttribute("FontName", True, SaveAttribute.ElementType.Value)> _
+        <SaveAttribute("FontName", True, SaveAttribute.ElementType.Node)> _
         Public Property FontName() As String
             Get
                 Return Me.Font.Name
@@ -874,7 +874,7 @@ Namespace GUI.OLAPControls
             End Set
         End Property
 
-        <SaveAttribute("FontSize", True, SaveAttribute.ElementType.Value)> _
+        <SaveAttribute("FontSize", True, SaveAttribute.ElementType.Node)> _
         Public Property FontSize() As Single
             Get
                 Return Me.Font.Size
@@ -889,7 +889,7 @@ Namespace GUI.OLAPControls
         ''' throws on an unknown name. Each font setter rebuilds the font and keeps the other two
         ''' attributes.
         ''' </summary>
-        <SaveAttribute("FontStyle", True, SaveAttribute.ElementType.Value)> _
+        <SaveAttribute("FontStyle", True, SaveAttribute.ElementType.Node)> _
         Public Property FontStyle() As String
             Get
                 Return Me.Font.Style.ToString
@@ -901,7 +901,7 @@ Namespace GUI.OLAPControls
 
 #End Region
 
-        <SaveAttribute("ColorUnevenRows", True, SaveAttribute.ElementType.Value)> _
+        <SaveAttribute("ColorUnevenRows", True, SaveAttribute.ElementType.Node)> _
         Public Property ColorUnevenRows() As Boolean
             Get
                 Try
@@ -921,7 +921,7 @@ Namespace GUI.OLAPControls
             End Set
         End Property
 
-        <SaveAttribute("ColorMember1", True, SaveAttribute.ElementType.Value)> _
+        <SaveAttribute("ColorMember1", True, SaveAttribute.ElementType.Node)> _
         Public Property ColorMember1() As Color
             Get
                 Try
@@ -941,7 +941,7 @@ Namespace GUI.OLAPControls
             End Set
         End Property
 
-        <SaveAttribute("ColorMember2", True, SaveAttribute.ElementType.Value)> _
+        <SaveAttribute("ColorMember2", True, SaveAttribute.ElementType.Node)> _
         Public Property ColorMember2() As Color
             Get
                 Try
@@ -963,7 +963,7 @@ Namespace GUI.OLAPControls
 
 #Region " Save to Image "
 
-        Public Sub SaveAsImage(ByVal file As String) Implements IOLAPDataConsumer.SaveAsImage
+        Public Sub SaveAsImage(ByVal file As String)
             Try
                 Dim image As Image = Me.CreateImage()
                 image.Save(file)
@@ -974,7 +974,7 @@ Namespace GUI.OLAPControls
 
 #End Region
 
-        <SaveAttribute("ColorBar1", True, SaveAttribute.ElementType.Value)> _
+        <SaveAttribute("ColorBar1", True, SaveAttribute.ElementType.Node)> _
         Public Property ColorBar1() As Color
             Get
                 Try
@@ -994,7 +994,7 @@ Namespace GUI.OLAPControls
             End Set
         End Property
 
-        <SaveAttribute("ColorBar2", True, SaveAttribute.ElementType.Value)> _
+        <SaveAttribute("ColorBar2", True, SaveAttribute.ElementType.Node)> _
         Public Property ColorBar2() As Color
             Get
                 Try
@@ -1014,7 +1014,7 @@ Namespace GUI.OLAPControls
             End Set
         End Property
 
-        <SaveAttribute("ColorSelection1", True, SaveAttribute.ElementType.Value)> _
+        <SaveAttribute("ColorSelection1", True, SaveAttribute.ElementType.Node)> _
         Public Property ColorSelection1() As Color
             Get
                 Try
@@ -1034,7 +1034,7 @@ Namespace GUI.OLAPControls
             End Set
         End Property
 
-        <SaveAttribute("ColorSelection2", True, SaveAttribute.ElementType.Value)> _
+        <SaveAttribute("ColorSelection2", True, SaveAttribute.ElementType.Node)> _
         Public Property ColorSelection2() As Color
             Get
                 Try
@@ -1072,7 +1072,7 @@ Namespace GUI.OLAPControls
 
 #End Region
 
-        <SaveAttribute("ColorAlternate1FG", True, SaveAttribute.ElementType.Value)> _
+        <SaveAttribute("ColorAlternate1FG", True, SaveAttribute.ElementType.Node)> _
         Public Property ColorAlternate1FG() As Color
             Get
                 Try
@@ -1092,7 +1092,7 @@ Namespace GUI.OLAPControls
             End Set
         End Property
 
-        <SaveAttribute("ColorAlternate2FG", True, SaveAttribute.ElementType.Value)> _
+        <SaveAttribute("ColorAlternate2FG", True, SaveAttribute.ElementType.Node)> _
         Public Property ColorAlternate2FG() As Color
             Get
                 Try
@@ -1134,7 +1134,7 @@ Namespace GUI.OLAPControls
         End Property
 #End Region
 
-        <SaveAttribute("ColorSelectedMember1", True, SaveAttribute.ElementType.Value)> _
+        <SaveAttribute("ColorSelectedMember1", True, SaveAttribute.ElementType.Node)> _
         Public Property ColorSelectedMember1() As Color
             Get
                 Try
@@ -1154,7 +1154,7 @@ Namespace GUI.OLAPControls
             End Set
         End Property
 
-        <SaveAttribute("ColorSelectedMember2", True, SaveAttribute.ElementType.Value)> _
+        <SaveAttribute("ColorSelectedMember2", True, SaveAttribute.ElementType.Node)> _
         Public Property ColorSelectedMember2() As Color
             Get
                 Try
@@ -1174,7 +1174,7 @@ Namespace GUI.OLAPControls
             End Set
         End Property
 
-        <SaveAttribute("ColorAlternate1Color1", True, SaveAttribute.ElementType.Value)> _
+        <SaveAttribute("ColorAlternate1Color1", True, SaveAttribute.ElementType.Node)> _
         Public Property ColorAlternate1Color1() As Color
             Get
                 Try
@@ -1194,7 +1194,7 @@ Namespace GUI.OLAPControls
             End Set
         End Property
 
-        <SaveAttribute("ColorAlternate1Color2", True, SaveAttribute.ElementType.Value)> _
+        <SaveAttribute("ColorAlternate1Color2", True, SaveAttribute.ElementType.Node)> _
         Public Property ColorAlternate1Color2() As Color
             Get
                 Try
@@ -1214,7 +1214,7 @@ Namespace GUI.OLAPControls
             End Set
         End Property
 
-        <SaveAttribute("ColorAlternate2Color1", True, SaveAttribute.ElementType.Value)> _
+        <SaveAttribute("ColorAlternate2Color1", True, SaveAttribute.ElementType.Node)> _
         Public Property ColorAlternate2Color1() As Color
             Get
                 Try
@@ -1234,7 +1234,7 @@ Namespace GUI.OLAPControls
             End Set
         End Property
 
-        <SaveAttribute("ColorAlternate2Color2", True, SaveAttribute.ElementType.Value)> _
+        <SaveAttribute("ColorAlternate2Color2", True, SaveAttribute.ElementType.Node)> _
         Public Property ColorAlternate2Color2() As Color
             Get
                 Try
@@ -1308,7 +1308,7 @@ Namespace GUI.OLAPControls
             End Set
         End Property
 
-        Public Property OLAPData() As OLAPData
+        Public Property OLAPData() As OLAPData Implements IOLAPDataConsumer.OLAPData
             Get
                 Return _olapData
             End Get
@@ -1391,7 +1391,7 @@ Namespace GUI.OLAPControls
                 Me.Cols.MinSize = 80
                 Me.Cols.MaxSize = 300
                 _bDrawBarChart = False
-                _enmFilter = OLAPConstants.FilterMode.Unfiltered
+                _enmFilter = OLAPConstants.FilterMode.None
                 Me.DrawMode = C1.Win.C1FlexGrid.DrawModeEnum.OwnerDraw
                 Me.SelectionMode = C1.Win.C1FlexGrid.SelectionModeEnum.CellRange
                 _bCanFinishEditing = False
@@ -1465,7 +1465,7 @@ Namespace GUI.OLAPControls
                 Me.Cols.MinSize = 80
                 Me.Cols.MaxSize = 300
                 _bDrawBarChart = False
-                _enmFilter = OLAPConstants.FilterMode.Unfiltered
+                _enmFilter = OLAPConstants.FilterMode.None
                 Me.DrawMode = C1.Win.C1FlexGrid.DrawModeEnum.OwnerDraw
                 Me.SelectionMode = C1.Win.C1FlexGrid.SelectionModeEnum.CellRange
                 _bCanFinishEditing = False
@@ -1626,7 +1626,7 @@ Namespace GUI.OLAPControls
             Dim sDimension As String = String.Empty
             Try
                 If col < Me.Cols.Fixed And col >= 0 And row >= Me.Rows.Fixed Then
-                    oDimension = _olapData.DimensionList.GetDimension(col, DimensionContainer.DimensionType.Column)
+                    oDimension = _olapData.DimensionList.GetDimension(col, DimensionContainer.DimensionType.Col)
                     If Not oDimension Is Nothing Then
                         sDimension = oDimension.Dimension
                     End If
@@ -1651,7 +1651,7 @@ Namespace GUI.OLAPControls
             Dim sHierarchy As String = String.Empty
             Try
                 If col < Me.Cols.Fixed And col >= 0 And row >= Me.Rows.Fixed Then
-                    oDimension = _olapData.DimensionList.GetDimension(col, DimensionContainer.DimensionType.Column)
+                    oDimension = _olapData.DimensionList.GetDimension(col, DimensionContainer.DimensionType.Col)
                     If Not oDimension Is Nothing Then
                         sHierarchy = oDimension.Hierarchy
                     End If
@@ -1721,7 +1721,7 @@ Namespace GUI.OLAPControls
         ''' selected columns. Named sets are dropped. The selection must lie in the data area,
         ''' otherwise GetMember returns Nothing and the loop throws.
         ''' </summary>
-        Public Function GetOLAPDataFromSelection() As OLAPData
+        Public Function GetOLAPDataFromSelection() As OLAPData Implements IOLAPDataConsumer.GetOLAPDataFromSelection
             Dim oColDimension, oRowDimension As DimensionContainer
             Dim oDimensions As ArrayList
             Try
@@ -1736,7 +1736,7 @@ Namespace GUI.OLAPControls
                     tmrCleanup.Stop()
                     oOLAPData = OLAPData.GetOLAPDataCopy()
                     oOLAPData.NamedSetList.Clear()
-                    oDimensions = oOLAPData.DimensionList.GetDimensions(DimensionContainer.DimensionType.Column)
+                    oDimensions = oOLAPData.DimensionList.GetDimensions(DimensionContainer.DimensionType.Col)
                     For Each oColDimension In oDimensions
                         oColDimension.MDXList.Clear()
                         For iRow = Me.Selection.r1 To Me.Selection.r2
@@ -1744,7 +1744,7 @@ Namespace GUI.OLAPControls
                             sCaption = oMember.Caption
                             sUniqueName = oMember.UniqueName
                             iLevelDepth = oMember.LevelDepth
-                            oMDXSet = New MDXSet(sUniqueName, sUniqueName, OLAPConstants.DrillAction.Select, iLevelDepth)
+                            oMDXSet = New MDXSet(sUniqueName, sUniqueName, OLAPConstants.DrillAction.NoDrill, iLevelDepth)
                             ' Duplicates, formula members, property members and [Measures].[Ratio]
                             ' are left out, so each set lists each member once.
                             If Not oColDimension.MDXList.ExistsSet(oMDXSet.MDX) And Not oOLAPData.FormulaList.ExistsByUniqueName(oMDXSet.MDX) And Not oOLAPData.PropertyList.ExistsByUniqueName(oMDXSet.MDX) And Not oMDXSet.MDX = "[Measures].[Ratio]" Then
@@ -1760,7 +1760,7 @@ Namespace GUI.OLAPControls
                             sCaption = oMember.Caption
                             sUniqueName = oMember.UniqueName
                             iLevelDepth = oMember.LevelDepth
-                            oMDXSet = New MDXSet(sUniqueName, sUniqueName, OLAPConstants.DrillAction.Select, iLevelDepth)
+                            oMDXSet = New MDXSet(sUniqueName, sUniqueName, OLAPConstants.DrillAction.NoDrill, iLevelDepth)
                             If Not oRowDimension.MDXList.ExistsSet(oMDXSet.MDX) And Not oOLAPData.FormulaList.ExistsByUniqueName(oMDXSet.MDX) And Not oOLAPData.PropertyList.ExistsByUniqueName(oMDXSet.MDX) And Not oMDXSet.MDX = "[Measures].[Ratio]" Then
                                 oRowDimension.MDXList.Add(oMDXSet)
                             End If
@@ -2157,7 +2157,7 @@ Namespace GUI.OLAPControls
         Private Function CanGetData() As Boolean
             Try
                 Dim bCanGetData As Boolean = True
-                If OLAPData.DimensionList.GetDimensions(DimensionContainer.DimensionType.Column).Count = 0 Then
+                If OLAPData.DimensionList.GetDimensions(DimensionContainer.DimensionType.Col).Count = 0 Then
                     bCanGetData = False
                 End If
 
@@ -2173,7 +2173,7 @@ Namespace GUI.OLAPControls
 
         Private Function GetParentMember(ByVal Axis As OLAPConstants.Axis, ByVal Row As Integer, ByVal Col As Integer, ByVal LevelDepth As Integer) As Member
             Try
-                Dim iAxis As Integer = IIf(Axis = OLAPConstants.Axis.RowAxis, 0, 1)
+                Dim iAxis As Integer = IIf(Axis = OLAPConstants.Axis.Row, 0, 1)
                 Dim i As Integer
                 Dim oMember As Member
                 If iAxis = 0 Then
@@ -2290,11 +2290,11 @@ Namespace GUI.OLAPControls
             Try
                 Dim Axis As OLAPConstants.Axis
                 If Col < Me.Cols.Fixed And Row >= Me.Rows.Fixed Then
-                    Axis = OLAPConstants.Axis.RowAxis
+                    Axis = OLAPConstants.Axis.Row
                 ElseIf Col >= Me.Cols.Fixed And Row < Me.Rows.Fixed Then
-                    Axis = OLAPConstants.Axis.ColumnAxis
+                    Axis = OLAPConstants.Axis.Column
                 ElseIf Col >= Me.Cols.Fixed And Row >= Me.Rows.Fixed Then
-                    Axis = OLAPConstants.Axis.Cell
+                    Axis = OLAPConstants.Axis.Data
                 End If
                 Return Axis
             Catch e As Exception
@@ -2571,7 +2571,7 @@ Namespace GUI.OLAPControls
                 ' Elsewhere oDimContainer stays Nothing.
                 If iCol < Me.Cols.Fixed And iRow >= Me.Rows.Fixed Then
                     iIndex = iCol
-                    oDimContainer = OLAPData.DimensionList.GetDimension(iIndex, DimensionContainer.DimensionType.Column)
+                    oDimContainer = OLAPData.DimensionList.GetDimension(iIndex, DimensionContainer.DimensionType.Col)
                 ElseIf iRow < Me.Rows.Fixed And iRow > 0 And iCol >= Me.Cols.Fixed Then
                     iIndex = iRow - 1
                     oDimContainer = OLAPData.DimensionList.GetDimension(iIndex, DimensionContainer.DimensionType.Row)
@@ -2658,7 +2658,7 @@ Namespace GUI.OLAPControls
                         Dim iPosition As Integer = _Editor.SelectionStart
                         _Editor.Text = _Editor.Text().Insert(iPosition, sCaption)
                         _Editor.SelectionStart = iPosition + Convert.ToString(sCaption).Length
-                        If GetGridArea(iRow, iCol) = OLAPConstants.Axis.RowAxis Then
+                        If GetGridArea(iRow, iCol) = OLAPConstants.Axis.Row Then
                             iCol = iCol
                         Else
                             iCol = Me.Cols.Fixed() - 1 + iCol
@@ -2982,7 +2982,7 @@ Namespace GUI.OLAPControls
             Return _olapData.MemberNameList
         End Function
 
-        <SaveAttribute("ShowOnlyLastDimension", True, SaveAttribute.ElementType.Value)> _
+        <SaveAttribute("ShowOnlyLastDimension", True, SaveAttribute.ElementType.Node)> _
         Public Property ShowOnlyLastDimension() As Boolean
             Get
                 Try
@@ -3096,7 +3096,7 @@ Namespace GUI.OLAPControls
 
 #Region " Slider "
 
-        Public Property Slider() As Object Implements IOLAPDataConsumer.Slider
+        Public Property Slider() As Object
             Get
                 Return _slider
             End Get
@@ -3105,7 +3105,7 @@ Namespace GUI.OLAPControls
             End Set
         End Property
 
-        Public Property DrawFromSlider() As Boolean Implements IOLAPDataConsumer.DrawFromSlider
+        Public Property DrawFromSlider() As Boolean
             Get
                 Return _bDrawFromSlider
             End Get
@@ -3189,7 +3189,7 @@ Namespace GUI.OLAPControls
                     Dim oDimCont As DimensionContainer
                     Dim iCol, iRow As Integer
                     For iCol = 0 To Me.Cols.Fixed - 1
-                        oDimCont = _olapData.DimensionList.GetDimension(iCol, DimensionContainer.DimensionType.Column)
+                        oDimCont = _olapData.DimensionList.GetDimension(iCol, DimensionContainer.DimensionType.Col)
                         Dim oMember As Member = GetMember(row, iCol)
                         Select Case oDimCont.Dimension
                             Case "Redovisningsposter", "Redovisningspost"
@@ -3224,7 +3224,7 @@ Namespace GUI.OLAPControls
 
                     Dim oDimContWhere As DimensionContainer
                     If bGoodToGo Then
-                        For Each oDimContWhere In _olapData.DimensionList.GetDimensions(DimensionContainer.DimensionType.WhereDimension)
+                        For Each oDimContWhere In _olapData.DimensionList.GetDimensions(DimensionContainer.DimensionType.Slicer)
                             If oDimContWhere.MDXList.Count() > 1 Then
                                 bGoodToGo = False
                             ElseIf oDimContWhere.MDXList.Count() = 0 Then
@@ -3361,7 +3361,7 @@ Namespace GUI.OLAPControls
 
                 Dim oDimCont As DimensionContainer
                 For Each oDimCont In OLAPData.DimensionList
-                    If oDimCont.GetDimensionType = DimensionContainer.DimensionType.WhereDimension Then
+                    If oDimCont.GetDimensionType = DimensionContainer.DimensionType.Slicer Then
                         ' A drill-through WHERE clause names a single cell, so each slicer
                         ' dimension may hold at most one plain member. A slicer dimension with no
                         ' set adds nothing to the tuple.
@@ -3370,7 +3370,7 @@ Namespace GUI.OLAPControls
                             Exit Sub
                         ElseIf oDimCont.MDXList.Count = 1 Then
                             Dim oMDXSet As MDXSet = CType(oDimCont.MDXList.Item(0), MDXSet)
-                            If oMDXSet.DrillAction <> OLAPConstants.DrillAction.Select Then
+                            If oMDXSet.DrillAction <> OLAPConstants.DrillAction.NoDrill Then
                                 MessageBox.Show("Choose only one member from dimension " & oDimCont.Dimension & ".", "Claudia 2005", MessageBoxButtons.OK, MessageBoxIcon.Information)
                                 Exit Sub
 
@@ -3768,6 +3768,26 @@ Namespace GUI.OLAPControls
             End Try
         End Sub
 
+        ''' <summary>
+        ''' A value typed into a data cell in writeback mode (checked, or replaced by its calculated
+        ''' result, in OLAPGrid_ValidateEdit) is queued as a writeback value. The cell's own text is
+        ''' cleared again, so the cell shows the queued value until it is committed or reverted.
+        ''' </summary>
+        Private Sub OLAPGrid_AfterEdit(ByVal sender As Object, ByVal e As C1.Win.C1FlexGrid.RowColEventArgs)
+            Try
+                Dim dValue As Double
+                If _bBeginWriteback And e.Row >= Me.Rows.Fixed And e.Col >= Me.Cols.Fixed Then
+                    If ClientHelper.IsNumberValid(NumberStyles.Float, Convert.ToString(Me.GetData(e.Row, e.Col)), dValue) Then
+                        _writebackValue.Add(e.Row, e.Col, dValue)
+                    End If
+                    Me.SetData(e.Row, e.Col, Nothing)
+                    Me.Invalidate(e.Row, e.Col)
+                End If
+            Catch ex As Exception
+                ClientHelper.HandleException(ex)
+            End Try
+        End Sub
+
 #End Region
 
 #Region " NameSetExpression "
@@ -3871,7 +3891,7 @@ Namespace GUI.OLAPControls
 
                         ' Left header: press and release must be in the same header column, and
                         ' the members come from Axes(0) at member index iCol.
-                        Dim oDimContainer As DimensionContainer = OLAPData.DimensionList.GetDimension(iCol, DimensionContainer.DimensionType.Column)
+                        Dim oDimContainer As DimensionContainer = OLAPData.DimensionList.GetDimension(iCol, DimensionContainer.DimensionType.Col)
                         Dim oMember As Member
                         Dim sValue As String = String.Empty
 

@@ -131,7 +131,7 @@ Namespace GUI.OLAPControls
                             _olapGauge = _rpt.OlapDataContainer.Content
                         Case OLAP.Constants.OLAPConstants.OLAPContent.PERSPECTIVECHART
                             _perspectiveChart = _rpt.OlapDataContainer.Content
-                        Case OLAP.Constants.OLAPConstants.OLAPContent.GRID
+                        Case OLAP.Constants.OLAPConstants.OLAPContent.Spreadsheet
                             _olapGrid = _rpt.OlapDataContainer.Content
                     End Select
                 End If
@@ -172,6 +172,32 @@ Namespace GUI.OLAPControls
             Catch e As Exception
                 Throw New Exception(e.Message, e)
             End Try
+        End Function
+
+        ''' <summary>
+        ''' Text of printed cell (row, col) laid out as in the grid: the first rows hold the
+        ''' column-axis members, the first columns the row-axis members, and the rest the formatted
+        ''' cell values of _CellSet. Member captions are bold and left-aligned, values
+        ''' right-aligned, and the empty corner left-aligned.
+        ''' </summary>
+        Private Function GetValue(ByVal row As Integer, ByVal col As Integer, ByRef al As Alignment, ByRef bold As Boolean) As String
+            Dim nHeadRows As Integer = _CellSet.Axes(1).Positions(0).Members.Count
+            Dim nHeadCols As Integer = _CellSet.Axes(0).Positions(0).Members.Count
+            Dim m As ADOMD.Member
+            al = Alignment.Left
+            bold = False
+            If row < nHeadRows And col < nHeadCols Then
+                Return String.Empty
+            ElseIf row < nHeadRows Then
+                m = _CellSet.Axes(1).Positions(col - nHeadCols).Members(row)
+            ElseIf col < nHeadCols Then
+                m = _CellSet.Axes(0).Positions(row - nHeadRows).Members(col)
+            Else
+                al = Alignment.Right
+                Return Convert.ToString(_CellSet.Item(row - nHeadRows, col - nHeadCols).FormattedValue)
+            End If
+            bold = True
+            Return _od.MemberNameList.GetMemberName(m.Caption, m.UniqueName)
         End Function
 
         ''' <summary>
@@ -322,7 +348,7 @@ Namespace GUI.OLAPControls
                 End If
                 ' Data starts only after all slicer lines are done, or when slicers are off.
                 If Not _bDataPrinted And (_bSlicerMembersPrinted Or Not _bDrawSlicers) Then
-                    If _rpt.OlapDataContainer.OLAPContent = OLAP.Constants.OLAPConstants.OLAPContent.GRID Then
+                    If _rpt.OlapDataContainer.OLAPContent = OLAP.Constants.OLAPConstants.OLAPContent.Spreadsheet Then
                         ' Rows that fit below the header: with a margin height of 860, 100 already
                         ' used and a line height of 19, (860 - 100) / 19 = 40.
                         linesPerPage = (e.MarginBounds.Height - ((yAfterHead - y))) / _fnt.GetHeight(e.Graphics)
@@ -436,7 +462,7 @@ Namespace GUI.OLAPControls
                 End If
                 ' Notes follow a grid only once all its cells are printed. Other content is
                 ' finished on the page where it appears.
-                If (_rpt.OlapDataContainer.OLAPContent = OLAP.Constants.OLAPConstants.OLAPContent.GRID And _bDataPrinted) Or Not _rpt.OlapDataContainer.OLAPContent = OLAP.Constants.OLAPConstants.OLAPContent.GRID Then
+                If (_rpt.OlapDataContainer.OLAPContent = OLAP.Constants.OLAPConstants.OLAPContent.Spreadsheet And _bDataPrinted) Or Not _rpt.OlapDataContainer.OLAPContent = OLAP.Constants.OLAPConstants.OLAPContent.Spreadsheet Then
                     strData = _rpt.Note
                     If strData.Length <> 0 Then
                         yAfterHead = yAfterHead + _fnt.GetHeight(e.Graphics)
@@ -512,12 +538,12 @@ Namespace GUI.OLAPControls
                             If slice.Dimension.Equals(dimension) = False And slice.Hierarchy.Length = 0 Then
                                 odc.DimensionList.RemoveAt(iDim)
                             Else
-                                slice.DimType = OLAP.Data.DimensionContainer.DimensionType.ROWHEADER
+                                slice.DimType = OLAP.Data.DimensionContainer.DimensionType.Row
                                 slice.Index = 0
                             End If
                         Else
                             If slice.Dimension.Equals(dimension) = True And slice.Hierarchy = hierarchy Then
-                                slice.DimType = OLAP.Data.DimensionContainer.DimensionType.ROWHEADER
+                                slice.DimType = OLAP.Data.DimensionContainer.DimensionType.Row
                                 slice.Index = 0
                             Else
                                 odc.DimensionList.RemoveAt(iDim)
@@ -525,25 +551,25 @@ Namespace GUI.OLAPControls
                         End If
 
                     Next
-                    odc.DimensionList.Add("Measures", String.Empty, OLAP.Data.DimensionContainer.DimensionType.COLUMNHEADER)
-                    odc.AddSet("Measures", String.Empty, "[Measures].DefaultMember", "[Measures].DefaultMember", OLAP.Data.OLAPData.DrillAction.NOACTION, 0)
+                    odc.DimensionList.Add("Measures", String.Empty, OLAP.Data.DimensionContainer.DimensionType.Col)
+                    odc.AddSet("Measures", String.Empty, "[Measures].DefaultMember", "[Measures].DefaultMember", OLAP.Data.OLAPData.DrillAction.NoDrill, 0)
                 Else
                     ' For Measures itself, measures become row header 0, other row headers move to
                     ' the columns, and column headers are renumbered 0, 1, 2 in list order.
                     For iDim = odc.DimensionList.Count - 1 To 0 Step -1
                         slice = odc.DimensionList.Item(iDim)
                         If slice.Dimension = "Measures" Then
-                            slice.DimType = OLAP.Data.DimensionContainer.DimensionType.ROWHEADER
+                            slice.DimType = OLAP.Data.DimensionContainer.DimensionType.Row
                             slice.Index = 0
                         Else
-                            If slice.DimType = OLAP.Data.DimensionContainer.DimensionType.ROWHEADER Then
-                                slice.DimType = OLAP.Data.DimensionContainer.DimensionType.COLUMNHEADER
+                            If slice.DimType = OLAP.Data.DimensionContainer.DimensionType.Row Then
+                                slice.DimType = OLAP.Data.DimensionContainer.DimensionType.Col
                             End If
                         End If
 
                     Next
                     iPos = 0
-                    For Each slice In odc.DimensionList.GetDimensions(OLAP.Data.DimensionContainer.DimensionType.COLUMNHEADER)
+                    For Each slice In odc.DimensionList.GetDimensions(OLAP.Data.DimensionContainer.DimensionType.Col)
                         slice.Index = iPos
                         iPos = iPos + 1
                     Next
@@ -594,7 +620,7 @@ Namespace GUI.OLAPControls
                 ' Arial 12 is used for chart and gauge pages, while a grid prints in the grid's
                 ' own font.
                 _fnt = New Font("Arial", 12, FontStyle.Regular)
-                If _rpt.OlapDataContainer.OLAPContent = OLAP.Constants.OLAPConstants.OLAPContent.GRID Then
+                If _rpt.OlapDataContainer.OLAPContent = OLAP.Constants.OLAPConstants.OLAPContent.Spreadsheet Then
                     ' The grid's query runs once per job, and the cellset stays open across pages
                     ' until EndPrint.
                     _CellSet = Brinolin.OLAP.Data.MDXBuilder.GETOLAPData(_olapGrid.OLAPData, False)

@@ -240,7 +240,7 @@ Partial Public Class PerspectiveChart
             al = _points
             setList = New ArrayList
             ' Works on the last column dimension.
-            fullDimName = _od.DimensionList.GetDimension(_od.DimensionList.CountDimensions(DimensionContainer.DimensionType.COLUMN) - 1, DimensionContainer.DimensionType.COLUMN)
+            fullDimName = _od.DimensionList.GetDimension(_od.DimensionList.CountDimensions(DimensionContainer.DimensionType.Col) - 1, DimensionContainer.DimensionType.Col)
             For Each dp In al
                 ' The dimension is cleared once, before the first point, and only if there is at
                 ' least one point.
@@ -251,7 +251,7 @@ Partial Public Class PerspectiveChart
                 End If
                 ' Formula and property members are not added as sets.
                 If Not _od.FormulaList.ExistsByUniqueName(dp.UniqueName) And Not _od.PropertyList.ExistsByUniqueName(dp.UniqueName) Then
-                    s = New MDXSet(dp.UniqueName, dp.UniqueName, OLAPConstants.DrillAction.GET_BELOW_SELECTION, dp.LevelDepth)
+                    s = New MDXSet(dp.UniqueName, dp.UniqueName, OLAPConstants.DrillAction.DrillDown, dp.LevelDepth)
                     setList.Add(s)
                 End If
                 counter += 1
@@ -293,12 +293,12 @@ Partial Public Class PerspectiveChart
             End If
             setList = New ArrayList
             al = _points
-            fullDimName = _od.DimensionList.GetDimension(_od.DimensionList.CountDimensions(DimensionContainer.DimensionType.COLUMN) - 1, DimensionContainer.DimensionType.COLUMN)
+            fullDimName = _od.DimensionList.GetDimension(_od.DimensionList.CountDimensions(DimensionContainer.DimensionType.Col) - 1, DimensionContainer.DimensionType.Col)
             For Each dp In al
                 If counter = 0 Then
                     setName = fullDimName.Dimension
                 End If
-                s = New MDXSet(dp.UniqueName, dp.UniqueName, OLAPConstants.DrillAction.GET_BELOW_SELECTION, dp.LevelDepth)
+                s = New MDXSet(dp.UniqueName, dp.UniqueName, OLAPConstants.DrillAction.DrillDown, dp.LevelDepth)
                 setList.Add(s)
                 counter += 1
             Next
@@ -457,12 +457,12 @@ Partial Public Class PerspectiveChart
             Throw New Exception(ex.Message, ex)
         End Try
     End Sub
-    Public ReadOnly Property GetBeginWriteback() As Boolean  Implements Brinolin.OLAP.Helper.IOLAPDataConsumer.GetBeginWriteback
+    Public ReadOnly Property GetBeginWriteback() As Boolean
         Get
             Return False
         End Get
     End Property
-    Public ReadOnly Property CellSet() As ADOMD.Cellset Implements Brinolin.OLAP.Helper.IOLAPDataConsumer.CellSet
+    Public ReadOnly Property CellSet() As ADOMD.Cellset
         Get
             'Returns a Cellset
             If _cs Is Nothing Then
@@ -761,12 +761,12 @@ Partial Public Class PerspectiveChart
     ''' <summary>
     ''' Writeback is never supported, and GetBeginWriteback always returns False.
     ''' </summary>
-    Public Sub BeginWriteback() Implements Brinolin.OLAP.Helper.IOLAPDataConsumer.BeginWriteback
+    Public Sub BeginWriteback()
         Throw New ApplicationException("Writeback is not available in perspective chart.")
 
     End Sub
     Public Shadows Event BeforeContextMenuIsShown(ByVal sender As Object, ByVal e As CustomMenuItemEventArgs) Implements IOLAPDataConsumer.BeforeContextMenuIsShown
-    Public Sub GetOLAPData() Implements IOLAPDataConsumer.GetOLAPData
+    Public Sub GetOLAPData()
         'Gets the data from olap database
         Dim message As String = String.Empty
         Try 'Get olap data and fill _ds
@@ -838,7 +838,7 @@ Partial Public Class PerspectiveChart
         Try
             Dim b As Boolean = True
             ' At least one column and one row dimension are needed.
-            If Me.OLAPData.DimensionList.GetDimensions(DimensionContainer.DimensionType.COLUMN).Count = 0 Then
+            If Me.OLAPData.DimensionList.GetDimensions(DimensionContainer.DimensionType.Col).Count = 0 Then
                 b = False
             End If
             If Me.OLAPData.DimensionList.GetDimensions(DimensionContainer.DimensionType.ROW).Count = 0 Then
@@ -1681,11 +1681,11 @@ Partial Public Class PerspectiveChart
         End Set
     End Property
 
-    Public Function LinkedReports() As System.Collections.ArrayList Implements Brinolin.OLAP.Helper.IOLAPDataConsumer.LinkedReports
+    Public Function LinkedReports() As System.Collections.ArrayList
         Return _linkedReports
     End Function
 
-    Public Property DataFetched() As Boolean Implements Brinolin.OLAP.Helper.IOLAPDataConsumer.DataFetched
+    Public Property DataFetched() As Boolean
         Get
             Return _bDataFetched
         End Get
@@ -1724,7 +1724,7 @@ Partial Public Class PerspectiveChart
         End Try
     End Sub
 
-    Public Function GetOLAPDataFromSelection() As OLAPData
+    Public Function GetOLAPDataFromSelection() As OLAPData Implements IOLAPDataConsumer.GetOLAPDataFromSelection
         Dim od As OLAPData
         Dim l As ArrayList
         Dim fieldName As String
@@ -1736,12 +1736,12 @@ Partial Public Class PerspectiveChart
             l = GetSelectedDatapoints(_gr)
             If l.Count <> 0 Then
                 ' Uses the column dimension at index 0 and skips formula members.
-                fieldName = od.DimensionList.GetDimension(0, DimensionContainer.DimensionType.COLUMN).Dimension
-                hList = od.DimensionList.GetDimension(0, DimensionContainer.DimensionType.COLUMN).Hierarchy
+                fieldName = od.DimensionList.GetDimension(0, DimensionContainer.DimensionType.Col).Dimension
+                hList = od.DimensionList.GetDimension(0, DimensionContainer.DimensionType.Col).Hierarchy
                 od.ClearDimension(fieldName, hList)
                 For Each m As OLAPDataPoint In l
                     If Not od.FormulaList.ExistsByUniqueName(m.UniqueName) Then
-                        od.AddSet(fieldName, hList, m.UniqueName, m.UniqueName, OLAPData.DrillAction.GET_BELOW_SELECTION, m.LevelDepth)
+                        od.AddSet(fieldName, hList, m.UniqueName, m.UniqueName, OLAPData.DrillAction.DrillDown, m.LevelDepth)
                     End If
                 Next
             End If

@@ -637,7 +637,7 @@ Public Class ReportContainer
             arrRep = GetReports()
             For Each rep In arrRep
                 Select Case rep.OlapDataContainer.OLAPContent
-                    Case OLAPConstants.OLAPContent.DHTMLGrid, OLAPConstants.OLAPContent.OWCGrid
+                    Case OLAPConstants.OLAPContent.Spreadsheet, OLAPConstants.OLAPContent.OWCGrid
                         If rep.OlapDataContainer.Content.olapdata.server = server Then
                             bExists = True
                             Exit For
@@ -758,7 +758,7 @@ Public Class ReportContainer
     Private Sub CleanUp(ByVal myReport As Report)
         Try
             'disable tmr if attached to report
-            If myReport.OlapDataContainer.OLAPContent = OLAPConstants.OLAPContent.DHTMLGrid Then
+            If myReport.OlapDataContainer.OLAPContent = OLAPConstants.OLAPContent.Spreadsheet Then
                 ' For DHTMLGrid content the consumer is cast to OLAPGrid; any other type throws
                 ' and is handled below.
                 CType(myReport.OlapDataContainer.Content, OLAPGrid).tmrCleanup.Stop()
@@ -874,18 +874,18 @@ Public Class ReportContainer
             ' Rows must hold exactly one dimension other than Measures, and columns only Measures.
             ' Both axes are always checked, so the user can get a message for each. When an axis
             ' holds more than one dimension its Measures test is skipped.
-            If od.DimensionList.CountDimensions(DimensionContainer.DimensionType.RowsxColumn) > 1 Then
+            If od.DimensionList.CountDimensions(DimensionContainer.DimensionType.Row) > 1 Then
                 MessageBox.Show("The rows axis must contain only one dimension.", "Claudia 2005", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 bValid = False
-            ElseIf od.DimensionList.GetDimension(0, DimensionContainer.DimensionType.RowsxColumn).Dimension = "Measures" Then
+            ElseIf od.DimensionList.GetDimension(0, DimensionContainer.DimensionType.Row).Dimension = "Measures" Then
                 MessageBox.Show("The rows axis cannot contain the 'Measures'-dimension.", "Claudia 2005", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 bValid = False
             End If
 
-            If od.DimensionList.CountDimensions(DimensionContainer.DimensionType.ColumnsxRow) > 1 Then
+            If od.DimensionList.CountDimensions(DimensionContainer.DimensionType.Col) > 1 Then
                 MessageBox.Show("The column axis must contain only one dimension.", "Claudia 2005", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 bValid = False
-            ElseIf od.DimensionList.GetDimension(0, DimensionContainer.DimensionType.ColumnsxRow).Dimension <> "Measures" Then
+            ElseIf od.DimensionList.GetDimension(0, DimensionContainer.DimensionType.Col).Dimension <> "Measures" Then
                 MessageBox.Show("The column axis can only contain the 'Measures'-dimension.", "Claudia 2005", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 bValid = False
             End If
@@ -1378,7 +1378,7 @@ Public Class ReportContainer
                     RaiseEvent ReportAddRequest(Me, evt)
                     ' ReportAddRequest listeners supply evt.Cubes. The rectangle stays set, so in
                     ' free positioning a report added afterwards takes its bounds.
-                    AddReport(evt.Cubes, OLAPConstants.OLAPContent.DHTMLGrid)
+                    AddReport(evt.Cubes, OLAPConstants.OLAPContent.Spreadsheet)
                     'move
                 Case "Move Report"
                     ' The rectangle becomes the new bounds of the selected report and is then

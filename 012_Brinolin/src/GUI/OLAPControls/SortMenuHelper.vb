@@ -44,7 +44,7 @@ Public Class SortMenuHelper
             oMenu.MenuItems.Add(oMenuItem)
 
             oMenuItem = New CustomMenuItem("Sort Ascending (Break Hierarchy)", True)
-            If _olapdata.GetSortDirection() = OLAPData.SortDirection.AscBreak Then oMenuItem.Checked = True
+            If _olapdata.GetSortDirection() = OLAPData.SortDirection.BASC Then oMenuItem.Checked = True
             AddHandler oMenuItem.Click, AddressOf mnuSort_Click
             AddHandler oMenuItem.CheckedEvent, AddressOf mnuSortChecked_Click
             oMenu.MenuItems.Add(oMenuItem)
@@ -56,7 +56,7 @@ Public Class SortMenuHelper
             oMenu.MenuItems.Add(oMenuItem)
 
             oMenuItem = New CustomMenuItem("Sort Descending (Break Hierarchy)", True)
-            If _olapdata.GetSortDirection() = OLAPData.SortDirection.DescBreak Then oMenuItem.Checked = True
+            If _olapdata.GetSortDirection() = OLAPData.SortDirection.BDESC Then oMenuItem.Checked = True
             AddHandler oMenuItem.Click, AddressOf mnuSort_Click
             AddHandler oMenuItem.CheckedEvent, AddressOf mnuSortChecked_Click
             oMenu.MenuItems.Add(oMenuItem)
@@ -64,7 +64,7 @@ Public Class SortMenuHelper
             oMenuItem = New CustomMenuItem("-", True)
 
             oMenuItem = New CustomMenuItem("None", True)
-            If _olapdata.GetSortDirection() = OLAPData.SortDirection.NoSort Then oMenuItem.Checked = True
+            If _olapdata.GetSortDirection() = OLAPData.SortDirection.NONE Then oMenuItem.Checked = True
             AddHandler oMenuItem.Click, AddressOf mnuSort_Click
             AddHandler oMenuItem.CheckedEvent, AddressOf mnuSortChecked_Click
             oMenu.MenuItems.Add(oMenuItem)
@@ -100,13 +100,13 @@ Public Class SortMenuHelper
                 Case "Sort Ascending"
                     If _olapdata.SortDir = OLAPData.SortDirection.Asc Then e.Checked = True
                 Case "Sort Ascending (Break Hierarchy)"
-                    If _olapdata.SortDir = OLAPData.SortDirection.AscBreak Then e.Checked = True
+                    If _olapdata.SortDir = OLAPData.SortDirection.BASC Then e.Checked = True
                 Case "Sort Descending"
                     If _olapdata.SortDir = OLAPData.SortDirection.Desc Then e.Checked = True
                 Case "Sort Descending (Break Hierarchy)"
-                    If _olapdata.SortDir = OLAPData.SortDirection.DescBreak Then e.Checked = True
+                    If _olapdata.SortDir = OLAPData.SortDirection.BDESC Then e.Checked = True
                 Case "None"
-                    If _olapdata.SortDir = OLAPData.SortDirection.NoSort Then e.Checked = True
+                    If _olapdata.SortDir = OLAPData.SortDirection.NONE Then e.Checked = True
             End Select
 
         Catch exp As Exception
@@ -137,13 +137,13 @@ Public Class SortMenuHelper
                 Case "Sort Ascending"
                     _olapdata.SortDir = OLAPData.SortDirection.Asc
                 Case "Sort Ascending (Break Hierarchy)"
-                    _olapdata.SortDir = OLAPData.SortDirection.AscBreak
+                    _olapdata.SortDir = OLAPData.SortDirection.BASC
                 Case "Sort Descending"
                     _olapdata.SortDir = OLAPData.SortDirection.Desc
                 Case "Sort Descending (Break Hierarchy)"
-                    _olapdata.SortDir = OLAPData.SortDirection.DescBreak
+                    _olapdata.SortDir = OLAPData.SortDirection.BDESC
                 Case "None"
-                    _olapdata.SortDir = OLAPData.SortDirection.NoSort
+                    _olapdata.SortDir = OLAPData.SortDirection.NONE
             End Select
 
             ' _content is typed Object, so this call is resolved at run time; content lacking

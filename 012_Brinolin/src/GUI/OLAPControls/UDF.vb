@@ -7,7 +7,7 @@ Namespace GUI.OLAPControls
 ''' refers to one function document-wide. DocumentChanged passes the document as sender.
 ''' </summary>
 Public Class UDF
-    Public Event DocumentChanged(ByVal sender As Object, ByVal e As EventArgs)
+    Public Event DocumentChanged(ByVal sender As Object, ByVal e As UDFEventArgs)
 
     Private _docUDFs As XmlDocument
     Private Const csDocumentName As String = "UDF.xml"
@@ -57,7 +57,7 @@ Public Class UDF
                     DeleteUDF(formula)
                     AddUDF(categoryTo, formula, sFormula, String.Empty, bAdvanced)
 
-                    RaiseEvent DocumentChanged(_docUDFs, New EventArgs(String.Empty))
+                    RaiseEvent DocumentChanged(_docUDFs, New UDFEventArgs(String.Empty))
                 End If
             End If
         Catch ex As Exception
@@ -147,7 +147,7 @@ Public Class UDF
                 exists = Xml.Helper.Helper.AppendNode(oNode, "Category", Nothing)
                 attributes.Add("Name", category)
                 Xml.Helper.Helper.AppendAttribute(exists, attributes)
-                RaiseEvent DocumentChanged(_docUDFs, New EventArgs(String.Empty))
+                RaiseEvent DocumentChanged(_docUDFs, New UDFEventArgs(String.Empty))
             End If
             ' Returns the existing node when the name is already present. The event is raised only
             ' when a category is created.
@@ -177,7 +177,7 @@ Public Class UDF
             If Not exists Is Nothing Then
                 Dim parent As XmlNode = _docUDFs.SelectSingleNode("XML")
                 parent.RemoveChild(exists)
-                RaiseEvent DocumentChanged(_docUDFs, New EventArgs(String.Empty))
+                RaiseEvent DocumentChanged(_docUDFs, New UDFEventArgs(String.Empty))
             End If
         Catch ex As Exception
             Throw New Exception(ex.Message, ex)
@@ -202,7 +202,7 @@ Public Class UDF
                 oNode.InnerText = formula
                 oNode = CType(udf.Attributes.GetNamedItem("Advanced"), XmlAttribute)
                 oNode.InnerText = advanced.ToString
-                RaiseEvent DocumentChanged(_docUDFs, New EventArgs(String.Empty))
+                RaiseEvent DocumentChanged(_docUDFs, New UDFEventArgs(String.Empty))
 
                 ' Re-queried by the new name, which returns the first UDF in document order with
                 ' that name.
@@ -241,7 +241,7 @@ Public Class UDF
             attributes.Add("Advanced", advanced.ToString)
             Xml.Helper.Helper.AppendAttribute(exists, attributes)
 
-            RaiseEvent DocumentChanged(_docUDFs, New EventArgs(String.Empty))
+            RaiseEvent DocumentChanged(_docUDFs, New UDFEventArgs(String.Empty))
 
             udf = ExistsUDF(name)
             Return udf
@@ -258,7 +258,7 @@ Public Class UDF
                 ' The category node is kept even when its last UDF is removed.
                 Dim cat As XmlNode = udf.ParentNode
                 cat.RemoveChild(udf)
-                RaiseEvent DocumentChanged(_docUDFs, New EventArgs(String.Empty))
+                RaiseEvent DocumentChanged(_docUDFs, New UDFEventArgs(String.Empty))
             End If
 
         Catch ex As Exception

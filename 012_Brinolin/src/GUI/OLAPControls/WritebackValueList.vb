@@ -167,7 +167,7 @@ Namespace GUI.OLAPControls
 		''' and the success message is not shown.
 		''' </summary>
 		Private Sub UpdateCube(ByVal grid As GUI.OLAPControls.OLAPGrid)
-            Dim conn As Connection = New ADODB.ConnectionClass
+            Dim conn As ADODB.Connection = New ADODB.ConnectionClass
             Dim command As Command = New ADODB.CommandClass
             Dim dimcon As DimensionContainer
             Dim sb As New Text.StringBuilder
@@ -199,7 +199,7 @@ Namespace GUI.OLAPControls
 
                     ' Add Tuple for all selected Selection dimensions
                     For Each dimcon In grid.OLAPData.DimensionList
-                        If dimcon.DimType = DimensionContainer.DimensionType.SelectionDimension Then
+                        If dimcon.DimType = DimensionContainer.DimensionType.Slicer Then
                             ' A tuple takes one member per dimension, so a selection dimension
                             ' with several members is rejected. With none, it adds nothing.
                             If dimcon.MDXList.Count > 1 Then
@@ -293,7 +293,7 @@ Namespace GUI.OLAPControls
         ''' and its series position.
         ''' </summary>
         Private Sub UpdateCube(ByVal chart As GUI.OLAPControls.OLAPChart)
-            Dim conn As Connection = New ADODB.ConnectionClass
+            Dim conn As ADODB.Connection = New ADODB.ConnectionClass
             Dim command As Command = New ADODB.CommandClass
             Dim dimcon As DimensionContainer
             Dim sb As New Text.StringBuilder
@@ -325,7 +325,7 @@ Namespace GUI.OLAPControls
 
                     ' Add Tuple for all selected Selection dimensions
                     For Each dimcon In chart.OLAPData.DimensionList
-                        If dimcon.DimType = DimensionContainer.DimensionType.SelectionDimension Then
+                        If dimcon.DimType = DimensionContainer.DimensionType.Slicer Then
                             If dimcon.MDXList.Count > 1 Then
                                 Throw New Exception("More than one member is chosen in dimension " + dimcon.Dimension + ".This is not allowed.")
                             End If

@@ -4,7 +4,7 @@ Imports Brinolin.OLAP.Data
 Imports Brinolin.OLAP.Constants
 Imports System.IO
 Imports System.Xml
-Imports Brinolin.GUI.OLAPControls.ClientHelper
+Imports Brinolin.GUI.Controls
 Imports Dundas.Charting.WinControl
 Imports Brinolin.GUI
 
@@ -282,7 +282,7 @@ Partial Public Class frmChartOptions
     End Sub
 
     ''' <summary>
-    ''' Pie, Cylinder and Polar form one group and every other type forms the other. Mixing the
+    ''' Pie and Polar form one group and every other type forms the other. Mixing the
     ''' groups returns False, so 2 Pie series plus 1 Line series gives False. No series, or all
     ''' series in one group, gives True.
     ''' </summary>
@@ -295,7 +295,7 @@ Partial Public Class frmChartOptions
             For Each ser As Dundas.Charting.WinControl.Series In _OLAPChart.Series
                 Dim ss As ChartSeriesSettings = _chartSettingsGrid.GetSeriesSettings(ser.Name)
                 Select Case ss.chartType
-                    Case OLAPChartType.Pie, OLAPChartType.Cylinder, OLAPChartType.Polar
+                    Case SeriesChartType.Pie, SeriesChartType.Polar
                         countAxis1 = countAxis1 + 1
                     Case Else
                         countAxis2 = countAxis2 + 1

@@ -172,6 +172,88 @@ Namespace GUI.OLAPControls
 
 		End Sub
 
+		''' <summary>
+		''' Copies the report (all of it when "Copy all data" is checked, otherwise the selected
+		''' cells) as comma or tab separated text, an HTML table or XML, to the clipboard or, with
+		''' "Save to file", to a file the user picks. Header cells hold the member names and the
+		''' other cells the formatted values of the grid's cellset.
+		''' </summary>
+		Public Sub CopyReport(ByVal format As CopyAs)
+			Dim cs As ADOMD.Cellset = grid.CellSet
+			Dim r1, c1, r2, c2, r, c As Integer
+			Dim sb As New System.Text.StringBuilder
+			Dim xml As New XmlDocument
+			Dim xmlRow As XmlElement
+			Dim sText As String
+			If chkCopyEntire.Checked Then
+				r1 = 1
+				c1 = 0
+				r2 = grid.Rows.Fixed - 1 + cs.Axes(0).Positions.Count
+				c2 = grid.Cols.Fixed - 1 + cs.Axes(1).Positions.Count
+			Else
+				r1 = Math.Max(grid.Selection.r1, 1)
+				c1 = grid.Selection.c1
+				r2 = grid.Selection.r2
+				c2 = grid.Selection.c2
+			End If
+			xml.AppendChild(xml.CreateElement("Report"))
+			If format = CopyAs.HTMLTable Then sb.Append("<table border=""1"">" & vbCrLf)
+			For r = r1 To r2
+				If format = CopyAs.HTMLTable Then sb.Append("<tr>")
+				xmlRow = xml.CreateElement("Row")
+				xml.DocumentElement.AppendChild(xmlRow)
+				For c = c1 To c2
+					sText = GetCellText(cs, r, c)
+					Select Case format
+						Case CopyAs.CommaSeparated
+							If c > c1 Then sb.Append(",")
+							If sText.IndexOfAny(New Char() {","c, """"c, ControlChars.Cr, ControlChars.Lf}) >= 0 Then sText = """" & sText.Replace("""", """""") & """"
+							sb.Append(sText)
+						Case CopyAs.TabSeparated
+							If c > c1 Then sb.Append(ControlChars.Tab)
+							sb.Append(sText)
+						Case CopyAs.HTMLTable
+							If r < grid.Rows.Fixed Or c < grid.Cols.Fixed Then
+								sb.Append("<th>" & System.Net.WebUtility.HtmlEncode(sText) & "</th>")
+							Else
+								sb.Append("<td align=""right"">" & System.Net.WebUtility.HtmlEncode(sText) & "</td>")
+							End If
+						Case CopyAs.XML
+							xmlRow.AppendChild(xml.CreateElement("Cell")).InnerText = sText
+					End Select
+				Next
+				If format = CopyAs.HTMLTable Then sb.Append("</tr>")
+				If format <> CopyAs.XML Then sb.Append(vbCrLf)
+			Next
+			If format = CopyAs.HTMLTable Then sb.Append("</table>" & vbCrLf)
+			If format = CopyAs.XML Then sb.Append(xml.OuterXml)
+			If chkSaveToFile.Checked Then
+				' File extensions in the order of CopyAs: TabSeparated, CommaSeparated, HTMLTable, XML.
+				Dim sExtensions() As String = {"txt", "csv", "htm", "xml"}
+				SaveToFile(sb.ToString(), sExtensions(format))
+			Else
+				Clipboard.SetDataObject(sb.ToString(), True)
+			End If
+		End Sub
+
+		''' <summary>
+		''' Text of grid cell (row, col): row 0 is the function row, rows 1 to Rows.Fixed - 1 the
+		''' column-axis members and columns 0 to Cols.Fixed - 1 the row-axis members.
+		''' </summary>
+		Private Function GetCellText(ByVal cs As ADOMD.Cellset, ByVal row As Integer, ByVal col As Integer) As String
+			Dim m As ADOMD.Member
+			If row < grid.Rows.Fixed And col < grid.Cols.Fixed Then
+				Return String.Empty
+			ElseIf row < grid.Rows.Fixed Then
+				m = cs.Axes(1).Positions(col - grid.Cols.Fixed).Members(row - 1)
+			ElseIf col < grid.Cols.Fixed Then
+				m = cs.Axes(0).Positions(row - grid.Rows.Fixed).Members(col)
+			Else
+				Return Convert.ToString(cs.Item(row - grid.Rows.Fixed, col - grid.Cols.Fixed).FormattedValue)
+			End If
+			Return grid.OLAPData.MemberNameList.GetMemberName(m.Caption, m.UniqueName)
+		End Function
+
 #End Region
 
 	End Class

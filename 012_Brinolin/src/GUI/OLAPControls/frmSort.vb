@@ -31,24 +31,24 @@ Public Class frmSort
         Try
             Dim dir As OLAPData.SortDirection = _od.GetSortDirection
             Select Case dir
-                Case OLAPData.SortDirection.AscKeep
+                Case OLAPData.SortDirection.ASC
                     cmbOrderDirection.SelectedItem = "Ascending"
                     chkKeepOrdering.Checked = True
-                Case OLAPData.SortDirection.AscBreak
+                Case OLAPData.SortDirection.BASC
                     cmbOrderDirection.SelectedItem = "Ascending"
                     chkKeepOrdering.Checked = False
-                Case OLAPData.SortDirection.DescKeep
+                Case OLAPData.SortDirection.DESC
                     cmbOrderDirection.SelectedItem = "Descending"
                     chkKeepOrdering.Checked = True
-                Case OLAPData.SortDirection.DescBreak
+                Case OLAPData.SortDirection.BDESC
                     cmbOrderDirection.SelectedItem = "Descending"
                     chkKeepOrdering.Checked = False
-                Case OLAPData.SortDirection.NoSort
+                Case OLAPData.SortDirection.NONE
                     cmbOrderDirection.SelectedItem = "None"
                     chkKeepOrdering.Checked = False
             End Select
             ' Under NoSort the stored tuple is not shown, so the box starts empty.
-            If _od.GetSortDirection <> OLAPData.SortDirection.NoSort Then
+            If _od.GetSortDirection <> OLAPData.SortDirection.NONE Then
                 txtTuple.Text = _od.SortTuple
             Else
                 txtTuple.Text = String.Empty
@@ -118,15 +118,15 @@ Public Class frmSort
             ' The tuple is stored even when the direction is None.
             _od.SortTuple = txtTuple.Text
             If cmbOrderDirection.SelectedItem = "Ascending" And chkKeepOrdering.Checked = True Then
-                _od.SetSortDirection(OLAPData.SortDirection.AscKeep)
+                _od.SetSortDirection(OLAPData.SortDirection.ASC)
             ElseIf cmbOrderDirection.SelectedItem = "Descending" And chkKeepOrdering.Checked = True Then
-                _od.SetSortDirection(OLAPData.SortDirection.DescKeep)
+                _od.SetSortDirection(OLAPData.SortDirection.DESC)
             ElseIf cmbOrderDirection.SelectedItem = "Ascending" And chkKeepOrdering.Checked = False Then
-                _od.SetSortDirection(OLAPData.SortDirection.AscBreak)
+                _od.SetSortDirection(OLAPData.SortDirection.BASC)
             ElseIf cmbOrderDirection.SelectedItem = "Descending" And chkKeepOrdering.Checked = False Then
-                _od.SetSortDirection(OLAPData.SortDirection.DescBreak)
+                _od.SetSortDirection(OLAPData.SortDirection.BDESC)
             ElseIf cmbOrderDirection.SelectedItem = "None" Then
-                _od.SetSortDirection(OLAPData.SortDirection.NoSort)
+                _od.SetSortDirection(OLAPData.SortDirection.NONE)
             End If
 
             ' Runs the query once to check the new settings; the cellset is not used.
@@ -136,7 +136,7 @@ Public Class frmSort
                 MessageBox.Show("There is an error in the query:" & ControlChars.NewLine & ControlChars.NewLine & ex.GetBaseException().Message, "Claudia 2005", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 ' After a failed query the direction falls back to NoSort while the new tuple
                 ' stays stored.
-                _od.SortDir = OLAPData.SortDirection.NoSort
+                _od.SortDir = OLAPData.SortDirection.NONE
                 Exit Sub
             End Try
 

@@ -109,7 +109,7 @@ Namespace GUI.OLAPControls.Axes
                     If droppedDimension.Owner.GetType IsNot GetType(Rows) Then
                         drgevent.Effect = DragDropEffects.None
                     Else
-                        Dim dimName As String = droppedDimension.UniqueName
+                        Dim dimName As String = droppedDimension.d
                         Dim fromIndex As Integer = _
                           CType(droppedDimension.Owner.layoutmanager, LayoutManager).Rows.DimensionList.IndexOf(droppedDimension)
                         ' The target is the last existing index. With two dimensions already on
@@ -117,7 +117,7 @@ Namespace GUI.OLAPControls.Axes
                         Dim toIndex As Integer = _dimensionList.Count - 1
                         ' The LayoutManager of the dimension's owner performs the move from Rows
                         ' to Columns, using the source index read from the Rows list.
-                        CType(droppedDimension.Owner.layoutmanager, LayoutManager).MoveDimension(OLAP.Constants.OLAPConstants.Axis.Rows, OLAP.Constants.OLAPConstants.Axis.Columns, fromIndex, toIndex, False)
+                        CType(droppedDimension.Owner.layoutmanager, LayoutManager).MoveDimension(OLAP.Constants.OLAPConstants.Axis.Row, OLAP.Constants.OLAPConstants.Axis.Column, fromIndex, toIndex, False)
                     End If
 
                 Else
@@ -181,10 +181,10 @@ Namespace GUI.OLAPControls.Axes
                 End If
 
                 If Not currItem.Checked Then
-                    _layoutManager.AddDimension(OLAP.Constants.OLAPConstants.Axis.Columns, dimName, levUniqueName)
+                    _layoutManager.AddDimension(OLAP.Constants.OLAPConstants.Axis.Column, dimName, levUniqueName)
                 Else
-                    _layoutManager.RemoveDimension(OLAP.Constants.OLAPConstants.Axis.Columns, dimName, levUniqueName, MouseButtons.None)
-                    _layoutManager.RemoveDimension(OLAP.Constants.OLAPConstants.Axis.Rows, dimName, levUniqueName, MouseButtons.None)
+                    _layoutManager.RemoveDimension(OLAP.Constants.OLAPConstants.Axis.Column, dimName, levUniqueName, MouseButtons.None)
+                    _layoutManager.RemoveDimension(OLAP.Constants.OLAPConstants.Axis.Row, dimName, levUniqueName, MouseButtons.None)
                 End If
 
             Catch Excep As System.Exception

@@ -110,7 +110,7 @@ Namespace GUI.OLAPControls.Axes
                     If droppedDimension.Owner.GetType IsNot GetType(Cols) Then
                         drgevent.Effect = DragDropEffects.None
                     Else
-                        Dim dimName As String = droppedDimension.UniqueName
+                        Dim dimName As String = droppedDimension.d
                         ' This is the index of the last current entry. With three dimensions
                         ' already on rows, toIndex is 2; with none, it is -1.
                         Dim toIndex As Integer = _dimensionList.Count - 1
@@ -118,7 +118,7 @@ Namespace GUI.OLAPControls.Axes
                                    CType(droppedDimension.Owner.layoutmanager, LayoutManager).Cols.DimensionList.IndexOf(droppedDimension)
                         ' The move is delegated to the owner's LayoutManager, from the Columns
                         ' axis to the Rows axis, using the source position found just above.
-                        CType(droppedDimension.Owner.layoutmanager, LayoutManager).MoveDimension(OLAP.Constants.OLAPConstants.Axis.Columns, OLAP.Constants.OLAPConstants.Axis.Rows, fromIndex, toIndex, False)
+                        CType(droppedDimension.Owner.layoutmanager, LayoutManager).MoveDimension(OLAP.Constants.OLAPConstants.Axis.Column, OLAP.Constants.OLAPConstants.Axis.Row, fromIndex, toIndex, False)
                     End If
 
                 Else
@@ -181,10 +181,10 @@ Namespace GUI.OLAPControls.Axes
                 End If
 
                 If Not currItem.Checked Then
-                    _layoutManager.AddDimension(OLAP.Constants.OLAPConstants.Axis.Rows, dimName, levUniqueName)
+                    _layoutManager.AddDimension(OLAP.Constants.OLAPConstants.Axis.Row, dimName, levUniqueName)
                 Else
-                    _layoutManager.RemoveDimension(OLAP.Constants.OLAPConstants.Axis.Rows, dimName, levUniqueName, MouseButtons.None)
-                    _layoutManager.RemoveDimension(OLAP.Constants.OLAPConstants.Axis.Columns, dimName, levUniqueName, MouseButtons.None)
+                    _layoutManager.RemoveDimension(OLAP.Constants.OLAPConstants.Axis.Row, dimName, levUniqueName, MouseButtons.None)
+                    _layoutManager.RemoveDimension(OLAP.Constants.OLAPConstants.Axis.Column, dimName, levUniqueName, MouseButtons.None)
                 End If
             Catch Excep As System.Exception
                 ClientHelper.HandleException(Excep)
