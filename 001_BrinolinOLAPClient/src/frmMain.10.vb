@@ -266,8 +266,7 @@ Partial Public Class frmMain
     Try
       If IsProjectOpen() Then
         If IsReportSelected() Then
-          ' "ReportDesigner" content is stored as OLAPContent.Sheet.
-          If _frmProject.reportContainer.SelectedReport.OlapDataContainer.OLAPContent = OLAPConstants.OLAPContent.Spreadsheet Then
+          If _frmProject.reportContainer.SelectedReport.OlapDataContainer.OLAPContent = OLAPConstants.OLAPContent.ReportDesigner Then
             Return True
           Else
             Return False
@@ -294,7 +293,7 @@ Partial Public Class frmMain
         If IsReportSelected() Then
           ' When no project or report is open this returns False, just as
           ' IsSelectedReportReportDesigner does, so the two are not simply each other's negation.
-          If _frmProject.reportContainer.SelectedReport.OlapDataContainer.OLAPContent = OLAPConstants.OLAPContent.Spreadsheet Then
+          If _frmProject.reportContainer.SelectedReport.OlapDataContainer.OLAPContent = OLAPConstants.OLAPContent.ReportDesigner Then
             Return False
           Else
             Return True
@@ -319,7 +318,7 @@ Partial Public Class frmMain
     Try
       If IsProjectOpen() Then
         If IsReportSelected() Then
-          If _frmProject.reportContainer.SelectedReport.OlapDataContainer.OLAPContent = OLAPConstants.OLAPContent.ReportDesigner Then
+          If _frmProject.reportContainer.SelectedReport.OlapDataContainer.OLAPContent = OLAPConstants.OLAPContent.Chart Then
             Return True
           Else
             Return False
@@ -346,7 +345,7 @@ Partial Public Class frmMain
       If IsProjectOpen() Then
         If IsReportSelected() Then
           Select Case _frmProject.reportContainer.SelectedReport.OlapDataContainer.OLAPContent
-            Case OLAPConstants.OLAPContent.ReportDesigner, _
+            Case OLAPConstants.OLAPContent.Chart, _
                  OLAPConstants.OLAPContent.Chart, _
                  OLAPConstants.OLAPContent.Spreadsheet, _
                  OLAPConstants.OLAPContent.Textbox, _
@@ -392,7 +391,7 @@ Partial Public Class frmMain
       If IsProjectOpen() Then
         If IsReportSelected() Then
           Select Case _frmProject.reportContainer.SelectedReport.OlapDataContainer.OLAPContent
-            Case OLAPConstants.OLAPContent.Spreadsheet, OLAPConstants.OLAPContent.ReportDesigner
+            Case OLAPConstants.OLAPContent.Spreadsheet, OLAPConstants.OLAPContent.Chart
               Return True
             Case Else
               Return False
@@ -419,7 +418,7 @@ Partial Public Class frmMain
         If IsReportSelected() Then
           Select Case _frmProject.reportContainer.SelectedReport.OlapDataContainer.OLAPContent
             ' Accepts exactly the same kinds as IsSelectedReportWriteback.
-            Case OLAPConstants.OLAPContent.Spreadsheet, OLAPConstants.OLAPContent.ReportDesigner
+            Case OLAPConstants.OLAPContent.Spreadsheet, OLAPConstants.OLAPContent.Chart
               Return True
             Case Else
               Return False

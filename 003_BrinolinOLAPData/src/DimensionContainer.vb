@@ -166,6 +166,7 @@ Public Class DimensionContainer
     End Function
 
 #Region "Properties"
+    <XmlElement(GetType(MDXSet))> _
     Public Property MDXList() As MDXList
         Get
             Return _MDXList

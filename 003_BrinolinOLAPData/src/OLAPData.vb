@@ -1049,6 +1049,7 @@ Partial Public Class OLAPData
         End Try
     End Sub
 
+    <XmlElement(GetType(DimensionContainer))> _
     Public Property [DimensionList]() As DimensionList
 
         Get
@@ -1089,6 +1090,7 @@ Partial Public Class OLAPData
         End Set
     End Property
 
+    <XmlElement(GetType(Formula))> _
     Public Property [FormulaList]() As FormulaList
         Get
             Return _formulaList
@@ -1361,6 +1363,7 @@ Partial Public Class OLAPData
         End Set
     End Property
 
+    <XmlElement(GetType(_Property))> _
     Public Property [PropertyList]() As PropertyList
         Get
             Return _propertyList

@@ -58,6 +58,46 @@ Public Class frmOfficeExport
     Return _officeGrid
   End Function
 
+  ''' <summary>
+  ''' One item per checked grid row whose report holds data, in grid order. An Excel item gets a
+  ''' fresh cellset of the report, because the export closes it; a Powerpoint item gets a picture of
+  ''' the report saved under _sPath.
+  ''' </summary>
+  Public Function GetOfficeExportList() As OfficeExportList
+    Try
+      Dim officeExportList As New OfficeExportList(_officeGrid.GetDisplayModel)
+      Dim rpt As Report
+      Dim i As Integer
+      officeExportList.ExistingFile = Me.optExistingFile.Checked
+      officeExportList.OfficeFile = Me.txtFile.Text
+      For i = 1 To _officeGrid.Rows.Count - 1
+        For Each rpt In _reports
+          If CBool(_officeGrid.GetData(i, 0)) AndAlso rpt.Text = CStr(_officeGrid.GetData(i, 1)) AndAlso CanBeExported(rpt) Then
+            If officeExportList.OfficeApp = OfficeExportHelper.OfficeApp.Excel Then
+              Dim od As OLAPData = rpt.OlapDataContainer.Content.OLAPData
+              Dim xlExport As New ExcelExport(od, MDXBuilder.GETOLAPData(od, False), _officeGrid.GetData(i, 3), _officeGrid.GetData(i, 4), _officeGrid.GetData(i, 5))
+              xlExport.Report = rpt.Text
+              officeExportList.Add(xlExport)
+            Else
+              Dim ppExport As New PowerpointExport(_sPath & "OfficeExport" & i & ".png", _officeGrid.GetData(i, 3), rpt.OlapDataContainer.OLAPContent <> OLAPConstants.OLAPContent.Spreadsheet)
+              ppExport.Report = rpt.Text
+              ' The grid saves its whole layout; charts and gauges save as drawn.
+              If ppExport.ChartPicture Then
+                rpt.OlapDataContainer.Content.SaveAsImage(ppExport.ImagePath, Dundas.Charting.WinControl.ChartImageFormat.Png)
+              Else
+                rpt.OlapDataContainer.Content.SaveAsImage(ppExport.ImagePath)
+              End If
+              officeExportList.Add(ppExport)
+            End If
+          End If
+        Next
+      Next
+      Return officeExportList
+    Catch ex As Exception
+      Throw New Exception(ex.Message, ex)
+    End Try
+  End Function
+
   Private Sub AddNamedExportLists()
     Try
       _officeFactory.Sort()

@@ -19,9 +19,10 @@ Public Class PresentationImageGrid
             .Cols(0).AllowEditing = False
             .Cols(0).Width = 120
             .Cols(1).Width = 220
-            ' The ellipsis button of the last column raises CellButtonClick.
+            ' The ellipsis button shown in every row of the last column raises CellButtonClick.
             .Cols(2).ComboList = "..."
             .Cols(2).Width = 24
+            .ShowButtons = C1.Win.C1FlexGrid.ShowButtonsEnum.Always
             .AllowDragging = C1.Win.C1FlexGrid.AllowDraggingEnum.None
             .AllowResizing = C1.Win.C1FlexGrid.AllowResizingEnum.Columns
         End With

@@ -333,7 +333,7 @@ Namespace ADODB
         End Function
 
         Private Function Here() As String
-            Return Path.GetDirectoryName(GetType(CubeFiles).Assembly.Location)
+            Return Path.GetDirectoryName(New Uri(GetType(CubeFiles).Assembly.CodeBase).LocalPath)
         End Function
 
         Private Function Resolve(ByVal server As String) As List(Of String)

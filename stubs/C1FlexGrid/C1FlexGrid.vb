@@ -50,7 +50,7 @@ Namespace C1.Win.C1FlexGrid
         Private _row As Integer = -1, _col As Integer = -1, _rowSel As Integer = -1, _colSel As Integer = -1
         Private _redraw As Boolean = True
         Private _initDepth As Integer
-        Private _editing, _finishing, _selecting As Boolean
+        Private _editing, _finishing, _selecting, _painting As Boolean
         Private _editRow, _editCol As Integer
         Private _sizeCol As Integer = -1, _sizing As Boolean, _sizeX, _sizeW As Integer
         Private _downRow As Integer = -1, _downCol As Integer = -1
@@ -354,8 +354,9 @@ Namespace C1.Win.C1FlexGrid
 
 #Region " Layout "
 
+        ''' <summary>Repaints later, unless painting is suspended or in progress (a value set while a cell paints does not start another paint).</summary>
         Friend Sub Repaint()
-            If _redraw AndAlso _initDepth = 0 Then Invalidate()
+            If _redraw AndAlso _initDepth = 0 AndAlso Not _painting Then Invalidate()
         End Sub
 
         Friend Sub LayoutChanged()
@@ -379,8 +380,9 @@ Namespace C1.Win.C1FlexGrid
 
         ''' <summary>Applies a node's Collapsed state to the rows below it.</summary>
         Friend Sub ApplyTree(index As Integer)
+            If index < 0 Then Return
             Dim level As Integer = LevelOf(index)
-            If index < 0 OrElse level = Integer.MaxValue Then Return
+            If level = Integer.MaxValue Then Return
             Dim self As Row = _rows(index)
             Dim hideBelow As Integer = If(self.TreeHidden OrElse self.Node.Collapsed, level, Integer.MaxValue)
             For j As Integer = index + 1 To _rows.Count - 1
@@ -931,20 +933,25 @@ Namespace C1.Win.C1FlexGrid
         Private Sub PaintCells(g As Graphics, rows As List(Of Band), cols As List(Of Band), area As Rectangle)
             Dim fixH As Integer = rows.Where(Function(b) b.Fixed).Sum(Function(b) b.Size)
             Dim fixW As Integer = cols.Where(Function(b) b.Fixed).Sum(Function(b) b.Size)
-            For ri As Integer = 0 To rows.Count - 1
-                For ci As Integer = 0 To cols.Count - 1
-                    Dim m As CellRange = MergeAt(rows, cols, ri, ci)
-                    If m.r1 <> ri OrElse m.c1 <> ci Then Continue For
-                    Dim rb As Band = rows(ri), cb As Band = cols(ci)
-                    Dim bounds As New Rectangle(cb.Pos, rb.Pos, cols(m.c2).Pos + cols(m.c2).Size - cb.Pos, rows(m.r2).Pos + rows(m.r2).Size - rb.Pos)
-                    Dim part As Rectangle = Rectangle.FromLTRB(If(cb.Fixed, 0, fixW), If(rb.Fixed, 0, fixH), If(cb.Fixed, fixW, area.Right), If(rb.Fixed, fixH, area.Bottom))
-                    g.SetClip(Rectangle.Intersect(bounds, part))
-                    Dim e As New OwnerDrawCellEventArgs(Me, g, rb.Index, cb.Index, bounds, StyleOf(rb.Index, cb.Index))
-                    If DrawMode = DrawModeEnum.OwnerDraw Then OnOwnerDrawCell(Me, e)
-                    If Not e.Handled Then e.DrawCell(DrawCellFlags.All)
+            _painting = True
+            Try
+                For ri As Integer = 0 To rows.Count - 1
+                    For ci As Integer = 0 To cols.Count - 1
+                        Dim m As CellRange = MergeAt(rows, cols, ri, ci)
+                        If m.r1 <> ri OrElse m.c1 <> ci Then Continue For
+                        Dim rb As Band = rows(ri), cb As Band = cols(ci)
+                        Dim bounds As New Rectangle(cb.Pos, rb.Pos, cols(m.c2).Pos + cols(m.c2).Size - cb.Pos, rows(m.r2).Pos + rows(m.r2).Size - rb.Pos)
+                        Dim part As Rectangle = Rectangle.FromLTRB(If(cb.Fixed, 0, fixW), If(rb.Fixed, 0, fixH), If(cb.Fixed, fixW, area.Right), If(rb.Fixed, fixH, area.Bottom))
+                        g.SetClip(Rectangle.Intersect(bounds, part))
+                        Dim e As New OwnerDrawCellEventArgs(Me, g, rb.Index, cb.Index, bounds, StyleOf(rb.Index, cb.Index))
+                        If DrawMode = DrawModeEnum.OwnerDraw Then OnOwnerDrawCell(Me, e)
+                        If Not e.Handled Then e.DrawCell(DrawCellFlags.All)
+                    Next
                 Next
-            Next
-            g.ResetClip()
+            Finally
+                _painting = False
+                g.ResetClip()
+            End Try
         End Sub
 
         ''' <summary>

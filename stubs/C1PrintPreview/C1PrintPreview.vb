@@ -49,7 +49,7 @@ Namespace C1.Win.C1PrintPreview
             End Set
         End Property
 
-        ''' <summary>"color:..;landscape:..;margins:l,t,r,b;papersize:w,h,..": only the paper size is read, for documents whose printer gives none.</summary>
+        ''' <summary>"color:..;landscape:..;margins:l,t,r,b;papersize:w,h,..": read only where the printer settings cannot give the page (see PaperOf).</summary>
         Public Property C1DPageSettings As String
 
         Public ReadOnly Property NavigationBar As NavigationBar
@@ -111,7 +111,11 @@ Namespace C1.Win.C1PrintPreview
             _thumbImages.Images.Clear()
             _nav.ThumbnailsView.Items.Clear()
             For i As Integer = 0 To pages.Count - 1
-                _thumbImages.Images.Add(New Bitmap(pages(i), _thumbImages.ImageSize))
+                Dim thumb As New Bitmap(pages(i), _thumbImages.ImageSize)
+                Using g As Graphics = Graphics.FromImage(thumb)
+                    g.DrawRectangle(Pens.Gray, 0, 0, thumb.Width - 1, thumb.Height - 1)
+                End Using
+                _thumbImages.Images.Add(thumb)
                 _nav.ThumbnailsView.Items.Add((i + 1).ToString(CultureInfo.CurrentCulture), i)
             Next
             If pages.Count > 0 Then ShowStatus()
@@ -127,8 +131,8 @@ Namespace C1.Win.C1PrintPreview
                     Dim q As New QueryPageSettingsEventArgs(CType(doc.DefaultPageSettings.Clone(), PageSettings))
                     Raise(doc, "OnQueryPageSettings", q)
                     Dim ps As PageSettings = q.PageSettings
-                    Dim paper As Size = PaperOf(ps)
-                    Dim m As Margins = ps.Margins
+                    Dim m As Margins = Nothing
+                    Dim paper As Size = PaperOf(ps, m)
                     Dim page As New Bitmap(paper.Width, paper.Height)
                     page.SetResolution(100, 100)
                     Using g As Graphics = Graphics.FromImage(page)
@@ -150,19 +154,24 @@ Namespace C1.Win.C1PrintPreview
             GetType(PrintDocument).GetMethod(stepName, BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(doc, New Object() {e})
         End Sub
 
-        ''' <summary>Paper size in 1/100 inch, turned for landscape; from C1DPageSettings (or Letter) when no printer gives one.</summary>
-        Private Function PaperOf(ps As PageSettings) As Size
-            Dim paper As Size
+        ''' <summary>
+        ''' Paper size (1/100 inch, turned for landscape) and margins of a page. Where the printer
+        ''' settings cannot answer (Mono with no printer installed) they come from C1DPageSettings,
+        ''' else portrait Letter with 1 inch margins.
+        ''' </summary>
+        Private Function PaperOf(ps As PageSettings, ByRef margins As Margins) As Size
+            Dim paper As Size, landscape As Boolean
             Try
                 paper = New Size(ps.PaperSize.Width, ps.PaperSize.Height)
-            Catch ex As InvalidPrinterException
-                Dim m As Match = Regex.Match(If(C1DPageSettings, ""), "papersize:(\d+),(\d+)")
-                paper = If(m.Success, New Size(CInt(m.Groups(1).Value), CInt(m.Groups(2).Value)), New Size(850, 1100))
-            End Try
-            Dim landscape As Boolean
-            Try
                 landscape = ps.Landscape
+                margins = ps.Margins
             Catch ex As InvalidPrinterException
+                Dim text As String = If(C1DPageSettings, "")
+                Dim m As Match = Regex.Match(text, "papersize:(\d+),(\d+)")
+                paper = If(m.Success, New Size(CInt(m.Groups(1).Value), CInt(m.Groups(2).Value)), New Size(850, 1100))
+                landscape = text.Contains("landscape:True")
+                m = Regex.Match(text, "margins:(\d+),(\d+),(\d+),(\d+)")
+                margins = If(m.Success, New Margins(CInt(m.Groups(1).Value), CInt(m.Groups(3).Value), CInt(m.Groups(2).Value), CInt(m.Groups(4).Value)), New Margins(100, 100, 100, 100))
             End Try
             Return If(landscape, New Size(paper.Height, paper.Width), paper)
         End Function

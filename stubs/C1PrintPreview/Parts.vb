@@ -61,7 +61,7 @@ Namespace C1.Win.C1PrintPreview
     ''' <summary>Left-hand bar holding the outline and the page thumbnails.</summary>
     Public Class NavigationBar
         Inherits Panel
-        Private ReadOnly _outline As New OutlineView With {.Dock = DockStyle.Fill}
+        Private ReadOnly _outline As New OutlineView With {.Dock = DockStyle.Fill, .Visible = False}
         Private ReadOnly _thumbs As New ThumbnailsView With {.Dock = DockStyle.Fill}
 
         Public Sub New()

@@ -1,6 +1,6 @@
 ' Stand-in for the Dundas Chart for WinForms library (Dundas.Charting.WinControl), written from how this
 ' program calls it: a plain GDI+ picture of what the program put into the chart (titles, legend, areas with
-' axes, and a mark per data point: columns/bars, lines, points, areas or pie slices by chart type). It also
+' axes, and a mark per data point: columns/bars, lines, points, areas, pie slices or polar points by chart type). It also
 ' records where everything was drawn, for HitTest and the axis/coordinate conversions.
 Imports System.Drawing.Drawing2D
 Imports System.IO
@@ -158,6 +158,10 @@ Namespace Dundas.Charting.WinControl
             Dim pie As Series = list.FirstOrDefault(Function(s) IsPie(s.Type))
             If pie IsNot Nothing Then
                 DrawPie(a, r, pie, list.IndexOf(pie))
+                Return
+            End If
+            If list.Any(Function(s) s.Type = SeriesChartType.Polar) Then
+                DrawPolar(a, r, list)
                 Return
             End If
 
@@ -345,10 +349,54 @@ Namespace Dundas.Charting.WinControl
             AddHit(RectangleF.Inflate(rc, 1, 1), PointHit(a, s, i))
         End Sub
 
-        Private Sub DrawPie(a As ChartArea, r As RectangleF, s As Series, si As Integer)
+        ''' <summary>The square, 80% of the area's smaller side, that a pie or polar chart fills; it becomes the inner plot.</summary>
+        Private Shared Function RoundPlot(a As ChartArea, r As RectangleF) As RectangleF
             Dim d As Single = Math.Min(r.Width, r.Height) * 0.8F
             Dim pr As New RectangleF(r.X + (r.Width - d) / 2, r.Y + (r.Height - d) / 2, d, d)
             If a.InnerPlotPosition.Auto Then a.InnerPlotPosition.SetAuto(New RectangleF((pr.X - r.X) * 100 / r.Width, (pr.Y - r.Y) * 100 / r.Height, d * 100 / r.Width, d * 100 / r.Height))
+            Return pr
+        End Function
+
+        ''' <summary>Polar series: the angle is the X value in degrees clockwise from the top (indexed points spread evenly), the distance from the centre follows Y on the AxisY scale.</summary>
+        Private Sub DrawPolar(a As ChartArea, r As RectangleF, list As List(Of Series))
+            Dim pr As RectangleF = RoundPlot(a, r)
+            Dim c As New PointF(pr.X + pr.Width / 2, pr.Y + pr.Height / 2)
+            Dim polar As List(Of Series) = list.Where(Function(s) s.Type = SeriesChartType.Polar).ToList
+            SetScale(a.AxisY, polar.SelectMany(Function(s) s.Points.Select(Function(p) p.YValues(0))).Concat({0.0}), 0)
+            a.AxisY.Vertical = True : a.AxisY.PixFrom = c.Y : a.AxisY.PixTo = pr.Y
+            _g.DrawEllipse(Pens.DimGray, pr)
+            For Each v As Double In Ticks(a.AxisY.ScaleMin, a.AxisY.ScaleMax, a.AxisY.ScaleStep)
+                Dim rr As Single = c.Y - a.AxisY.ToPixel(v)
+                If rr <= 0 Then Continue For
+                _g.DrawEllipse(Pens.LightGray, c.X - rr, c.Y - rr, rr * 2, rr * 2)
+                _g.DrawString(FormatValue(v, a.AxisY.LabelStyle.Format), a.AxisY.LabelStyle.Font, Brushes.DimGray, c.X + 2, c.Y - rr)
+            Next
+            For Each s As Series In polar
+                Dim si As Integer = list.IndexOf(s), n As Integer = s.Points.Count
+                Dim indexed As Boolean = s.Points.All(Function(p) p.XValue = 0)
+                Dim pts(n - 1) As PointF
+                For i As Integer = 0 To n - 1
+                    Dim rr As Single = Math.Max(0, c.Y - a.AxisY.ToPixel(s.Points(i).YValues(0)))
+                    Dim ang As Double = If(indexed, i * 360.0 / n, s.Points(i).XValue) * Math.PI / 180
+                    pts(i) = New PointF(c.X + rr * CSng(Math.Sin(ang)), c.Y - rr * CSng(Math.Cos(ang)))
+                Next
+                If n > 1 Then
+                    Using pen As New Pen(SeriesColor(s, si), Math.Max(1, s.BorderWidth))
+                        _g.DrawPolygon(pen, pts)
+                    End Using
+                End If
+                For i As Integer = 0 To n - 1
+                    Dim m As Single = Math.Max(2, s.Points(i).MarkerSize)
+                    DrawMark(a, s, si, i, New RectangleF(pts(i).X - m / 2, pts(i).Y - m / 2, m, m), True)
+                    Dim text As String = LabelText(s.Points(i))
+                    If text <> "" Then _g.DrawString(text, _c.Font, Brushes.Black, pts(i).X + m / 2, pts(i).Y - m / 2)
+                Next
+            Next
+        End Sub
+
+        Private Sub DrawPie(a As ChartArea, r As RectangleF, s As Series, si As Integer)
+            Dim pr As RectangleF = RoundPlot(a, r)
+            Dim d As Single = pr.Width
             Dim total As Double = s.Points.Sum(Function(p) Math.Abs(p.YValues(0)))
             Dim angle As Single = -90
             Dim texts As New List(Of Tuple(Of String, PointF))

@@ -21,6 +21,7 @@ Namespace Dundas.Charting.WinControl
         StackedArea100
         Pie
         Doughnut
+        Polar
     End Enum
 
     Public Enum GradientType

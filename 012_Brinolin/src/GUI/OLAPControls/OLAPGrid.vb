@@ -895,7 +895,7 @@ Namespace GUI.OLAPControls
                 Return Me.Font.Style.ToString
             End Get
             Set(ByVal Value As String)
-                Me.Font = New Drawing.Font(Me.Font.Name, Me.Font.Size, [Enum].Parse(GetType(System.Drawing.FontStyle), Value))
+                Me.Font = New Drawing.Font(Me.Font.Name, Me.Font.Size, CType([Enum].Parse(GetType(System.Drawing.FontStyle), Value), System.Drawing.FontStyle))
             End Set
         End Property
 
