@@ -34,6 +34,7 @@ Public Class UserForm
 
     Public Sub New()
         MyBase.New()
+        Me.AutoScaleMode = AutoScaleMode.None
         Me.TopLevel = False
         Me.FormBorderStyle = FormBorderStyle.None
         Me.ShowInTaskbar = False
@@ -57,8 +58,7 @@ Public Class UserForm
         pnlContent.Anchor = AnchorStyles.Top Or AnchorStyles.Left Or AnchorStyles.Right Or AnchorStyles.Bottom
 
         pnlGrip = New Panel
-        pnlGrip.SetBounds(Me.ClientSize.Width - 10, Me.ClientSize.Height - 10, 10, 10)
-        pnlGrip.Anchor = AnchorStyles.Bottom Or AnchorStyles.Right
+        pnlGrip.Size = New Size(10, 10)
         pnlGrip.Cursor = Cursors.SizeNWSE
         pnlGrip.BackColor = SystemColors.ControlDark
 
@@ -209,10 +209,19 @@ Public Class UserForm
 
     Protected Overrides Sub OnSizeChanged(ByVal e As System.EventArgs)
         MyBase.OnSizeChanged(e)
+        If Not pnlGrip Is Nothing Then pnlGrip.Location = New Point(Me.ClientSize.Width - 10, Me.ClientSize.Height - 10)
         If _bReleased AndAlso Me.WindowState = FormWindowState.Normal Then
             _iWidthRelease = Me.Width
             _iHeightRelease = Me.Height
         End If
+    End Sub
+
+    ''' <summary>
+    ''' A form docked into a panel shows again: Mono hides a form when TopLevel is switched off.
+    ''' </summary>
+    Protected Overrides Sub OnParentChanged(ByVal e As System.EventArgs)
+        MyBase.OnParentChanged(e)
+        If Not Me.Parent Is Nothing Then Me.Visible = True
     End Sub
 
     Private Sub cmdRelease_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdRelease.Click

@@ -258,12 +258,13 @@ Partial Public Class frmProject
 
             ' The cube is looked for in a Demo folder beside the startup folder's parent. The last
             ' path segment is dropped. For example, "C:\App\bin" splits into {"C:","App","bin"},
-            ' builds "C:\App\", and becomes "C:\App\Demo\FoodMart2000.cub".
-            Dim _filepath() As String = System.Windows.Forms.Application.StartupPath.Split("\"c)
+            ' builds "C:\App\", and becomes "C:\App\Demo\FoodMart2000.cub" ("/" on Unix).
+            Dim sep As Char = System.IO.Path.DirectorySeparatorChar
+            Dim _filepath() As String = System.Windows.Forms.Application.StartupPath.Split("\"c, "/"c)
             For i As Integer = 0 To _filepath.GetLength(0) - 2
-                sPathToCube = sPathToCube & _filepath(i) & "\"
+                sPathToCube = sPathToCube & _filepath(i) & sep
             Next
-            sPathToCube += "Demo\FoodMart2000.cub"
+            sPathToCube += "Demo" & sep & "FoodMart2000.cub"
 
             ' The demo connection is made only when the file exists and the app has not been
             ' started before.

@@ -38,8 +38,8 @@ Partial Public Class frmProject
     Protected _fntDrop As Font = New Font("Arial", 10)
 
     ''' <summary>
-    ''' Designer setup runs first, so the controls it creates exist before Initialize and the
-    ''' drag timer setup below touch the form.
+    ''' Designer setup runs first, so the controls it creates exist before the drag timer setup
+    ''' and Initialize below touch the form.
     ''' </summary>
     Public Sub New()
         MyBase.New()
@@ -48,15 +48,17 @@ Partial Public Class frmProject
         'Windows Form-Designer erfordert diesen Aufruf.
         'Initialisierungscode wird nach dem Aufruf der Initialisierung hinzugefügt
 
-        Initialize()
-
         ' The drag timer is built here instead of by the designer, so it is not added to
-        ' components.
+        ' components. It must exist before Initialize, whose demo-cube connect expands browser
+        ' nodes and so stops the timer in OLAPBrowser_dragPanelDraggedEnd.
         tmrDragPanel = New System.Windows.Forms.Timer
         ' The timer stays idle until something starts it; at 100 ms it ticks ten times per
         ' second while running.
         tmrDragPanel.Enabled = False
         tmrDragPanel.Interval = 100
+
+        Initialize()
+
         ' Starts True, so before any dimension manager load has begun, none counts as still
         ' running.
         _bDimensionManagerAsyncCompleted = True

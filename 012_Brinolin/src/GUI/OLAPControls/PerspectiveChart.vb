@@ -426,8 +426,6 @@ Partial Public Class PerspectiveChart
                 ReDim Preserve arY(i)
                 arY(i) = yValue
             Next
-            Array.Sort(arX)
-            Array.Sort(arY)
             minX = ChartAreas("Default").AxisX.Minimum
             maxX = ChartAreas("Default").AxisX.Maximum
             _corr = Brinolin.OLAP.Statistics.Statistics.GetCorrelationInfo(arX, arY)

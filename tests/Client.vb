@@ -1,0 +1,215 @@
+Imports System.IO
+Imports System.Threading
+Imports Brinolin.OLAP.Client
+
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
+' Runs the client as Main.vb does once the trial dialog's Evaluate has been pressed: one frmMain, on a
+' UI thread of its own, with a fresh isolated store (so this is the first start) and the program's
+' Settings and Demo folders in the current folder. Tests act on the UI thread through Run; dialogs
+' that the code opens modally are answered through Answer, and exception dialogs are collected.
+Public NotInheritable Class Client
+
+    Private Shared _invoker As Form
+    Private Shared ReadOnly _answers As New List(Of Func(Of Form, Boolean))
+    Private Shared ReadOnly _errors As New List(Of String)
+    Private Shared ReadOnly _messages As New List(Of String)
+    Private Shared ReadOnly _starting As New Object
+
+    Public Shared ReadOnly Property Main() As frmMain
+        Get
+            Start()
+            Return Brinolin.OLAP.Client.Main._frmMain
+        End Get
+    End Property
+
+    Private Shared Sub Start()
+        SyncLock _starting
+            If _invoker IsNot Nothing Then Return
+            Dim home As String = Path.Combine(Path.GetTempPath(), "brinolin-tests-" & Guid.NewGuid().ToString("N"))
+            Directory.CreateDirectory(home)
+            Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", home)
+            Environment.CurrentDirectory = AppDomain.CurrentDomain.BaseDirectory
+            ' The first start asks about the education movie.
+            AnswerMessageBox(DialogResult.No)
+            Dim ready As New ManualResetEvent(False)
+            Dim failure As Exception = Nothing
+            Dim ui As New Thread(Sub()
+                                     Try
+                                         _invoker = New Form()
+                                         Dim handle As IntPtr = _invoker.Handle
+                                         Dim timer As New System.Windows.Forms.Timer With {.Interval = 50}
+                                         AddHandler timer.Tick, AddressOf AnswerDialogs
+                                         timer.Start()
+                                         Brinolin.OLAP.Client.Main._frmMain = New frmMain()
+                                         Brinolin.OLAP.Client.Main._frmMain.Show()
+                                         Application.DoEvents()
+                                     Catch ex As Exception
+                                         failure = ex
+                                     End Try
+                                     ready.Set()
+                                     Application.Run()
+                                 End Sub)
+            ui.SetApartmentState(ApartmentState.STA)
+            ui.IsBackground = True
+            ui.Start()
+            ready.WaitOne()
+            If failure IsNot Nothing Then Throw New Exception("The main window did not start", failure)
+        End SyncLock
+    End Sub
+
+    ''' <summary>
+    ''' Connects the demo cube through File > Connect To Olap Server, as the first start does beside the
+    ''' program folder (the test host's folder has none).
+    ''' </summary>
+    Public Shared Sub ConnectDemoCube()
+        If Run(Function() Main.GetCubes().Count) > 0 Then Return
+        Answer(Of Brinolin.GUI.OLAPControls.frmAddServer)(Sub(f)
+                                                              f.optLocalCube.Checked = True
+                                                              f.txtLocalCube.Text = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Demo", "FoodMart2000.cub")
+                                                              f.cmdOK_Click(Nothing, Nothing)
+                                                          End Sub)
+        Click("File", "Connect To Olap Server")
+        Assert.True(Run(Function() Main.GetCubes().Count) > 0, "The demo cube did not connect")
+    End Sub
+
+    ''' <summary>Runs the action on the UI thread, then lets the queued window messages run.</summary>
+    Public Shared Sub Run(ByVal action As Action)
+        Run(Of Object)(Function()
+                           action()
+                           Return Nothing
+                       End Function)
+    End Sub
+
+    Public Shared Function Run(Of T)(ByVal f As Func(Of T)) As T
+        Start()
+        Dim pending As IAsyncResult = _invoker.BeginInvoke(New Func(Of T)(Function()
+                                                                            Dim result As T = f()
+                                                                            Application.DoEvents()
+                                                                            Return result
+                                                                        End Function))
+        If Not pending.AsyncWaitHandle.WaitOne(TimeSpan.FromSeconds(60)) Then
+            Throw New TimeoutException("The client did not come back; open windows: " & OpenWindows())
+        End If
+        Return CType(_invoker.EndInvoke(pending), T)
+    End Function
+
+    Private Shared Function OpenWindows() As String
+        Dim names As New List(Of String)
+        For Each f As Form In New ArrayList(Application.OpenForms)
+            If f.Visible Then names.Add(f.GetType().Name & " """ & f.Text & """")
+        Next
+        Return String.Join(", ", names.ToArray())
+    End Function
+
+    ''' <summary>The next form of type TForm that opens gets this answer, on the UI thread.</summary>
+    Public Shared Sub Answer(Of TForm As Form)(ByVal action As Action(Of TForm))
+        SyncLock _answers
+            _answers.Add(Function(f As Form)
+                             If Not TypeOf f Is TForm Then Return False
+                             action(CType(f, TForm))
+                             Return True
+                         End Function)
+        End SyncLock
+    End Sub
+
+    ''' <summary>The next message box is answered with result.</summary>
+    Public Shared Sub AnswerMessageBox(ByVal result As DialogResult)
+        SyncLock _answers
+            _answers.Add(Function(f As Form)
+                             If f.GetType().Name <> "MessageBoxForm" Then Return False
+                             f.DialogResult = result
+                             Return True
+                         End Function)
+        End SyncLock
+    End Sub
+
+    ''' <summary>Texts of the message boxes shown since the last call; those without an answer are cancelled.</summary>
+    Public Shared Function TakeMessages() As List(Of String)
+        SyncLock _answers
+            Dim taken As New List(Of String)(_messages)
+            _messages.Clear()
+            Return taken
+        End SyncLock
+    End Function
+
+    ''' <summary>Fails with the messages of the exception dialogs the client showed since the last call.</summary>
+    Public Shared Sub AssertNoErrors()
+        Dim shown As String
+        SyncLock _answers
+            shown = String.Join(vbLf, _errors.ToArray())
+            _errors.Clear()
+        End SyncLock
+        Assert.True(shown = String.Empty, "The client showed errors: " & shown)
+    End Sub
+
+    ''' <summary>The menu item under the main menu at this caption path ("&amp;" and "..." ignored).</summary>
+    Public Shared Function MenuItem(ByVal ParamArray captions() As String) As MenuItem
+        Return Run(Function()
+                       Dim items As Menu.MenuItemCollection = Main.mnuMain.MenuItems
+                       Dim found As MenuItem = Nothing
+                       For Each caption As String In captions
+                           found = Nothing
+                           For Each item As MenuItem In items
+                               If Plain(item.Text) = Plain(caption) Then found = item : Exit For
+                           Next
+                           Assert.True(found IsNot Nothing, "No menu item " & caption)
+                           items = found.MenuItems
+                       Next
+                       Return found
+                   End Function)
+    End Function
+
+    ''' <summary>Clicks the menu item at this caption path as a user does.</summary>
+    Public Shared Sub Click(ByVal ParamArray captions() As String)
+        Dim item As MenuItem = MenuItem(captions)
+        Run(Sub() item.PerformClick())
+    End Sub
+
+    Private Shared Function Plain(ByVal caption As String) As String
+        Return caption.Replace("&", "").Replace(".", "").Trim()
+    End Function
+
+    Private Shared Sub AnswerDialogs(ByVal sender As Object, ByVal e As EventArgs)
+        For Each f As Form In New ArrayList(Application.OpenForms)
+            If Not f.Visible OrElse f.Tag Is "answered" Then Continue For
+            If TypeOf f Is Brinolin.GUI.Controls.frmException Then
+                SyncLock _answers
+                    _errors.Add(ExceptionText(CType(f, Brinolin.GUI.Controls.frmException)))
+                End SyncLock
+                f.Tag = "answered"
+                f.Close()
+                Continue For
+            End If
+            If f.GetType().Name = "MessageBoxForm" Then
+                SyncLock _answers
+                    _messages.Add(MessageText(f))
+                End SyncLock
+            End If
+            Dim handler As Func(Of Form, Boolean) = Nothing
+            SyncLock _answers
+                For Each candidate As Func(Of Form, Boolean) In _answers
+                    If candidate(f) Then handler = candidate : Exit For
+                Next
+                If handler IsNot Nothing Then _answers.Remove(handler)
+            End SyncLock
+            If handler IsNot Nothing Then
+                f.Tag = "answered"
+            ElseIf f.GetType().Name = "MessageBoxForm" Then
+                f.Tag = "answered"
+                f.DialogResult = DialogResult.Cancel
+            End If
+        Next
+    End Sub
+
+    Private Shared Function MessageText(ByVal f As Form) As String
+        Dim field As Reflection.FieldInfo = f.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+        If field Is Nothing Then Return f.Text
+        Return CStr(field.GetValue(f))
+    End Function
+
+    Private Shared Function ExceptionText(ByVal f As Brinolin.GUI.Controls.frmException) As String
+        Return f.txtException.Text & vbLf & f.txtExceptionDetailed.Text
+    End Function
+
+End Class
