@@ -5,8 +5,8 @@ Imports Brinolin.OLAP.Client
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
 ' Runs the client as Main.vb does once the trial dialog's Evaluate has been pressed: one frmMain, on a
-' UI thread of its own, with a fresh isolated store (so this is the first start) and the program's
-' Settings and Demo folders in the current folder. Tests act on the UI thread through Run; dialogs
+' UI thread of its own, with the program's Settings and Demo folders in the current folder (the test
+' command gives it a fresh XDG_CONFIG_HOME, so its isolated store is new). Tests act on the UI thread through Run; dialogs
 ' that the code opens modally are answered through Answer, and exception dialogs are collected.
 Public NotInheritable Class Client
 
@@ -26,12 +26,7 @@ Public NotInheritable Class Client
     Private Shared Sub Start()
         SyncLock _starting
             If _invoker IsNot Nothing Then Return
-            Dim home As String = Path.Combine(Path.GetTempPath(), "brinolin-tests-" & Guid.NewGuid().ToString("N"))
-            Directory.CreateDirectory(home)
-            Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", home)
             Environment.CurrentDirectory = AppDomain.CurrentDomain.BaseDirectory
-            ' The first start asks about the education movie.
-            AnswerMessageBox(DialogResult.No)
             Dim ready As New ManualResetEvent(False)
             Dim failure As Exception = Nothing
             Dim ui As New Thread(Sub()

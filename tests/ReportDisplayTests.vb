@@ -5,7 +5,7 @@ Imports Brinolin.OLAP.Data
 Imports Brinolin.OLAP.Statistics
 
 ' Reports show the sample cube's figures: each control is made by an OLAPDataContainer as a new report
-' makes it, in a form, given the report's dimensions and run with GetOLAPData.
+' makes it, shown in a form, given the report's dimensions and run with GetOLAPData.
 Public Class ReportDisplayTests
     Implements IDisposable
 
@@ -19,6 +19,7 @@ Public Class ReportDisplayTests
     Private Function NewReport(ByVal content As OLAPConstants.OLAPContent, ByVal ParamArray measures() As String) As Object
         Dim container As New OLAPDataContainer With {.Dock = DockStyle.Fill}
         _form.Controls.Add(container)
+        _form.Show()
         Dim report As Object = container.AddContent("localhost", "FoodMart 2000", "Sales", content)
         Dim od As OLAPData = report.OLAPData
         od.Conn = New Connection With {.ConnType = Connection.ConnectionType.Server, .Server = "localhost", .Provider = "MSOLAP"}
@@ -43,7 +44,7 @@ Public Class ReportDisplayTests
     End Function
 
     ' The data cell shows the cube's value divided by the report's divide-by number and with its
-    ' decimals, whether the client formats it or the query's slicer member (a Gender selection) does.
+    ' decimals, whether the client formats it or the query's [Aggregation] member (Gender in the slicer) does.
     <Theory>
     <InlineData(False)>
     <InlineData(True)>
@@ -72,8 +73,6 @@ Public Class ReportDisplayTests
     <Fact>
     Public Sub ChartHasOnePointPerRowMemberWithCubeValues()
         Dim chart As OLAPChart = NewReport(OLAPConstants.OLAPContent.Chart, "[Measures].[Unit Sales]")
-        ' Drawn once, as on screen, so the chart area has its layout.
-        chart.SaveAsImage(New IO.MemoryStream, Dundas.Charting.WinControl.ChartImageFormat.Png)
         chart.GetOLAPData()
         Assert.Equal(1, chart.Series.Count)
         Dim points = chart.Series(0).Points
