@@ -74,6 +74,7 @@ Public Class ReportDisplayTests
     Public Sub ChartHasOnePointPerRowMemberWithCubeValues()
         Dim chart As OLAPChart = NewReport(OLAPConstants.OLAPContent.Chart, "[Measures].[Unit Sales]")
         chart.GetOLAPData()
+        Assert.True(chart.DataFetched)
         Assert.Equal(1, chart.Series.Count)
         Dim points = chart.Series(0).Points
         Assert.Equal(3, points.Count)
@@ -89,6 +90,7 @@ Public Class ReportDisplayTests
     Public Sub PerspectivePointsSitAtMeasuresAndCorrelationMatchesStatistics()
         Dim pc As PerspectiveChart = NewReport(OLAPConstants.OLAPContent.PerspectiveChart, "[Measures].[Unit Sales]", "[Measures].[Store Sales]")
         pc.GetOLAPData()
+        Assert.True(pc.DataFetched)
         Dim xs(2), ys(2) As Double
         For i As Integer = 0 To 2
             xs(i) = CubeValue(FamilyNames(i), "[Measures].[Unit Sales]")
@@ -110,6 +112,7 @@ Public Class ReportDisplayTests
     Public Sub GaugePointerHoldsItsCellValue()
         Dim gauge As OLAPGauge = NewReport(OLAPConstants.OLAPContent.Gauge, "[Measures].[Unit Sales]", "[Measures].[Store Sales]")
         gauge.GetOLAPData()
+        Assert.True(gauge.DataFetched)
         Assert.Equal(6, gauge.CircularGauges.Count)
         For i As Integer = 0 To 2
             Assert.Equal(CubeValue(FamilyNames(i), "[Measures].[Unit Sales]"), gauge.CircularGauges(2 * i).Pointers(0).Value, 6)

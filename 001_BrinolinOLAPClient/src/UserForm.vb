@@ -224,6 +224,14 @@ Public Class UserForm
         If Not Me.Parent Is Nothing Then Me.Visible = True
     End Sub
 
+    ''' <summary>
+    ''' Keeps the form at least 1 x 1 pixel when its panel gets too small: Mono recurses without end
+    ''' (stack overflow) when a form inside a panel grows again from zero width or height.
+    ''' </summary>
+    Protected Overrides Sub SetBoundsCore(ByVal x As Integer, ByVal y As Integer, ByVal width As Integer, ByVal height As Integer, ByVal specified As BoundsSpecified)
+        MyBase.SetBoundsCore(x, y, Math.Max(width, 1), Math.Max(height, 1), specified)
+    End Sub
+
     Private Sub cmdRelease_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdRelease.Click
         Release()
     End Sub

@@ -444,7 +444,10 @@ Partial Public Class frmProject
         Me.Name = "frmProject"
         Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterScreen
         Me.Text = "New Project"
-        Me.WindowState = System.Windows.Forms.FormWindowState.Maximized
+        ' Fills the MDI area without being maximized: Mono shows a copy of the main menu while an MDI child
+        ' is maximized, and the copy follows neither the items' drawing nor their enabled state.
+        Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.None
+        Me.Dock = System.Windows.Forms.DockStyle.Fill
         Me.pnlLeftViewer.ResumeLayout(False)
         Me.pnlBrowser.ResumeLayout(False)
         Me.pnlRightViewer.ResumeLayout(False)

@@ -163,7 +163,7 @@ Partial Public Class frmProject
             '  get the DimensionContainer
 
             Dim hasData As Boolean
-            Dim linkedReports As ArrayList = CType(reportContainer.SelectedReport.OlapDataContainer.Content, GUI.OLAPControls.PerspectiveChart).LinkedReports()
+            Dim linkedReports As ArrayList = reportContainer.SelectedReport.OlapDataContainer.Content.LinkedReports()
             Dim selectedOLAPData As Data.OLAPData = reportContainer.SelectedReport.OlapDataContainer.Content.selectedItem.OLAPData
 
             ' Hand-written MDX is left untouched, and no dimension selection is copied into it.

@@ -277,10 +277,7 @@ Public Class CustomMenuItem : Inherits MenuItem
 
 	End Sub
 
-	' Drawing, measuring and the popup go through the events rather than overrides: Mono shows a copy of
-	' the menu while an MDI child is maximized, and the copies carry the events of the items but not
-	' their overrides.
-	Private Sub CustomMenuItem_DrawItem(ByVal sender As Object, ByVal e As System.Windows.Forms.DrawItemEventArgs) Handles MyBase.DrawItem
+	Protected Overrides Sub OnDrawItem(ByVal e As System.Windows.Forms.DrawItemEventArgs)
 		Dim iTextX, iShortCutX, iTextY, iShortCutY As Integer
 		Dim sText, sShortCut As String
 		Dim myBrush As System.Drawing.SolidBrush
@@ -410,7 +407,7 @@ Public Class CustomMenuItem : Inherits MenuItem
 		End Try
 	End Sub
 
-	Private Sub CustomMenuItem_Popup(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Popup
+	Protected Overrides Sub OnPopup(ByVal e As System.EventArgs)
 		Dim myDelegate As CustomMenuItem
 		Dim answer As Boolean
 
@@ -423,7 +420,6 @@ Public Class CustomMenuItem : Inherits MenuItem
                 If Not (myDelegate._instanceEnabled Is Nothing) And Not (myDelegate._MethodInfoEnabled Is Nothing) Then
                     answer = myDelegate._MethodInfoEnabled.Invoke(myDelegate._instanceEnabled, Nothing)
                     myDelegate.Enabled = CType(answer, Boolean)
-                    If sender IsNot Me Then CType(sender, MenuItem).MenuItems(myDelegate.Index).Enabled = myDelegate.Enabled
                 End If
             Next
         Catch ex As Exception
@@ -432,7 +428,7 @@ Public Class CustomMenuItem : Inherits MenuItem
     End Sub
 
 
-	Private Sub CustomMenuItem_MeasureItem(ByVal sender As Object, ByVal e As System.Windows.Forms.MeasureItemEventArgs) Handles MyBase.MeasureItem
+	Protected Overrides Sub OnMeasureItem(ByVal e As System.Windows.Forms.MeasureItemEventArgs)
 		Dim size As System.Drawing.SizeF
 
 		Try

@@ -27,8 +27,7 @@ Namespace GUI.OLAPControls
                 Dim v As Object
                 Dim clr As Color
                 Dim i, j As Integer
-                ' Selections and sum boxes refer to the points being replaced.
-                _SeriesSel = Nothing
+                ' The dragged point and the sum boxes belong to the points being replaced.
                 _dp = Nothing
                 _chartSumRectangles.Clear()
                 For j = 0 To cs.Axes(1).Positions.Count - 1
@@ -57,6 +56,7 @@ Namespace GUI.OLAPControls
                 For j = Me.Series.Count - 1 To cs.Axes(1).Positions.Count Step -1
                     Me.Series.RemoveAt(j)
                 Next
+                If Not _SeriesSel Is Nothing AndAlso Me.Series.IndexOf(_SeriesSel) < 0 Then _SeriesSel = Nothing
                 Me.FormatDatapointLabels()
                 RaiseEvent SeriesAdded(Me, New System.EventArgs)
                 RaiseEvent DataRetrieved(Me, New System.EventArgs)
