@@ -60,8 +60,7 @@ Public Class OfficeExportTests
         Assert.Equal("0.00", sheet.Cells(5, 3).NumberFormat)
     End Sub
 
-    ' The second report goes to slide 3: one picture of each chosen report, for its slide, and the export
-    ' places them.
+    ' The second report goes to slide 3: one picture of each chosen report, placed on its slide.
     <Fact>
     Public Sub PowerpointExportTakesOnePicturePerChosenReport()
         Dim container As New ReportContainer
@@ -79,6 +78,15 @@ Public Class OfficeExportTests
             End Using
         Next
         OfficeExportHelper.ExportToOffice(list)
+        ' The presentation the export shows, saved to read back how many pictures each slide holds.
+        Dim saved As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())
+        Call New PowerPoint.ApplicationClass().ActivePresentation.SaveAs(saved)
+        Dim pictures As New List(Of Integer)
+        For Each line As String In File.ReadAllLines(saved)
+            If line.StartsWith("slide") Then pictures.Add(0)
+            If line.StartsWith("picture") Then pictures(pictures.Count - 1) += 1
+        Next
+        Assert.Equal({1, 0, 1}, pictures.ToArray())
     End Sub
 
     ' Export Powerpoint Presentation As Images: one image a slide, in a folder named as the chosen file.

@@ -21,7 +21,14 @@ End Enum
 
 Public Class _Application
     Public Property Visible As MsoTriState
-    Public ReadOnly Property Presentations As New Presentations
+    ' PowerPoint runs once on a machine: every application object reaches the same presentations.
+    Private Shared ReadOnly _presentations As New Presentations
+
+    Public ReadOnly Property Presentations As Presentations
+        Get
+            Return _presentations
+        End Get
+    End Property
 
     Public ReadOnly Property ActivePresentation As _Presentation
         Get
