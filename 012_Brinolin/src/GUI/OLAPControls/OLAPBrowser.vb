@@ -296,8 +296,9 @@ Namespace GUI.OLAPControls
                nodeServer = GetServer(server)
 
                ' If the server is not connected are you trying to disconnect a dead node just get rid of it
+               ' The node lies under the Servers folder: Mono's Nodes.Remove only removes its own children.
                If Not nodeServer Is Nothing Then
-                  Me.Nodes.Remove(nodeServer)
+                  nodeServer.Remove()
                End If
 
                ' Connected becomes False only once the Servers folder has no child left.

@@ -1,0 +1,237 @@
+Imports System.IO
+Imports Brinolin.GUI.Controls
+Imports Brinolin.GUI.OLAPControls
+Imports Brinolin.OLAP.Constants
+
+' Project files, OLAP servers in the explorer, sheets, the workspace panes and help, each driven
+' through the main menu as a user does.
+Public Class ProjectJobsTests
+
+    Private ReadOnly _dir As String = Path.Combine(Path.GetTempPath(), "cla-" & Guid.NewGuid().ToString("N"))
+
+    Public Sub New()
+        Directory.CreateDirectory(_dir)
+    End Sub
+
+    ' Under Mono a FileDialog shows an internal form (CommonDialog+DialogForm) that Client.Answer
+    ' cannot name, so a timer on the UI thread types the file name into it and presses Open/Save.
+    Private Shared Sub AnswerFileDialog(ByVal file As String)
+        Client.Run(Sub()
+                       Dim t As New Timer With {.Interval = 50}
+                       AddHandler t.Tick, Sub()
+                                              For Each f As Form In New ArrayList(Application.OpenForms)
+                                                  If Not f.Visible OrElse f.GetType().Name <> "DialogForm" Then Continue For
+                                                  t.Stop()
+                                                  Dim owner As Object = f.GetType().GetField("owner", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(f)
+                                                  Dim field = Function(name As String) GetType(FileDialog).GetField(name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(owner)
+                                                  CType(field("fileNameComboBox"), ComboBox).Text = file
+                                                  CType(field("openSaveButton"), Button).PerformClick()
+                                                  Exit For
+                                              Next
+                                          End Sub
+                       t.Start()
+                   End Sub)
+    End Sub
+
+    ' A fresh project holding one spreadsheet on the sample cube with Product down the side,
+    ' placed there as a drop from the explorer does (LayoutManager.AddDimension), and its data retrieved.
+    ' File > New Project, answering No when it asks to save the project before (a changed one with reports).
+    Private Shared Sub NewProject()
+        If Client.Run(Function() Client.Main.IsProjectOpen() AndAlso Client.Main._frmProject.IsDirty AndAlso Client.Main._frmProject.reportContainer.GetReports().Count > 0) Then Client.AnswerMessageBox(DialogResult.No)
+        Client.Click("File", "New Project")
+        Client.TakeMessages()
+    End Sub
+
+    Private Shared Function NewProjectWithReport() As OLAPGrid
+        NewProject()
+        Client.ConnectDemoCube()
+        Client.Answer(Of frmNewReport)(Sub(f) f.cmdOK.PerformClick())
+        Client.Click("Report", "New Spreadsheet")
+        Client.Run(Sub()
+                       Client.Main._frmProject._layoutManager.AddDimension(OLAPConstants.Axis.Row, "Product", String.Empty)
+                       Client.Main._frmProject._layoutManager.AddDimension(OLAPConstants.Axis.Column, "Measures", String.Empty)
+                   End Sub)
+        Client.Click("Report", "Retrieve Data")
+        Return Client.Run(Function() CType(Client.Main._frmProject.reportContainer.SelectedReport.OlapDataContainer.Content, OLAPGrid))
+    End Function
+
+    Private Shared Function GridTexts(ByVal grid As OLAPGrid) As List(Of String)
+        Return Client.Run(Function()
+                              Dim texts As New List(Of String)
+                              For r As Integer = 0 To grid.Rows.Count - 1
+                                  For c As Integer = 0 To grid.Cols.Count - 1
+                                      texts.Add(grid.GetCellText(r, c))
+                                  Next
+                              Next
+                              Return texts
+                          End Function)
+    End Function
+
+    ' Issue 12: File > Save Project As... writes the .cla and lists it under Recent Projects; File >
+    ' Close Project and File > Open Project... bring the report back with the same rows and figures.
+    <Fact>
+    Public Sub SavedProjectOpensWithItsReport()
+        Dim grid As OLAPGrid = NewProjectWithReport()
+        Dim before As List(Of String) = GridTexts(grid)
+        Assert.Contains(before, Function(t) t.Length > 0)
+        Dim file As String = Path.Combine(_dir, "saved.cla")
+        AnswerFileDialog(file)
+        Client.Click("File", "Save Project As")
+        Assert.True(IO.File.Exists(file))
+        Assert.Contains(file, Client.Run(Function() Client.Main._mnuRecentProjects.MenuItems.Cast(Of MenuItem).Select(Function(m) m.Text).ToList()))
+        Client.Click("File", "Close Project")
+        Assert.False(Client.Run(Function() Client.Main.IsProjectOpen()))
+        AnswerFileDialog(file)
+        Client.Click("File", "Open Project")
+        Dim reports As ArrayList = Client.Run(Function() Client.Main._frmProject.reportContainer.GetReports())
+        Assert.Equal(1, reports.Count)
+        Dim opened As OLAPGrid = Client.Run(Function() CType(Client.Main._frmProject.reportContainer.SelectedReport.OlapDataContainer.Content, OLAPGrid))
+        Assert.Equal(before, GridTexts(opened))
+        Client.AssertNoErrors()
+    End Sub
+
+    ' Issue 12: after File > Save Project the project counts as unchanged, so closing it asks nothing;
+    ' the autosave timer then writes the file again.
+    <Fact>
+    Public Sub SavedProjectIsUnchangedAndAutosaved()
+        NewProjectWithReport()
+        Assert.True(Client.Run(Function() Client.Main._frmProject.IsDirty))
+        Dim file As String = Path.Combine(_dir, "save.cla")
+        AnswerFileDialog(file)
+        Client.Click("File", "Save Project")
+        Assert.False(Client.Run(Function() Client.Main._frmProject.IsDirty))
+        IO.File.Delete(file)
+        Client.Run(Sub()
+                       Client.Main._frmProject.tmrAutoSave.Interval = 100
+                       Client.Main._frmProject.tmrAutoSave.Enabled = True
+                   End Sub)
+        Threading.Thread.Sleep(500)
+        Client.Run(Sub() Client.Main._frmProject.tmrAutoSave.Enabled = False)
+        Assert.True(IO.File.Exists(file), "autosave did not write the project")
+        Client.Click("File", "Close Project")
+        Assert.Empty(Client.TakeMessages())
+        Assert.False(Client.Run(Function() Client.Main.IsProjectOpen()))
+        Client.Click("File", "New Project")
+        Client.AssertNoErrors()
+    End Sub
+
+    ' File > Exit on a changed project asks to save; Cancel keeps the program and the project open.
+    <Fact>
+    Public Sub ExitCancelledAtSavePromptKeepsProject()
+        NewProjectWithReport()
+        Client.AnswerMessageBox(DialogResult.Cancel)
+        Client.Click("File", "Exit")
+        Assert.Contains("Do you want to save the current project?", Client.TakeMessages())
+        Assert.True(Client.Run(Function() Client.Main.IsProjectOpen()))
+        Client.AssertNoErrors()
+    End Sub
+
+    Private Shared Function ServerNode(ByVal name As String) As OLAPNode
+        Return Client.Run(Function() Client.Main._frmProject.olapBrowser.GetServers().Cast(Of OLAPNode).FirstOrDefault(Function(n) n.Text = name))
+    End Function
+
+    Private Shared Sub ConnectServer(ByVal server As String)
+        Client.Answer(Of frmAddServer)(Sub(f)
+                                           f.optServer.Checked = True
+                                           f.txtServer.Text = server
+                                           ' Clicked after this answer returns, so the failure's message box gets answered too.
+                                           f.BeginInvoke(New MethodInvoker(AddressOf f.cmdOK.PerformClick))
+                                       End Sub)
+        Client.Click("File", "Connect To Olap Server")
+    End Sub
+
+    ' Issue 9: File > Connect To Olap Server... lists the sample server's databases and their cubes;
+    ' an unknown server ends in the failed-connection node with a message, File > Refresh Olap Servers
+    ' keeps both, and File > Disconnect Olap Server... removes the one picked.
+    <Fact>
+    Public Sub ExplorerListsServerDatabasesAndCubes()
+        ConnectServer("localhost")
+        Dim server As OLAPNode = ServerNode("localhost")
+        Assert.Equal(OLAPNode.OLAPNodeType.Server, server.NodeType)
+        Dim tree As List(Of String) = Client.Run(Function() server.Nodes.Cast(Of TreeNode).SelectMany(Function(d) d.Nodes.Cast(Of TreeNode).Select(Function(c) d.Text & "/" & c.Text)).ToList())
+        Assert.Contains("FoodMart 2000/Sales", tree)
+        Client.AnswerMessageBox(DialogResult.OK)
+        ConnectServer("no-such-server")
+        Assert.Contains(Client.TakeMessages(), Function(m) m.StartsWith("Could not connect to 'no-such-server'"))
+        Assert.Equal(OLAPNode.OLAPNodeType.FailedConnection, ServerNode("no-such-server").NodeType)
+        Client.Click("File", "Refresh Olap Servers")
+        Assert.Equal(OLAPNode.OLAPNodeType.Server, ServerNode("localhost").NodeType)
+        Assert.Equal(OLAPNode.OLAPNodeType.FailedConnection, ServerNode("no-such-server").NodeType)
+        Client.Answer(Of frmItemCollection)(Sub(f)
+                                                f.cmbItems.SelectedItem = "no-such-server"
+                                                f.cmdOK.PerformClick()
+                                            End Sub)
+        Client.Click("File", "Disconnect Olap Server")
+        Assert.Null(ServerNode("no-such-server"))
+        Assert.NotNull(ServerNode("localhost"))
+        Client.AssertNoErrors()
+    End Sub
+
+    Private Shared Function SheetNames() As List(Of String)
+        Return Client.Run(Function() Client.Main._frmProject.tabSheets.Tabpages.Cast(Of Tabpage).Select(Function(t) t.Text).ToList())
+    End Function
+
+    Private Shared Sub AnswerInput(ByVal text As String)
+        Client.Answer(Of frmInputbox)(Sub(f)
+                                          f.txtName.Text = text
+                                          f.cmdOK.PerformClick()
+                                      End Sub)
+    End Sub
+
+    ' Tools > Add Sheet..., Rename Sheet..., Move Sheet... and Delete Sheet on the selected sheet.
+    <Fact>
+    Public Sub SheetsAreAddedRenamedMovedAndDeleted()
+        NewProject()
+        AnswerInput("Plan")
+        Client.Click("Tools", "Add Sheet")
+        Assert.Equal({"Sheet 1", "Sheet 2", "Sheet 3", "Plan"}, SheetNames())
+        Client.Run(Sub() Client.Main._frmProject.tabSheets.SelectTabpage(0))
+        AnswerInput("First")
+        Client.Click("Tools", "Rename Sheet")
+        Client.Answer(Of frmItemCollection)(Sub(f)
+                                                f.cmbItems.SelectedItem = "(End)"
+                                                f.cmdOK.PerformClick()
+                                            End Sub)
+        Client.Click("Tools", "Move Sheet")
+        Assert.Equal({"Sheet 2", "Sheet 3", "Plan", "First"}, SheetNames())
+        Client.Run(Sub() Client.Main._frmProject.tabSheets.SelectTabpage(2))
+        Client.AnswerMessageBox(DialogResult.Yes)
+        Client.Click("Tools", "Delete Sheet")
+        Assert.Equal({"Sheet 2", "Sheet 3", "First"}, SheetNames())
+        Client.AssertNoErrors()
+    End Sub
+
+    ' View > Explorer, Toolbar and Status Bar hide their panes and a second click shows them again.
+    <Fact>
+    Public Sub ViewItemsHideAndShowPanes()
+        NewProject()
+        Dim panes As New Dictionary(Of String, Func(Of Control)) From {
+            {"Explorer", Function() Client.Main._frmProject.pnlBrowser},
+            {"Toolbar", Function() Client.Main._tbMain},
+            {"Status Bar", Function() Client.Main.stBar}}
+        For Each pane In panes
+            Dim shown As Boolean = Client.Run(Function() pane.Value.Invoke().Visible)
+            Client.Click("View", pane.Key)
+            Assert.NotEqual(shown, Client.Run(Function() pane.Value.Invoke().Visible))
+            Client.Click("View", pane.Key)
+            Assert.Equal(shown, Client.Run(Function() pane.Value.Invoke().Visible))
+        Next
+        Client.AssertNoErrors()
+    End Sub
+
+    ' Help > Help > English says the help file is missing; Help > About shows the about box.
+    <Fact>
+    Public Sub HelpReportsMissingFileAndAboutOpens()
+        Client.Click("Help", "Help", "English")
+        Assert.Contains(Client.TakeMessages(), Function(m) m.Contains("ClaudiaWinHelpEng.chm' cannot be found"))
+        Dim shown As Boolean
+        Client.Answer(Of Brinolin.OLAP.Client.frmAbout)(Sub(f)
+                                       shown = True
+                                       f.Close()
+                                   End Sub)
+        Client.Click("Help", "About Claudia Win 2005")
+        Assert.True(shown)
+        Client.AssertNoErrors()
+    End Sub
+
+End Class
