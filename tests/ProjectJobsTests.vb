@@ -35,9 +35,13 @@ Public Class ProjectJobsTests
 
     ' A fresh project holding one spreadsheet on the sample cube with Product down the side,
     ' placed there as a drop from the explorer does (LayoutManager.AddDimension), and its data retrieved.
-    ' File > New Project, answering No when it asks to save the project before (a changed one with reports).
-    Private Shared Sub NewProject()
+    ' Answers No to the save prompt that closing the project brings (a changed one with reports).
+    Private Shared Sub AnswerSavePromptNo()
         If Client.Run(Function() Client.Main.IsProjectOpen() AndAlso Client.Main._frmProject.IsDirty AndAlso Client.Main._frmProject.reportContainer.GetReports().Count > 0) Then Client.AnswerMessageBox(DialogResult.No)
+    End Sub
+
+    Private Shared Sub NewProject()
+        AnswerSavePromptNo()
         Client.Click("File", "New Project")
         Client.TakeMessages()
     End Sub
@@ -87,6 +91,7 @@ Public Class ProjectJobsTests
         Assert.Equal(1, reports.Count)
         Dim opened As OLAPGrid = Client.Run(Function() CType(Client.Main._frmProject.reportContainer.SelectedReport.OlapDataContainer.Content, OLAPGrid))
         Assert.Equal(before, GridTexts(opened))
+        Assert.False(Client.Run(Function() Client.Main._frmProject.IsDirty))
         Client.AssertNoErrors()
     End Sub
 
@@ -110,6 +115,28 @@ Public Class ProjectJobsTests
         Assert.True(IO.File.Exists(file), "autosave did not write the project")
         Client.Click("File", "Close Project")
         Assert.Empty(Client.TakeMessages())
+        Assert.False(Client.Run(Function() Client.Main.IsProjectOpen()))
+        Client.Click("File", "New Project")
+        Client.AssertNoErrors()
+    End Sub
+
+    ' File > Recent Projects opens the saved project without asking to save the unchanged current one;
+    ' once changed, it asks to be saved when its own window is closed, as a new project does.
+    <Fact>
+    Public Sub RecentProjectClosesThroughItsWindow()
+        NewProjectWithReport()
+        Dim file As String = Path.Combine(_dir, "recent.cla")
+        AnswerFileDialog(file)
+        Client.Click("File", "Save Project As")
+        Dim saved As Brinolin.OLAP.Client.frmProject = Client.Run(Function() Client.Main._frmProject)
+        Client.Click("File", "Recent Projects", file)
+        Assert.Empty(Client.TakeMessages())
+        Assert.NotSame(saved, Client.Run(Function() Client.Main._frmProject))
+        Assert.Equal(1, Client.Run(Function() Client.Main._frmProject.reportContainer.GetReports().Count))
+        Client.Click("Report", "Retrieve Data")
+        Client.AnswerMessageBox(DialogResult.No)
+        Client.Run(Sub() Client.Main._frmProject.Close())
+        Assert.Contains("Do you want to save the current project?", Client.TakeMessages())
         Assert.False(Client.Run(Function() Client.Main.IsProjectOpen()))
         Client.Click("File", "New Project")
         Client.AssertNoErrors()

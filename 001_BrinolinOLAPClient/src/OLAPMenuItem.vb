@@ -33,11 +33,12 @@ Public Class OLAPMenuitem
                     Dim Text As String = CType(sender, OLAPMenuitem).Text
                     Select Case Text
                         ' The captions are matched exactly. The empty branch leaves IsDirty
-                        ' unchanged, so saving does not mark the project as changed again.
-                        ' Renaming either caption breaks this.
-                        Case "Save Project", "Save Project As..."
+                        ' unchanged, so saving or opening does not mark the project as changed.
+                        ' Renaming a caption breaks this.
+                        Case "Save Project", "Save Project As...", "Open Project..."
                         Case Else
-                            _frmMain._frmProject.IsDirty = True
+                            ' A Recent Projects entry (a .cla path) closes the current project: it must not mark it as changed first.
+                            If Not Text.EndsWith(".cla") Then _frmMain._frmProject.IsDirty = True
                     End Select
                 End If
             End If

@@ -593,6 +593,7 @@ Partial Public Class frmMain
                 _frmProject = New frmProject
                 _frmProject.MdiParent = Me
                 _frmProject.Show()
+                AddHandler _frmProject.Closing, AddressOf _frmProject_Closing
                 OpenProjectImpl(CType(sender.text, String))
             End If
             RefreshToolbar()
