@@ -18,7 +18,8 @@ Public Class ClientStartTests
     End Sub
 
     ' The toolbar has a button for each leaf item with an image, and every other leaf item is bound to a
-    ' frmMain method or property (the Chart Type and Add Selection To New Report submenus are wired with handlers instead).
+    ' frmMain method or property (the Chart Type, Add Selection To (New) Report, Recent Projects and Window submenus are
+    ' wired with handlers instead, and their entries depend on the projects saved and the reports open).
     <Fact>
     Public Sub ToolbarButtonsAndMenuBindingsReachFrmMain()
         Dim unbound As New List(Of String)
@@ -27,7 +28,7 @@ Public Class ClientStartTests
                                                  Dim walk As Action(Of Menu.MenuItemCollection) = Nothing
                                                  walk = Sub(items)
                                                             For Each item As Brinolin.GUI.Controls.CustomMenuItem In items
-                                                                If item.Text.StartsWith("Add Selection To New Report") OrElse item.Text = "Chart Type" Then
+                                                                If item.Text.StartsWith("Add Selection To") OrElse item.Text = "Chart Type" OrElse item.Text = "Recent Projects" OrElse item.Text.Replace("&", "") = "Window" Then
                                                                     Continue For
                                                                 ElseIf item.MenuItems.Count > 0 Then
                                                                     walk(item.MenuItems)

@@ -228,18 +228,21 @@ Public Class ProjectJobsTests
         Client.AssertNoErrors()
     End Sub
 
-    ' View > Explorer, Toolbar and Status Bar hide their panes and a second click shows them again.
+    ' View > Explorer, Layout Manager, Dimension Manager, Toolbar and Status Bar hide their panes and a second
+    ' click shows them again (the layout and dimension managers serve the selected report, so there is one).
     <Fact>
     Public Sub ViewItemsHideAndShowPanes()
-        NewProject()
+        NewProjectWithReport()
         Dim panes As New Dictionary(Of String, Func(Of Control)) From {
             {"Explorer", Function() Client.Main._frmProject.pnlBrowser},
+            {"Layout Manager", Function() Client.Main._frmProject.pnlReport},
+            {"Dimension Manager", Function() Client.Main._frmProject.pnlDimensions},
             {"Toolbar", Function() Client.Main._tbMain},
             {"Status Bar", Function() Client.Main.stBar}}
         For Each pane In panes
             Dim shown As Boolean = Client.Run(Function() pane.Value.Invoke().Visible)
             Client.Click("View", pane.Key)
-            Assert.NotEqual(shown, Client.Run(Function() pane.Value.Invoke().Visible))
+            Assert.True(shown <> Client.Run(Function() pane.Value.Invoke().Visible), pane.Key)
             Client.Click("View", pane.Key)
             Assert.Equal(shown, Client.Run(Function() pane.Value.Invoke().Visible))
         Next
