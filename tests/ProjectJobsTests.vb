@@ -6,11 +6,16 @@ Imports Brinolin.OLAP.Constants
 ' Project files, OLAP servers in the explorer, sheets, the workspace panes and help, each driven
 ' through the main menu as a user does.
 Public Class ProjectJobsTests
+    Implements IDisposable
 
     Private ReadOnly _dir As String = Path.Combine(Path.GetTempPath(), "cla-" & Guid.NewGuid().ToString("N"))
 
     Public Sub New()
         Directory.CreateDirectory(_dir)
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Directory.Delete(_dir, True)
     End Sub
 
     ' Under Mono a FileDialog shows an internal form (CommonDialog+DialogForm) that Client.Answer
@@ -246,6 +251,22 @@ Public Class ProjectJobsTests
             Client.Click("View", pane.Key)
             Assert.Equal(shown, Client.Run(Function() pane.Value.Invoke().Visible))
         Next
+        Client.AssertNoErrors()
+    End Sub
+
+    ' The database explorer's release button floats it as a window of its own and View shows it as hidden;
+    ' a drag that ends in its dock area (Anchored, which runs AnchorUserform) puts it back into its panel.
+    <Fact>
+    Public Sub ToolWindowIsReleasedAndDockedAgain()
+        NewProject()
+        Dim explorer As Brinolin.OLAP.Client.UserForm = Client.Run(Function() Client.Main._frmProject.usrfrmDatabaseExplorer)
+        Client.Run(Sub() explorer.Release())
+        Assert.True(Client.Run(Function() explorer.GetReleased() AndAlso explorer.TopLevel AndAlso explorer.Visible))
+        Assert.False(Client.Run(Function() Client.Main.DatabaseExplorer))
+        Client.Run(Sub() Client.Main._frmProject.AnchorUserform(explorer))
+        Assert.False(Client.Run(Function() explorer.GetReleased() OrElse explorer.TopLevel))
+        Assert.Same(Client.Run(Function() Client.Main._frmProject.pnlTop), Client.Run(Function() explorer.Parent))
+        Assert.True(Client.Run(Function() Client.Main.DatabaseExplorer))
         Client.AssertNoErrors()
     End Sub
 
