@@ -162,9 +162,9 @@ Public Class UDF
             Dim note As XmlNode = ExistsCategory(currentName)
             If Not note Is Nothing Then
                 Dim oNode As XmlAttribute = CType(note.Attributes.GetNamedItem("Name"), XmlAttribute)
-                ' No DocumentChanged is raised. Renaming to an existing name leaves two categories
-                ' that GetCategories lists once.
+                ' Renaming to an existing name leaves two categories that GetCategories lists once.
                 oNode.InnerText = changeTo
+                RaiseEvent DocumentChanged(_docUDFs, New UDFEventArgs(String.Empty))
             End If
         Catch ex As Exception
             Throw New Exception(ex.Message, ex)
