@@ -72,6 +72,7 @@ Namespace GUI.OLAPControls
         Private _seriesChartType As Dundas.Charting.WinControl.SeriesChartType
         Public _frmIntelliMath As frmIntelliMath
         Private _frmChartOptions As frmChartOptions
+        Private _bSavingDefaultOptions As Boolean
         Private _bDrillDownEnabled As Boolean
         Private _formulaEditor As ChartFormulaEditor
         Friend _frmFilter As frmFilter
@@ -534,10 +535,16 @@ Namespace GUI.OLAPControls
 
                     ' A chart area with zero width or height gets the default layout. The chart
                     ' options for tab page 0 are loaded and saved without showing the form.
-                    If Me.GetChartArea.Position.Width = 0 Or Me.GetChartArea.Position.Height = 0 Then
+                    ' Save calls SetChartType, which comes back here: the layout is set once, not again from inside.
+                    If (Me.GetChartArea.Position.Width = 0 Or Me.GetChartArea.Position.Height = 0) AndAlso Not _bSavingDefaultOptions Then
                         Dim [of] As New frmChartOptions(Me, 0)
-                        [of].LoadSettings()
-                        [of].Save()
+                        _bSavingDefaultOptions = True
+                        Try
+                            [of].LoadSettings()
+                            [of].Save()
+                        Finally
+                            _bSavingDefaultOptions = False
+                        End Try
                         [of] = Nothing
                     End If
                     Me.Refresh()
