@@ -345,11 +345,11 @@ Partial Public Class frmMain
       If IsProjectOpen() Then
         If IsReportSelected() Then
           Select Case _frmProject.reportContainer.SelectedReport.OlapDataContainer.OLAPContent
-            Case OLAPConstants.OLAPContent.Chart, _
+            Case OLAPConstants.OLAPContent.PerspectiveChart, _
                  OLAPConstants.OLAPContent.Chart, _
                  OLAPConstants.OLAPContent.Spreadsheet, _
                  OLAPConstants.OLAPContent.Textbox, _
-                 OLAPConstants.OLAPContent.Chart
+                 OLAPConstants.OLAPContent.Gauge
               Return True
             Case Else
               Return False

@@ -72,6 +72,7 @@ Namespace GUI.OLAPControls
         Private _seriesChartType As Dundas.Charting.WinControl.SeriesChartType
         Public _frmIntelliMath As frmIntelliMath
         Private _frmChartOptions As frmChartOptions
+        Private _bDefaultLayout As Boolean
         Private _bDrillDownEnabled As Boolean
         Private _formulaEditor As ChartFormulaEditor
         Friend _frmFilter As frmFilter
@@ -533,12 +534,15 @@ Namespace GUI.OLAPControls
 
 
                     ' A chart area with zero width or height gets the default layout. The chart
-                    ' options for tab page 0 are loaded and saved without showing the form.
-                    If Me.GetChartArea.Position.Width = 0 Or Me.GetChartArea.Position.Height = 0 Then
+                    ' options for tab page 0 are loaded and saved without showing the form. Save
+                    ' sets the chart type, which retrieves again: the area is still unpainted then.
+                    If (Me.GetChartArea.Position.Width = 0 Or Me.GetChartArea.Position.Height = 0) And Not _bDefaultLayout Then
+                        _bDefaultLayout = True
                         Dim [of] As New frmChartOptions(Me, 0)
                         [of].LoadSettings()
                         [of].Save()
                         [of] = Nothing
+                        _bDefaultLayout = False
                     End If
                     Me.Refresh()
                 Else
