@@ -7,7 +7,7 @@ Imports Brinolin.OLAP.Data
 Public Class PresentationJobsTests
 
     ' Report > New <kind> on the Sales cube, Product on the columns and Measures on the rows of its layout
-    ' manager, the given measures chosen, then Report > Retrieve Data.
+    ' manager, the product families and the given measures chosen, then Report > Retrieve Data.
     Private Shared Function NewReport(ByVal menu As String, ByVal ParamArray measures() As String) As Report
         Client.ConnectDemoCube()
         Client.Answer(Of Brinolin.frmNewReport)(Sub(f)
@@ -21,6 +21,7 @@ Public Class PresentationJobsTests
                        Client.Main._frmProject._layoutManager.AddDimension(OLAPConstants.Axis.Column, "Product", "")
                        Client.Main._frmProject._layoutManager.AddDimension(OLAPConstants.Axis.Row, "Measures", "")
                        Dim od As OLAPData = Selected().OlapDataContainer.Content.selectedItem.OLAPData
+                       od.AddChildren("Product", "", "[Product].[All Products]", 0, False)
                        For Each m As String In measures
                            od.AddSet("Measures", "", m, m, OLAPData.DrillAction.NoDrill, 0)
                        Next

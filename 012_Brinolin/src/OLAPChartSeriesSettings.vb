@@ -498,9 +498,9 @@ Public Class OLAPChartSeriesSettings
                     ElseIf _cmbData.Visible Then
                         SetData(i, MyBase.ColSel, _cmbData.SelectedItem)
                     Else
-                        ' No combo is shown in the Point Width column, so the value typed into the
-                        ' "All Series" row is what gets copied.
-                        SetData(i, MyBase.ColSel, GetData(MyBase.RowSel, ColInfo.PointWidth))
+                        ' No combo is shown (the Point Width column, or a form not on screen), so the
+                        ' "All Series" row's own value of this column is what gets copied.
+                        SetData(i, MyBase.ColSel, GetData(MyBase.RowSel, MyBase.ColSel))
                     End If
                 Next
             End If
