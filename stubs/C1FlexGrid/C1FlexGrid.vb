@@ -549,6 +549,8 @@ Namespace C1.Win.C1FlexGrid
         End Function
 
         Public Function GetCellRect(row As Integer, col As Integer, show As Boolean) As Rectangle
+            ' A hit test off the cells gives -1, which has no rectangle.
+            If row < 0 OrElse col < 0 OrElse row >= _rows.Count OrElse col >= _cols.Count Then Return Rectangle.Empty
             If show Then ShowCell(row, col)
             EnsureLayout()
             Dim y As Integer = Offset(_rows, _fixRows, _scrRows, _fixH, TopOrd(), row)

@@ -970,7 +970,9 @@ Namespace GUI.OLAPControls
 					Me.Height = (Me.pnlTitleBar.Height + 4)
 				End If
 
-				If Me.Width < MIN_WIDTH Then
+				' A maximized (fill-docked) report takes its container's width: under Mono, widening it
+				' past a narrower container starts a resize loop with the dock layout that never ends.
+				If Me.Width < MIN_WIDTH AndAlso Me.Dock <> DockStyle.Fill Then
 					Me.Width = MIN_WIDTH
 				End If
 			Catch ex As Exception

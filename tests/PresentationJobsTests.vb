@@ -1,0 +1,179 @@
+Imports Brinolin.GUI.OLAPControls
+Imports Brinolin.OLAP.Constants
+Imports Brinolin.OLAP.Data
+
+' Formatting, charts, gauges, presentation, copy and print, as a user runs them from the main menu on
+' reports of the demo cube.
+Public Class PresentationJobsTests
+
+    ' Report > New <kind> on the Sales cube, Product on the columns and Measures on the rows of its layout
+    ' manager, the product families and the given measures chosen, then Report > Retrieve Data.
+    Private Shared Function NewReport(ByVal menu As String, ByVal ParamArray measures() As String) As Report
+        Client.ConnectDemoCube()
+        Client.Answer(Of Brinolin.frmNewReport)(Sub(f)
+                                                    For r As Integer = 1 To f.flxCubes.Rows.Count - 1
+                                                        If CStr(f.flxCubes.GetData(r, 0)) = "Sales" Then f.flxCubes.Select(r, 0)
+                                                    Next
+                                                    f.cmdOK.PerformClick()
+                                                End Sub)
+        Client.Click("Report", menu)
+        Client.Run(Sub()
+                       Client.Main._frmProject._layoutManager.AddDimension(OLAPConstants.Axis.Column, "Product", "")
+                       Client.Main._frmProject._layoutManager.AddDimension(OLAPConstants.Axis.Row, "Measures", "")
+                       Dim od As OLAPData = Selected().OlapDataContainer.Content.selectedItem.OLAPData
+                       od.AddChildren("Product", "", "[Product].[All Products]", 0, False)
+                       For Each m As String In measures
+                           od.AddSet("Measures", "", m, m, OLAPData.DrillAction.NoDrill, 0)
+                       Next
+                   End Sub)
+        Assert.True(Client.Run(Function() CBool(Client.Main.IsSelectedReportOlapDataConsumer())), "Retrieve Data is disabled")
+        Client.Click("Report", "Retrieve Data")
+        Assert.True(Client.Run(Function() CBool(Selected().OlapDataContainer.Content.DataFetched)), "No data was retrieved")
+        Return Selected()
+    End Function
+
+    Private Shared Function Selected() As Report
+        Return Client.Main._frmProject.reportContainer.SelectedReport
+    End Function
+
+    ' Issue 9: each dialog opens under Mono as the program opens it, without a missing-resource error.
+    <Fact>
+    Public Sub DialogsOpenAsTheProgramOpensThem()
+        Dim opened As New List(Of String)
+        Dim close As Action(Of Form) = Sub(f)
+                                           opened.Add(f.GetType().Name)
+                                           f.Close()
+                                       End Sub
+        Dim grid As OLAPGrid = NewReport("New Spreadsheet", "[Measures].[Unit Sales]").OlapDataContainer.Content
+        Client.Answer(Of frmCellProperties)(close)
+        Client.Run(Sub()
+                       grid.Select(grid.Rows.Fixed, grid.Cols.Fixed)
+                       grid.ShowCellProperties()
+                   End Sub)
+        Client.Answer(Of frmMDX)(close)
+        Client.Click("Tools", "MDX Editor")
+        Client.Answer(Of frmPresentationImage)(close)
+        Client.Click("Tools", "Presentation Images")
+        Client.Answer(Of frmAddServer)(close)
+        Client.Click("File", "Connect To Olap Server")
+        NewReport("New Chart", "[Measures].[Unit Sales]")
+        Client.Answer(Of frmChartOptions)(close)
+        Client.Click("Chart", "Chart Options")
+        NewReport("New Gauge", "[Measures].[Unit Sales]")
+        Client.Answer(Of Brinolin.frmGaugeOptions)(close)
+        Client.Click("Gauge", "Gauge Options")
+        Client.AssertNoErrors()
+        Assert.Equal({"frmCellProperties", "frmMDX", "frmPresentationImage", "frmAddServer", "frmChartOptions", "frmGaugeOptions"}, opened.ToArray())
+    End Sub
+
+    ' J17: Report > Set Heading renames the report; Spreadsheet > Show Bar Chart draws bars in the cells.
+    <Fact>
+    Public Sub SetHeadingAndShowBarChartChangeTheSpreadsheet()
+        Dim rpt As Report = NewReport("New Spreadsheet", "[Measures].[Unit Sales]")
+        Client.Answer(Of Brinolin.GUI.Controls.frmInputbox)(Sub(f)
+                                                                f.txtName.Text = "Units by product"
+                                                                f.cmdOK.PerformClick()
+                                                            End Sub)
+        Client.Click("Report", "Set Heading")
+        Assert.Equal("Units by product", Client.Run(Function() rpt.Text))
+        Dim grid As OLAPGrid = rpt.OlapDataContainer.Content
+        Dim before As Boolean = Client.Run(Function() grid.DrawBarChartInGrid)
+        Client.Click("Spreadsheet", "Show Bar Chart")
+        Assert.NotEqual(before, Client.Run(Function() grid.DrawBarChartInGrid))
+        Client.AssertNoErrors()
+    End Sub
+
+    ' J18: Chart > Chart Type > Bar Chart turns the series into bars; Chart Options OK keeps them.
+    <Fact>
+    Public Sub ChartTypeMenuSetsTheSeriesType()
+        Dim chart As OLAPChart = NewReport("New Chart", "[Measures].[Unit Sales]").OlapDataContainer.Content
+        Client.Click("Chart", "Chart Type", "Bar Chart")
+        Assert.Equal("Bar", Client.Run(Function() chart.Series(0).Type.ToString()))
+        Client.Answer(Of frmChartOptions)(Sub(f) f.cmdOK.PerformClick())
+        Client.Click("Chart", "Chart Options")
+        Assert.Equal("Bar", Client.Run(Function() chart.Series(0).Type.ToString()))
+        Client.AssertNoErrors()
+    End Sub
+
+    ' J19: Add Correlation Line adds the line, Remove takes it away, Transpose swaps X and Y. The Perspective Chart
+    ' menu stays disabled (its check, IsSelectedReportOlapDataConsumer, leaves out perspective charts), so the
+    ' chart's methods are called as frmMain's AddCorrelationLine, RemoveCorrelationLine and TransposeChart call them.
+    <Fact>
+    Public Sub PerspectiveCorrelationAndTranspose()
+        Dim pc As PerspectiveChart = NewReport("New Perspective Chart", "[Measures].[Unit Sales]", "[Measures].[Store Sales]").OlapDataContainer.Content
+        Dim x As Double = Client.Run(Function() pc.Series(0).Points(0).XValue)
+        Dim y As Double = Client.Run(Function() pc.Series(0).Points(0).YValues(0))
+        Assert.Equal(1073, x, 6) ' Unit Sales of Drink in 1997
+        Client.Run(Sub() pc.AddCorrelation())
+        Assert.Equal(2, Client.Run(Function() pc.Series.Count))
+        Client.Run(Sub() pc.RemoveCorrelation())
+        Assert.Equal(1, Client.Run(Function() pc.Series.Count))
+        Client.Run(Sub() pc.TransposeChart())
+        Assert.Equal(y, Client.Run(Function() pc.Series(0).Points(0).XValue), 6)
+        Assert.Equal(x, Client.Run(Function() pc.Series(0).Points(0).YValues(0)), 6)
+        Client.AssertNoErrors()
+    End Sub
+
+    ' J20: Gauge > Gauge Options, type Linear: the report shows linear gauges instead of circular ones.
+    <Fact>
+    Public Sub GaugeOptionsSwitchToLinearGauges()
+        Dim gauge As OLAPGauge = NewReport("New Gauge", "[Measures].[Unit Sales]").OlapDataContainer.Content
+        Assert.Equal(1073, Client.Run(Function() gauge.CircularGauges(0).Pointers(0).Value), 6) ' Unit Sales of Drink in 1997
+        Client.Answer(Of Brinolin.frmGaugeOptions)(Sub(f)
+                                                       f.cmbGaugeType.SelectedItem = "Linear"
+                                                       f.cmdOK.PerformClick()
+                                                   End Sub)
+        Client.Click("Gauge", "Gauge Options")
+        Assert.True(Client.Run(Function() gauge.LinearGauges.Count) > 0)
+        Assert.Equal(0, Client.Run(Function() gauge.CircularGauges.Count))
+        Client.AssertNoErrors()
+    End Sub
+
+    ' J25: View > Dashboard View tiles the reports; Tools > View Presentation enters and leaves presentation mode.
+    <Fact>
+    Public Sub DashboardAndPresentationModeToggle()
+        NewReport("New Spreadsheet", "[Measures].[Unit Sales]")
+        Dim before As ReportContainer.LayoutMode = Client.Run(Function() Client.Main._frmProject.reportContainer.LayoutType)
+        Client.Click("View", "Dashboard View")
+        Assert.NotEqual(before, Client.Run(Function() Client.Main._frmProject.reportContainer.LayoutType))
+        Client.Click("View", "Dashboard View")
+        Assert.Equal(before, Client.Run(Function() Client.Main._frmProject.reportContainer.LayoutType))
+        Client.Click("Tools", "View Presentation")
+        Assert.True(Client.Run(Function() Client.Main.IsPresentationModeActivated()))
+        Client.Run(Sub() Client.Main.ViewPresentation())
+        Assert.False(Client.Run(Function() Client.Main.IsPresentationModeActivated()))
+        Client.AssertNoErrors()
+    End Sub
+
+    ' J26: Edit > Copy Report as comma-separated text puts member captions and values on the clipboard.
+    <Fact>
+    Public Sub CopyReportPutsCsvOnTheClipboard()
+        Dim grid As OLAPGrid = NewReport("New Spreadsheet", "[Measures].[Unit Sales]").OlapDataContainer.Content
+        Client.Answer(Of frmCopy)(Sub(f)
+                                      f.cmbCopyAs.SelectedItem = "Comma Separated"
+                                      f.chkCopyEntire.Checked = True
+                                      f.cmdOK.PerformClick()
+                                      f.Close()
+                                  End Sub)
+        Client.Click("Edit", "Copy Report")
+        Dim text As String = Client.Run(Function() Clipboard.GetText())
+        Assert.Contains("Unit Sales", text)
+        Assert.Contains(Client.Run(Function() grid.GetCellText(grid.Rows.Fixed, grid.Cols.Fixed)).Replace(",", ""), text.Replace("""", "").Replace(",", ""))
+        Client.AssertNoErrors()
+    End Sub
+
+    ' J27: File > Print Preview shows the report's pages.
+    <Fact>
+    Public Sub PrintPreviewShowsPages()
+        NewReport("New Spreadsheet", "[Measures].[Unit Sales]")
+        Dim pages As Integer = -1
+        Client.Answer(Of Brinolin.frmReportPreview)(Sub(f)
+                                                        pages = f.C1PrintPreview1.NavigationBar.ThumbnailsView.Items.Count
+                                                        f.Close()
+                                                    End Sub)
+        Client.Click("File", "Print Preview")
+        Assert.True(pages > 0, "The preview showed no pages")
+        Client.AssertNoErrors()
+    End Sub
+
+End Class

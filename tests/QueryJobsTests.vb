@@ -1,0 +1,91 @@
+Imports Brinolin.GUI.OLAPControls
+Imports Brinolin.OLAP.Constants
+
+' Jobs on the query of a report: create and retrieve, lay out, pick members, named sets, navigate,
+' several reports, undo/redo. Each test makes its own report on the demo cube through the menus.
+Public Class QueryJobsTests
+
+    ' Report > New <kind>..., answering frmNewReport with its first cube.
+    Private Shared Function NewReport(ByVal caption As String) As Report
+        Client.ConnectDemoCube()
+        Client.Answer(Of Brinolin.frmNewReport)(Sub(f) f.cmdOK.PerformClick())
+        Client.Click("Report", caption)
+        Return Client.Run(Function() Client.Main._frmProject.reportContainer.SelectedReport)
+    End Function
+
+    ' The layout manager's own AddDimension, as a drop on its Rows or Columns calls it.
+    Private Shared Sub Lay(ByVal axis As OLAPConstants.Axis, ByVal dimension As String)
+        Client.Run(Sub() Client.Main._frmProject._layoutManager.AddDimension(axis, dimension, String.Empty))
+    End Sub
+
+    Private Shared Function Grid(ByVal rpt As Report) As OLAPGrid
+        Return CType(rpt.OlapDataContainer.Content.SelectedItem, OLAPGrid)
+    End Function
+
+    ' Header captions across the top (header row 1) and down the side (header column 0).
+    Private Shared Function TopHeaders(ByVal g As OLAPGrid, Optional ByVal row As Integer = 1) As String()
+        Return Client.Run(Function() (From c In Enumerable.Range(g.Cols.Fixed, g.Cols.Count - g.Cols.Fixed) Select CStr(g.GetData(row, c)).Trim()).ToArray())
+    End Function
+
+    Private Shared Function SideHeaders(ByVal g As OLAPGrid) As String()
+        Return Client.Run(Function() (From r In Enumerable.Range(g.Rows.Fixed, g.Rows.Count - g.Rows.Fixed) Select CStr(g.GetData(r, 0)).Trim()).ToArray())
+    End Function
+
+    ' A spreadsheet with Product on the layout manager's rows and Measures on its columns, retrieved.
+    Private Shared Function ProductByMeasures() As OLAPGrid
+        Dim rpt As Report = NewReport("New Spreadsheet")
+        Lay(OLAPConstants.Axis.Row, "Product")
+        Lay(OLAPConstants.Axis.Column, "Measures")
+        Client.Click("Report", "Retrieve Data")
+        Client.AssertNoErrors()
+        Return Grid(rpt)
+    End Function
+
+    ' Issue 12: a new spreadsheet with Product on rows and Measures on columns shows the cube's 1997
+    ' figures (the layout manager's Rows are the query's second axis, drawn across the top).
+    <Fact>
+    Public Sub NewSpreadsheetRetrievesDemoCubeData()
+        Dim g As OLAPGrid = ProductByMeasures()
+        Assert.True(g.DataFetched)
+        Assert.Equal(New String() {"All Products", "Drink", "Food", "Non-Consumable"}, TopHeaders(g))
+        Assert.Equal("Unit Sales", SideHeaders(g)(0))
+        Dim expected() As String = {"3,359.00", "1,073.00", "1,637.00", "649.00"}
+        For i As Integer = 0 To 3
+            Assert.Equal(expected(i), Client.Run(Function() g.GetCellText(g.Rows.Fixed, g.Cols.Fixed + i)))
+        Next
+        Assert.Equal("9,570.30", Client.Run(Function() g.GetCellText(g.Rows.Fixed + 1, g.Cols.Fixed)))
+    End Sub
+
+    ' Issue 9: with two dimensions on one axis the grid gets one header row per dimension, each
+    ' holding that dimension's member of the position, as DisplayData lays them out.
+    <Fact>
+    Public Sub RetrievedGridFillsHeadersPerDimension()
+        Dim rpt As Report = NewReport("New Spreadsheet")
+        Lay(OLAPConstants.Axis.Row, "Product")
+        Lay(OLAPConstants.Axis.Row, "Gender")
+        Lay(OLAPConstants.Axis.Column, "Measures")
+        Client.Click("Report", "Retrieve Data")
+        Client.AssertNoErrors()
+        Dim g As OLAPGrid = Grid(rpt)
+        Assert.Equal(3, g.Rows.Fixed)
+        Dim cs As ADOMD.Cellset = g.CellSet
+        Dim top1 = TopHeaders(g, 1), top2 = TopHeaders(g, 2)
+        For c As Integer = 0 To cs.Axes(1).Positions.Count - 1
+            Assert.Equal(cs.Axes(1).Positions(c).Members(0).Caption, top1(c))
+            Assert.Equal(cs.Axes(1).Positions(c).Members(1).Caption, top2(c))
+        Next
+        Assert.Equal((From p As ADOMD.Position In cs.Axes(0).Positions Select p.Members(0).Caption).ToArray(), SideHeaders(g))
+    End Sub
+
+    ' J5: Navigation > Switch Dimensions swaps the axes of the query.
+    <Fact>
+    Public Sub SwitchDimensionsSwapsAxes()
+        Dim g As OLAPGrid = ProductByMeasures()
+        Client.Click("Navigation", "Switch Dimensions")
+        Client.Click("Report", "Retrieve Data")
+        Client.AssertNoErrors()
+        Assert.Equal(New String() {"All Products", "Drink", "Food", "Non-Consumable"}, SideHeaders(g))
+        Assert.Equal("Unit Sales", TopHeaders(g)(0))
+    End Sub
+
+End Class
