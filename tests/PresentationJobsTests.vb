@@ -95,20 +95,19 @@ Public Class PresentationJobsTests
         Client.AssertNoErrors()
     End Sub
 
-    ' J19: Add Correlation Line adds the line, Remove takes it away, Transpose swaps X and Y. The Perspective Chart
-    ' menu stays disabled (its check, IsSelectedReportOlapDataConsumer, leaves out perspective charts), so the
-    ' chart's methods are called as frmMain's AddCorrelationLine, RemoveCorrelationLine and TransposeChart call them.
+    ' J19: Perspective Chart > Add Correlation Line adds the line, Remove Correlation Line takes it away,
+    ' Transpose Chart swaps X and Y.
     <Fact>
     Public Sub PerspectiveCorrelationAndTranspose()
         Dim pc As PerspectiveChart = NewReport("New Perspective Chart", "[Measures].[Unit Sales]", "[Measures].[Store Sales]").OlapDataContainer.Content
         Dim x As Double = Client.Run(Function() pc.Series(0).Points(0).XValue)
         Dim y As Double = Client.Run(Function() pc.Series(0).Points(0).YValues(0))
         Assert.Equal(1073, x, 6) ' Unit Sales of Drink in 1997
-        Client.Run(Sub() pc.AddCorrelation())
+        Client.Click("Perspective Chart", "Add Correlation Line")
         Assert.Equal(2, Client.Run(Function() pc.Series.Count))
-        Client.Run(Sub() pc.RemoveCorrelation())
+        Client.Click("Perspective Chart", "Remove Correlation Line")
         Assert.Equal(1, Client.Run(Function() pc.Series.Count))
-        Client.Run(Sub() pc.TransposeChart())
+        Client.Click("Perspective Chart", "Transpose Chart")
         Assert.Equal(y, Client.Run(Function() pc.Series(0).Points(0).XValue), 6)
         Assert.Equal(x, Client.Run(Function() pc.Series(0).Points(0).YValues(0)), 6)
         Client.AssertNoErrors()
