@@ -87,6 +87,7 @@ Public Class PresentationJobsTests
     <Fact>
     Public Sub ChartTypeMenuSetsTheSeriesType()
         Dim chart As OLAPChart = NewReport("New Chart", "[Measures].[Unit Sales]").OlapDataContainer.Content
+        Assert.Equal(1073, Client.Run(Function() chart.Series(0).Points(0).YValues(0)), 6) ' Unit Sales of Drink in 1997
         Client.Click("Chart", "Chart Type", "Bar Chart")
         Assert.Equal("Bar", Client.Run(Function() chart.Series(0).Type.ToString()))
         Client.Answer(Of frmChartOptions)(Sub(f) f.cmdOK.PerformClick())
