@@ -440,10 +440,10 @@ Partial Public Class frmMain
 
 			' Walking backwards reverses the order. For selection [A, B] the result is
 			' [B.Children, A.Children]. With includeParentMember it is [B, B.Children, A,
-			' A.Children]. Only KeepChildren sets contribute.
+			' A.Children]. Only KeepChildren sets, or the members picked in the explorer, contribute.
 			For j As Integer = mdxl.Count - 1 To 0 Step -1
 				ms = CType(mdxl(j), MDXSet)
-				If ms.DrillAction = DrillAction.KeepChildren Then
+				If ms.DrillAction = DrillAction.KeepChildren Or dimcontainer.IsDirty Then
 					If includeParentMember = True Then
 						tmpSet = New MDXSet(ms.uniqueName, ms.uniqueName, DrillAction.KeepChildren, ms.LevelDepth)
 						arr.Add(tmpSet)
@@ -456,9 +456,7 @@ Partial Public Class frmMain
 			' not cleared.
 			If arr.Count Then
 				odChange.ClearDimension(dimension, hierarchy)
-				For Each ms In arr
-					odChange.AddSets(dimension, dimcontainer.Hierarchy, arr)
-				Next
+				odChange.AddSets(dimension, dimcontainer.Hierarchy, arr)
 			End If
 		Catch ex As Exception
 			ClientHelper.HandleException(ex)

@@ -1,0 +1,96 @@
+Imports System.Reflection
+Imports Brinolin.GUI.OLAPControls
+Imports Brinolin.OLAP.Constants
+
+' Picking members in the dimension manager and named selections, as a user runs them on a spreadsheet of the
+' demo cube: clicks on the member explorer rows, the Dimension Manager menu and its dialogs.
+Public Class MemberJobsTests
+
+    ' Report > New Spreadsheet with Product on the layout manager's rows and Measures on its columns, retrieved.
+    Private Shared Function ProductSpreadsheet() As OLAPGrid
+        Client.ConnectDemoCube()
+        Client.Answer(Of Brinolin.frmNewReport)(Sub(f) f.cmdOK.PerformClick())
+        Client.Click("Report", "New Spreadsheet")
+        Client.Run(Sub()
+                       Client.Main._frmProject._layoutManager.AddDimension(OLAPConstants.Axis.Row, "Product", String.Empty)
+                       Client.Main._frmProject._layoutManager.AddDimension(OLAPConstants.Axis.Column, "Measures", String.Empty)
+                   End Sub)
+        Client.Click("Report", "Retrieve Data")
+        Return Client.Run(Function() CType(Client.Main._frmProject.reportContainer.SelectedReport.OlapDataContainer.Content, OLAPGrid))
+    End Function
+
+    ' The Product member explorer, with the dimension manager's splitter dragged down (the test window is
+    ' small) and Dimension Manager > Maximize Dimensions clicked, so that its rows can be clicked.
+    Private Shared Function ProductExplorer() As DimensionMemberContainer
+        Client.Run(Sub() Client.Main._frmProject.pnlDimensions.Height = 250)
+        Client.Click("Dimension Manager", "Maximize Dimensions")
+        Return Client.Run(Function() Client.Main._frmProject._DimensionManager.GetDimension("Product", String.Empty))
+    End Function
+
+    ' A mouse press on the explorer row showing this member caption or named set row text (clicks = 2: double-click).
+    Private Shared Sub ClickRow(ByVal ex As DimensionMemberContainer, ByVal text As String, Optional ByVal clicks As Integer = 1)
+        Client.Run(Sub()
+                       Dim g As DimensionMemberGrid = ex.MemberGrid
+                       For r As Integer = 0 To g.Rows.Count - 1
+                           Dim v As Object = ex.GetValue(r)
+                           If If(TypeOf v Is String, CStr(v), CType(v, ADOMD.Member).Caption) = text Then
+                               Dim rc As Rectangle = g.GetCellRect(r, 0)
+                               GetType(Control).GetMethod("OnMouseDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(g, {New MouseEventArgs(MouseButtons.Left, clicks, rc.X + rc.Width \ 2, rc.Y + rc.Height \ 2, 0)})
+                               Return
+                           End If
+                       Next
+                       Assert.True(False, "The explorer shows no row " & text)
+                   End Sub)
+    End Sub
+
+    Private Shared Function TopHeaders(ByVal g As OLAPGrid) As String()
+        Return Client.Run(Function() (From c In Enumerable.Range(g.Cols.Fixed, g.Cols.Count - g.Cols.Fixed) Select CStr(g.GetData(1, c)).Trim()).ToArray())
+    End Function
+
+    ' J6: a member clicked in the explorer, then Select Children, gives its children; a member picked after
+    ' drilling the explorer, then Retrieve Data, is the only header.
+    <Fact>
+    Public Sub PickedMembersBecomeTheReportHeaders()
+        Dim g As OLAPGrid = ProductSpreadsheet()
+        Dim product As DimensionMemberContainer = ProductExplorer()
+        ClickRow(product, "All Products")
+        Client.Click("Dimension Manager", "Select Children")
+        Assert.Equal({"Drink", "Food", "Non-Consumable"}, TopHeaders(g))
+        ClickRow(product, "All Products", 2)
+        ClickRow(product, "Food")
+        Client.Click("Report", "Retrieve Data")
+        Assert.Equal({"Food"}, TopHeaders(g))
+        Client.AssertNoErrors()
+    End Sub
+
+    ' J7: New Named Selection (its expression made from the picked member, then typed) lists the set in the
+    ' explorer; picked and retrieved it gives its members; Delete Named Selection takes it away.
+    <Fact>
+    Public Sub NamedSelectionIsListedAndGivesItsMembers()
+        Dim g As OLAPGrid = ProductSpreadsheet()
+        Dim product As DimensionMemberContainer = ProductExplorer()
+        ClickRow(product, "All Products", 2)
+        ClickRow(product, "Drink")
+        Dim made As String = Nothing
+        Client.Answer(Of frmCreateMemberSet)(Sub(f)
+                                                 f.txtNamedSet.Text = "My Products"
+                                                 f.cmdCreateSet.PerformClick()
+                                                 made = f.MdxEditor.MDX
+                                                 f.MdxEditor.MDX = "{[Product].[Drink],[Product].[Non-Consumable]}"
+                                                 f.cmdOK.PerformClick()
+                                             End Sub)
+        Client.Click("Dimension Manager", "New Named Selection")
+        Assert.Equal("{[Product].[All Products].[Drink]}", made)
+        ClickRow(product, "Named Set (My Products)")
+        Client.Click("Report", "Retrieve Data")
+        Assert.Equal({"Drink", "Non-Consumable"}, TopHeaders(g))
+        Client.Answer(Of Brinolin.OLAP.Client.frmList)(Sub(f)
+                                                           f.cmbItems.SelectedItem = "My Products"
+                                                           f.cmdOK.PerformClick()
+                                                       End Sub)
+        Client.Click("Dimension Manager", "Delete Named Selection")
+        Assert.Equal(0, Client.Run(Function() product.NamedSetList.Count))
+        Client.AssertNoErrors()
+    End Sub
+
+End Class
