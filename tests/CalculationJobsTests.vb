@@ -1,0 +1,127 @@
+Imports Brinolin.GUI.OLAPControls
+Imports Brinolin.OLAP.Constants
+
+' Calculations, conditional colouring, member properties and member-name aliases on a spreadsheet of the
+' demo cube, as a user runs them from the menus.
+Public Class CalculationJobsTests
+
+    ' A new spreadsheet with Product on the layout manager's rows (drawn across the top) and Measures on
+    ' its columns (drawn down the side), retrieved through Report > Retrieve Data.
+    Private Shared Function NewSheet() As OLAPGrid
+        Client.ConnectDemoCube()
+        Client.Answer(Of Brinolin.frmNewReport)(Sub(f) f.cmdOK.PerformClick())
+        Client.Click("Report", "New Spreadsheet")
+        Client.Run(Sub()
+                       Client.Main._frmProject._layoutManager.AddDimension(OLAPConstants.Axis.Row, "Product", "")
+                       Client.Main._frmProject._layoutManager.AddDimension(OLAPConstants.Axis.Column, "Measures", "")
+                   End Sub)
+        Client.Click("Report", "Retrieve Data")
+        Client.TakeMessages()
+        Return Client.Run(Function() CType(Client.Main._frmProject.reportContainer.SelectedReport.OlapDataContainer.Content.SelectedItem, OLAPGrid))
+    End Function
+
+    ' The grid row whose side header is this caption, as text cells across All Products and the families.
+    Private Shared Function Row(ByVal g As OLAPGrid, ByVal caption As String) As String()
+        Return Client.Run(Function()
+                              For r As Integer = g.Rows.Fixed To g.Rows.Count - 1
+                                  If CStr(g.GetData(r, 0)).Trim() = caption Then Return Enumerable.Range(g.Cols.Fixed, g.Cols.Count - g.Cols.Fixed).Select(Function(c) g.GetCellText(r, c)).ToArray()
+                              Next
+                              Return Nothing
+                          End Function)
+    End Function
+
+    ' Waits while a modeless dialog of this type is open (its answer runs from the client's dialog timer).
+    Private Shared Sub WaitClosed(Of TForm As Form)()
+        For i As Integer = 1 To 100
+            If Not Client.Run(Function() Application.OpenForms.OfType(Of TForm)().Any()) Then Return
+            Threading.Thread.Sleep(100)
+        Next
+        Assert.True(False, GetType(TForm).Name & " stayed open")
+    End Sub
+
+    ' J11: Calculation > Subtract..., the two members picked and a name given: the report gets the
+    ' calculated member as a new header, with Store Sales - Store Cost of each product family.
+    <Fact>
+    Public Sub SubtractAddsCalculatedMemberToTheReport()
+        Dim g As OLAPGrid = NewSheet()
+        Client.Answer(Of frmAddFormula)(Sub(f)
+                                            f.cmbDimensions.SelectedItem = f.cmbDimensions.Items.Cast(Of DimensionGroup)().First(Function(d) d.Dimension = "Measures")
+                                            f.txtFomulaName.Text = "Margin"
+                                            f.flxVariables.Select(1, 1)
+                                            f.SetText("[Measures].[Store Sales]")
+                                            f.SetText("[Measures].[Store Cost]")
+                                            f.cmdOK.PerformClick()
+                                        End Sub)
+        Client.Click("Calculation", "Subtract")
+        WaitClosed(Of frmAddFormula)()
+        Client.AssertNoErrors()
+        Assert.Empty(Client.TakeMessages())
+        Dim sales = Row(g, "Store Sales"), cost = Row(g, "Store Cost"), margin = Row(g, "Margin")
+        Assert.NotNull(margin)
+        For i As Integer = 0 To 3
+            Assert.Equal(CDbl(sales(i)) - CDbl(cost(i)), CDbl(margin(i)), 2)
+        Next
+    End Sub
+
+    ' J10: Report > Slider Options... sets the scale 0..10000; the colour selectors' blue and red colour
+    ' the cells as the grid's owner-draw reads them (ends of the scale, a value between); Report > Reset
+    ' Slider Colors ends the colouring.
+    <Fact>
+    Public Sub ColourSliderColoursCellsInRange()
+        Dim g As OLAPGrid = NewSheet()
+        Client.Answer(Of frmOLAPSlider)(Sub(f)
+                                            f.txtMinimum.Text = "0"
+                                            f.txtMaximum.Text = "10000"
+                                            f.cmdOK.PerformClick()
+                                        End Sub)
+        Client.Click("Report", "Slider Options")
+        Dim slider As ColorSlider = Client.Run(Function() CType(g.ConditionalColorer, OLAPFilterSlider).Slider)
+        Client.Run(Sub()
+                       slider.MinColor = Color.Blue
+                       slider.MaxColor = Color.Red
+                   End Sub)
+        Dim drawn = Function(v As Double) Client.Run(Function()
+                                                        Dim c As Color
+                                                        If Not OLAPGrid.GetConditionalColor(g.ConditionalColorer, v, c) Then Return Color.Empty
+                                                        Return c
+                                                    End Function)
+        Assert.Equal(Color.Blue.ToArgb(), drawn(0).ToArgb())
+        Assert.Equal(Color.Red.ToArgb(), drawn(20000).ToArgb())
+        Dim mid As Color = drawn(CDbl(Row(g, "Unit Sales")(0)))
+        Assert.True(mid.R > 0 And mid.B > 0 And mid.G = 0, mid.ToString())
+        Client.Click("Report", "Reset Slider Colors")
+        Assert.Equal(Color.Empty, drawn(0))
+        Client.AssertNoErrors()
+    End Sub
+
+    ' J13: a member dragged to the Member Names frame and renamed "Drinks", added through its context
+    ' menu to the selected report, replaces Drink in the grid header; Report > Member Properties... with a
+    ' property ticked shows it in the report.
+    <Fact>
+    Public Sub MemberNameAliasAndMemberPropertyShowInTheGrid()
+        Dim g As OLAPGrid = NewSheet()
+        Client.Run(Sub()
+                       Dim tree As MemberNameTree = Client.Main._frmProject.MyMemberNameTree
+                       tree.AddMemberNameByName("Drinks", "[Product].[All Products].[Drink]")
+                       tree.FinishEditing()
+                       tree.Select(tree.Rows.Count - 1, 0)
+                       Client.Main._frmProject.AddMemberName(New Brinolin.GUI.Controls.CustomMenuItem("Add Member Name To Selected Report", True), EventArgs.Empty)
+                   End Sub)
+        Dim ticked As String = Nothing
+        Client.Answer(Of Brinolin.frmMemberProperty)(Sub(f)
+                                                         f.cmbDimensions.SelectedItem = f.cmbDimensions.Items.Cast(Of DimensionGroup)().First(Function(d) d.Dimension = "Product")
+                                                         Dim prop As TreeNode = f.treevwLevels.Nodes.Cast(Of TreeNode)().SelectMany(Function(n) n.Nodes.Cast(Of TreeNode)()).FirstOrDefault()
+                                                         If prop Is Nothing Then f.Close() : Return
+                                                         ticked = prop.Text
+                                                         prop.Checked = True
+                                                         f.cmdOK.PerformClick()
+                                                     End Sub)
+        Client.Click("Report", "Member Properties")
+        Client.Click("Report", "Retrieve Data")
+        Client.AssertNoErrors()
+        Assert.Equal(New String() {"All Products", "Drinks", "Food", "Non-Consumable"}, Client.Run(Function() Enumerable.Range(g.Cols.Fixed, 4).Select(Function(c) CStr(g.GetData(1, c)).Trim()).ToArray()))
+        Assert.Equal("Brand", ticked)
+        Assert.NotNull(Row(g, "Brand"))
+    End Sub
+
+End Class
