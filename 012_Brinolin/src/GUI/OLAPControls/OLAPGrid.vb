@@ -1870,6 +1870,7 @@ Namespace GUI.OLAPControls
                     Next
 
                     AllowMergingAll(True)
+                    SetCellValues(CellSet, iStartRow, iEndRow, iStartCol, iEndCol)
                     ' Total rows = row positions + column-axis members per tuple + 1 for the
                     ' function row.
                     Dim iRows As Integer = Me.CellSet.Axes(0).Positions().Count + Me.CellSet.Axes(1).Positions(0).Members().Count + 1
@@ -1896,6 +1897,18 @@ Namespace GUI.OLAPControls
             Catch e As Exception
                 Throw New Exception(e.Message, e)
             End Try
+        End Sub
+
+        ''' <summary>
+        ''' Data cells hold the values of the positions laid out (the owner draw paints their text), as
+        ''' Aggregate (IntelliMath) and Clip (Copy) read them from the cells.
+        ''' </summary>
+        Private Sub SetCellValues(ByVal cs As Cellset, ByVal iRow1 As Integer, ByVal iRow2 As Integer, ByVal iCol1 As Integer, ByVal iCol2 As Integer)
+            For r As Integer = iRow1 To iRow2
+                For c As Integer = iCol1 To iCol2
+                    Me.SetData(r + Me.Rows.Fixed, c + Me.Cols.Fixed, cs.Item(r, c).Value)
+                Next
+            Next
         End Sub
 
         ''' <summary>
@@ -2088,6 +2101,7 @@ Namespace GUI.OLAPControls
                     Else
                         Me.Rows.Count = iRows
                     End If
+                    SetCellValues(cellSet, 0, Math.Min(50, cellSet.Axes(0).Positions.Count) - 1, 0, Math.Min(50, cellSet.Axes(1).Positions.Count) - 1)
 
                     Me.RefreshGrid = False
                     Me._bDataFetched = True

@@ -1,0 +1,86 @@
+Imports Brinolin.GUI.OLAPControls
+Imports Brinolin.OLAP.Constants
+
+' Quick statistics on a grid selection, and work with several reports, as a user runs them from the
+' main menu on spreadsheets of the demo cube.
+Public Class ReportsJobsTests
+
+    ' Report > New Spreadsheet with Product on the layout manager's rows (drawn across the top) and
+    ' Measures on its columns, retrieved: Unit Sales of All Products, Drink, Food, Non-Consumable in row Rows.Fixed.
+    Private Shared Function ProductByMeasures() As OLAPGrid
+        Client.ConnectDemoCube()
+        Client.Answer(Of Brinolin.frmNewReport)(Sub(f) f.cmdOK.PerformClick())
+        Client.Click("Report", "New Spreadsheet")
+        Client.Run(Sub()
+                       Client.Main._frmProject._layoutManager.AddDimension(OLAPConstants.Axis.Row, "Product", String.Empty)
+                       Client.Main._frmProject._layoutManager.AddDimension(OLAPConstants.Axis.Column, "Measures", String.Empty)
+                   End Sub)
+        Client.Click("Report", "Retrieve Data")
+        Client.AssertNoErrors()
+        Return Client.Run(Function() CType(Selected().OlapDataContainer.Content, OLAPGrid))
+    End Function
+
+    Private Shared Function Selected() As Report
+        Return Client.Main._frmProject.reportContainer.SelectedReport
+    End Function
+
+    ' Selects the Unit Sales of the three product families (Drink, Food, Non-Consumable).
+    Private Shared Sub SelectFamilies(ByVal g As OLAPGrid)
+        Client.Run(Sub() g.Select(g.Rows.Fixed, g.Cols.Fixed + 1, g.Rows.Fixed, g.Cols.Fixed + 3))
+    End Sub
+
+    Private Shared Function WindowMenu() As String()
+        Dim window As MenuItem = Client.MenuItem("Window")
+        Return Client.Run(Function() (From m As MenuItem In window.MenuItems Select m.Text).ToArray())
+    End Function
+
+    ' J21: Tools > IntelliMath over the Unit Sales of the three product families shows their sum,
+    ' count and average as the cube gives them (1073 + 1637 + 649), and follows a new selection.
+    <Fact>
+    Public Sub IntelliMathShowsStatisticsOfTheSelection()
+        Dim g As OLAPGrid = ProductByMeasures()
+        SelectFamilies(g)
+        Client.Click("Tools", "IntelliMath")
+        Dim stat As Func(Of Integer, Double) = Function(row) Client.Run(Function() Double.Parse(CStr(Client.Main._frmProject._frmIntelliMath.flxIntelliMath.GetData(row, 1)).Replace(" ", "")))
+        Assert.Equal(3359, stat(6), 4)
+        Assert.Equal(3, stat(1), 4)
+        Assert.Equal(3359 / 3, stat(0), 4)
+        Client.Run(Sub() g.Select(g.Rows.Fixed, g.Cols.Fixed + 1))
+        Assert.Equal(1073, stat(6), 4)
+        Client.Click("Tools", "IntelliMath")
+        Assert.Null(Client.Run(Function() Client.Main._frmProject._frmIntelliMath))
+        Client.AssertNoErrors()
+    End Sub
+
+    ' J22: Report > Add Selection To New Report > Spreadsheet makes a second report holding the selected
+    ' members, listed in the Window menu; Window > <first report> switches back, Report > Add Selection
+    ' To Report > <second report> replaces its members, and Report > Delete Report (answered Yes) removes it.
+    <Fact>
+    Public Sub AddSelectionToNewReportThenDeleteIt()
+        Dim g As OLAPGrid = ProductByMeasures()
+        Dim source As Report = Client.Run(Function() Selected())
+        SelectFamilies(g)
+        Client.Click("Report", "Add Selection To New Report", "Spreadsheet")
+        Client.AssertNoErrors()
+        Dim copy As Report = Client.Run(Function() Selected())
+        Assert.NotSame(source, copy)
+        Dim cg As OLAPGrid = Client.Run(Function() CType(copy.OlapDataContainer.Content, OLAPGrid))
+        Assert.Equal(New String() {"Drink", "Food", "Non-Consumable"}, Client.Run(Function() (From c In Enumerable.Range(cg.Cols.Fixed, cg.Cols.Count - cg.Cols.Fixed) Select CStr(cg.GetData(1, c)).Trim()).ToArray()))
+        Assert.Equal("1,637.00", Client.Run(Function() cg.GetCellText(cg.Rows.Fixed, cg.Cols.Fixed + 1)))
+        Dim title As String = Client.Run(Function() copy.Text)
+        Assert.Contains(title, WindowMenu())
+        Client.Click("Window", Client.Run(Function() source.Text))
+        Assert.Same(source, Client.Run(Function() Selected()))
+        Client.Run(Sub() g.Select(g.Rows.Fixed, g.Cols.Fixed + 3))
+        Client.Click("Report", "Add Selection To Report", title)
+        Assert.Same(copy, Client.Run(Function() Selected()))
+        Assert.Equal("Non-Consumable", Client.Run(Function() CStr(cg.GetData(1, cg.Cols.Fixed)).Trim()))
+        Assert.Equal(cg.Cols.Fixed + 1, Client.Run(Function() cg.Cols.Count))
+        Client.AnswerMessageBox(DialogResult.Yes)
+        Client.Click("Report", "Delete Report")
+        Assert.DoesNotContain(copy, Client.Run(Function() Client.Main._frmProject.reportContainer.GetReports()).Cast(Of Report)())
+        Assert.DoesNotContain(title, WindowMenu())
+        Client.AssertNoErrors()
+    End Sub
+
+End Class
