@@ -38,6 +38,9 @@ Public NotInheritable Class Client
                                          timer.Start()
                                          Brinolin.OLAP.Client.Main._frmMain = New frmMain()
                                          Brinolin.OLAP.Client.Main._frmMain.Show()
+                                         ' Xvfb has no window manager to maximize the main window; it gets a screen's size.
+                                         Brinolin.OLAP.Client.Main._frmMain.WindowState = FormWindowState.Normal
+                                         Brinolin.OLAP.Client.Main._frmMain.Bounds = New Drawing.Rectangle(0, 0, 1280, 960)
                                          Application.DoEvents()
                                      Catch ex As Exception
                                          failure = ex

@@ -966,12 +966,12 @@ Namespace GUI.OLAPControls
 			Try
 				' This applies to every size change, including those made by the container. The
 				' assignment raises Resize again, which then finds the size within bounds.
-				If Me.Height < (Me.pnlTitleBar.Height + 4) Then
+				' A maximized (fill-docked) report takes its container's size: under Mono, growing it
+				' past a smaller container starts a resize loop with the dock layout that never ends.
+				If Me.Height < (Me.pnlTitleBar.Height + 4) AndAlso Me.Dock <> DockStyle.Fill Then
 					Me.Height = (Me.pnlTitleBar.Height + 4)
 				End If
 
-				' A maximized (fill-docked) report takes its container's width: under Mono, widening it
-				' past a narrower container starts a resize loop with the dock layout that never ends.
 				If Me.Width < MIN_WIDTH AndAlso Me.Dock <> DockStyle.Fill Then
 					Me.Width = MIN_WIDTH
 				End If

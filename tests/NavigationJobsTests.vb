@@ -1,0 +1,119 @@
+Imports System.Reflection
+Imports Brinolin.GUI.OLAPControls
+Imports Brinolin.OLAP.Constants
+
+' Navigating, filtering, sorting and undoing on a spreadsheet of the demo cube, as a user runs them:
+' a click on a grid header selects a member, then a menu item acts on it.
+Public Class NavigationJobsTests
+
+    ' Report > New Spreadsheet on the first cube, top on the layout manager's Rows (drawn across the top)
+    ' and side on its Columns (drawn down the side), then Report > Retrieve Data.
+    Private Shared Function NewGrid(ByVal top As String, ByVal side As String) As OLAPGrid
+        Client.ConnectDemoCube()
+        Client.Answer(Of Brinolin.frmNewReport)(Sub(f) f.cmdOK.PerformClick())
+        Client.Click("Report", "New Spreadsheet")
+        Client.Run(Sub()
+                       Client.Main._frmProject._layoutManager.AddDimension(OLAPConstants.Axis.Row, top, String.Empty)
+                       Client.Main._frmProject._layoutManager.AddDimension(OLAPConstants.Axis.Column, side, String.Empty)
+                   End Sub)
+        Client.Click("Report", "Retrieve Data")
+        Client.AssertNoErrors()
+        Return Client.Run(Function() CType(Client.Main._frmProject.reportContainer.SelectedReport.OlapDataContainer.Content.SelectedItem, OLAPGrid))
+    End Function
+
+    ' A left click in the middle of a grid cell, as the mouse gives it.
+    Private Shared Sub ClickCell(ByVal g As OLAPGrid, ByVal row As Integer, ByVal col As Integer)
+        Client.Run(Sub()
+                       Dim r As Rectangle = Rectangle.Intersect(g.GetCellRect(row, col), g.ClientRectangle)
+                       Dim e As New MouseEventArgs(MouseButtons.Left, 1, r.X + r.Width \ 2, r.Y + r.Height \ 2, 0)
+                       For Each name As String In {"OnMouseDown", "OnMouseUp"}
+                           GetType(Control).GetMethod(name, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(g, New Object() {e})
+                       Next
+                   End Sub)
+    End Sub
+
+    ' The header column down the side.
+    Private Shared Function SideHeaders(ByVal g As OLAPGrid) As String()
+        Return Client.Run(Function() (From r In Enumerable.Range(g.Rows.Fixed, g.Rows.Count - g.Rows.Fixed) Select CStr(g.GetData(r, 0)).Trim()).ToArray())
+    End Function
+
+    ' The side header cell showing this caption.
+    Private Shared Sub ClickSide(ByVal g As OLAPGrid, ByVal caption As String)
+        ClickCell(g, g.Rows.Fixed + Array.IndexOf(SideHeaders(g), caption), 0)
+    End Sub
+
+    ' J8: drill down on a selected member, drill up, expand, eliminate and restore, isolate.
+    <Fact>
+    Public Sub NavigateDrillsExpandsEliminatesAndIsolates()
+        Dim g As OLAPGrid = NewGrid("Measures", "Product")
+        ClickSide(g, "Drink")
+        Client.Click("Navigation", "Drill Down")
+        Client.AssertNoErrors()
+        Assert.Equal(New String() {"Drink", "Beverages", "Alcoholic Beverages"}, SideHeaders(g))
+        ClickSide(g, "Drink")
+        Client.Click("Navigation", "Drill Up")
+        Assert.Equal(New String() {"All Products", "Drink", "Food", "Non-Consumable"}, SideHeaders(g))
+        ClickSide(g, "Drink")
+        Client.Click("Navigation", "Expand Member")
+        Assert.Equal(New String() {"All Products", "Drink", "Beverages", "Alcoholic Beverages", "Food", "Non-Consumable"}, SideHeaders(g))
+        ClickSide(g, "Food")
+        Client.Click("Navigation", "Eliminate")
+        Assert.DoesNotContain("Food", SideHeaders(g))
+        ' Restore acts on the dimension manager's active box, as a click on its title bar makes it.
+        Client.Run(Sub() Client.Main._frmProject._DimensionManager.ActiveExplorer = Client.Main._frmProject._DimensionManager.GetDimension("Product", String.Empty))
+        Client.AnswerMessageBox(DialogResult.OK)
+        Client.Click("Navigation", "Restore Eliminated Members")
+        Assert.Contains("Food", SideHeaders(g))
+        ClickSide(g, "Drink")
+        Client.Click("Navigation", "Isolate")
+        Client.AssertNoErrors()
+        Assert.Equal(New String() {"Drink"}, SideHeaders(g))
+    End Sub
+
+    ' J9: Tools > Filter keeps the products above 1000 units; Tools > Sort orders them by units,
+    ' descending across the hierarchy. Each dialog is answered with the Unit Sales tuple, then the
+    ' report is retrieved.
+    <Fact>
+    Public Sub FilterAndSortReorderTheRows()
+        Dim g As OLAPGrid = NewGrid("Measures", "Product")
+        Client.Click("Tools", "Filter")
+        Client.Run(Sub()
+                       g._frmFilter.cmbFilterTypes.SelectedItem = "Above"
+                       g._frmFilter.txtLowerValue.Text = "1000"
+                       g._frmFilter.txtTuple.Text = "[Measures].[Unit Sales]"
+                       g._frmFilter.cmdApply.PerformClick()
+                   End Sub)
+        Client.Click("Report", "Retrieve Data")
+        Client.AssertNoErrors()
+        Assert.Equal(New String() {"All Products", "Drink", "Food"}, SideHeaders(g))
+        Client.Click("Tools", "Sort")
+        Client.Run(Sub()
+                       g._frmSort.cmbOrderDirection.SelectedItem = "Descending"
+                       g._frmSort.chkKeepOrdering.Checked = False
+                       g._frmSort.txtTuple.Text = "[Measures].[Unit Sales]"
+                       g._frmSort.cmdApply.PerformClick()
+                   End Sub)
+        Client.Click("Report", "Retrieve Data")
+        Client.AssertNoErrors()
+        Assert.Equal(New String() {"All Products", "Food", "Drink"}, SideHeaders(g))
+        Assert.Equal("1,637.00", Client.Run(Function() g.GetCellText(g.Rows.Fixed + 1, g.Cols.Fixed)))
+    End Sub
+
+    ' J23: Edit > Undo puts back the layout before a drill down; Edit > Redo drills again.
+    <Fact>
+    Public Sub UndoAndRedoADrillDown()
+        Dim g As OLAPGrid = NewGrid("Measures", "Product")
+        Dim before() As String = SideHeaders(g)
+        ClickSide(g, "Food")
+        Client.Click("Navigation", "Drill Down")
+        Dim drilled() As String = SideHeaders(g)
+        Assert.Equal("Food", drilled(0))
+        Client.Click("Edit", "Undo")
+        Client.AssertNoErrors()
+        Assert.Equal(before, SideHeaders(g))
+        Client.Click("Edit", "Redo")
+        Client.AssertNoErrors()
+        Assert.Equal(drilled, SideHeaders(g))
+    End Sub
+
+End Class
