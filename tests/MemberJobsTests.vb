@@ -19,10 +19,8 @@ Public Class MemberJobsTests
         Return Client.Run(Function() CType(Client.Main._frmProject.reportContainer.SelectedReport.OlapDataContainer.Content, OLAPGrid))
     End Function
 
-    ' The Product member explorer, with the dimension manager's splitter dragged down (the test window is
-    ' small) and Dimension Manager > Maximize Dimensions clicked, so that its rows can be clicked.
+    ' The Product member explorer, with Dimension Manager > Maximize Dimensions clicked, so that its rows can be clicked.
     Private Shared Function ProductExplorer() As DimensionMemberContainer
-        Client.Run(Sub() Client.Main._frmProject.pnlDimensions.Height = 250)
         Client.Click("Dimension Manager", "Maximize Dimensions")
         Return Client.Run(Function() Client.Main._frmProject._DimensionManager.GetDimension("Product", String.Empty))
     End Function
