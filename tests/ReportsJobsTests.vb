@@ -81,6 +81,11 @@ Public Class ReportsJobsTests
         Assert.DoesNotContain(copy, Client.Run(Function() Client.Main._frmProject.reportContainer.GetReports()).Cast(Of Report)())
         Assert.DoesNotContain(title, WindowMenu())
         Client.AssertNoErrors()
+        ' The project keeps a deleted report for reuse, and the next new report comes back with its old
+        ' query, so the tests after this one start from a new project.
+        If Client.Run(Function() Client.Main._frmProject.IsDirty) Then Client.AnswerMessageBox(DialogResult.No)
+        Client.Click("File", "New Project")
+        Client.TakeMessages()
     End Sub
 
 End Class
