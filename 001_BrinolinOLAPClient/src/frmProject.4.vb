@@ -590,18 +590,6 @@ Partial Public Class frmProject
 		End Try
 
 	End Sub
-
-	''' <summary>
-	''' The Window menu and Report > Add Selection To Report drop the deleted report.
-	''' </summary>
-	Private Sub ReportContainer_ReportAfterDeleted(ByVal sender As System.Object, ByVal e As Brinolin.GUI.OLAPControls.ReportEventArgs) Handles reportContainer.ReportAfterDeleted
-		Try
-			CreateWindowMenu()
-			AddReportToMenuItem()
-		Catch ex As Exception
-			ClientHelper.HandleException(ex)
-		End Try
-	End Sub
 #End Region
 
 #Region " GUI Routines (OLD) "

@@ -77,7 +77,8 @@ Partial Public Class frmProject
       End Try
    End Sub
 
-   Private Sub ReportContainer_ReportTitleChanged(ByVal sender As Object, ByVal e As Brinolin.GUI.OLAPControls.ReportEventArgs) Handles reportContainer.ReportTitleChanged
+   ' The Window menu and Report > Add Selection To Report also drop a deleted report.
+   Private Sub ReportContainer_ReportTitleChanged(ByVal sender As Object, ByVal e As Brinolin.GUI.OLAPControls.ReportEventArgs) Handles reportContainer.ReportTitleChanged, reportContainer.ReportAfterDeleted
       Try
          CreateWindowMenu()
          AddReportToMenuItem()
