@@ -18,33 +18,12 @@ Public Class AnalysisJobsTests
         Return doc
     End Function
 
-    Private Shared Sub AnswerInput(ByVal text As String)
-        Client.Answer(Of frmInputbox)(Sub(f)
-                                          f.txtName.Text = text
-                                          f.cmdOK.PerformClick()
-                                      End Sub)
-    End Sub
-
     Private Shared Sub AnswerPick(ByVal item As String)
         Client.Answer(Of frmItemCollection)(Sub(f)
                                                 f.cmbItems.SelectedItem = item
                                                 f.cmdOK.PerformClick()
                                             End Sub)
     End Sub
-
-    ' A new spreadsheet on the demo cube with Product on the rows and Measures on the columns, laid out
-    ' through the layout manager and retrieved through Report > Retrieve Data.
-    Private Shared Function NewSheet() As OLAPGrid
-        Client.ConnectDemoCube()
-        Client.Answer(Of Brinolin.frmNewReport)(Sub(f) f.cmdOK.PerformClick())
-        Client.Click("Report", "New Spreadsheet")
-        Client.Run(Sub()
-                       Client.Main._frmProject._layoutManager.AddDimension(Brinolin.OLAP.Constants.OLAPConstants.Axis.Row, "Product", "")
-                       Client.Main._frmProject._layoutManager.AddDimension(Brinolin.OLAP.Constants.OLAPConstants.Axis.Column, "Measures", "")
-                   End Sub)
-        Client.Click("Report", "Retrieve Data")
-        Return Client.Run(Function() CType(Client.Main._frmProject.reportContainer.SelectedReport.OlapDataContainer.Content, OLAPGrid))
-    End Function
 
     Private Shared Function Cells(ByVal grid As OLAPGrid) As String
         Return Client.Run(Function()
@@ -67,7 +46,7 @@ Public Class AnalysisJobsTests
     ' Tools > MDX Editor...: an applied hand-written query replaces the report's own and is shown.
     <Fact>
     Public Sub HandWrittenMdxIsRunAndShown()
-        Dim grid As OLAPGrid = NewSheet()
+        Dim grid As OLAPGrid = Client.NewSpreadsheet("Product", "Measures")
         Client.Answer(Of frmMDX)(Sub(f)
                                      f.MDXEditor.MDX = "SELECT {[Measures].[Unit Sales]} on axis(0), {[Product].[All Products].Children} on axis(1) FROM [Sales] WHERE ([Time].[1998])"
                                      ' Applied after the answer returns, so that the check's message box gets answered too.
@@ -83,7 +62,7 @@ Public Class AnalysisJobsTests
     ' Report > Drill To Detail...: the selected cell's fact rows are listed (Drink in 1997 has 69 sales).
     <Fact>
     Public Sub DrillToDetailListsTheCellsFactRows()
-        Dim grid As OLAPGrid = NewSheet()
+        Dim grid As OLAPGrid = Client.NewSpreadsheet("Product", "Measures")
         Client.Run(Sub() grid.Select(2, 2))
         Dim rows As Integer = -1
         Client.Answer(Of Brinolin.frmDrillThrough)(Sub(f)
@@ -99,7 +78,7 @@ Public Class AnalysisJobsTests
     ' total follows. The old value is written back afterwards, as the cube is shared by the run.
     <Fact>
     Public Sub WritebackCommitsTypedValueToTheCube()
-        Dim grid As OLAPGrid = NewSheet()
+        Dim grid As OLAPGrid = Client.NewSpreadsheet("Product", "Measures")
         Dim write = Sub(v As String)
                         Client.Click("Report", "Begin Writeback")
                         Client.Run(Sub()
@@ -122,7 +101,7 @@ Public Class AnalysisJobsTests
     Public Sub FunctionLibraryAddsEditsAndDeletesFunctionsAndCategoriesInItsStore()
         Client.Run(Sub() Client.Main._frmProject.MyFunctionsTree.Row = 0)
         Assert.NotNull(StoredUDF().SelectSingleNode("XML/Category[@Name='Predefined functions']/UDF[@Name='Add']"))
-        AnswerInput("Margins")
+        Client.AnswerInput("Margins")
         Client.Click("Calculation", "New Function Category...")
         Assert.NotNull(StoredUDF().SelectSingleNode("XML/Category[@Name='Margins']"))
 
@@ -148,7 +127,7 @@ Public Class AnalysisJobsTests
 
         Client.Run(Sub() Client.Main._frmProject.MyFunctionsTree.Row = 0)
         AnswerPick("Margins")
-        AnswerInput("Ratios")
+        Client.AnswerInput("Ratios")
         Client.Click("Calculation", "Edit Function Category...")
         Assert.NotNull(StoredUDF().SelectSingleNode("XML/Category[@Name='Ratios']/UDF[@Name='Net Margin']"))
 

@@ -1,5 +1,4 @@
 Imports Brinolin.GUI.OLAPControls
-Imports Brinolin.OLAP.Constants
 
 ' Calculations, conditional colouring, member properties and member-name aliases on a spreadsheet of the
 ' demo cube, as a user runs them from the menus.
@@ -8,16 +7,9 @@ Public Class CalculationJobsTests
     ' A new spreadsheet with Product on the layout manager's rows (drawn across the top) and Measures on
     ' its columns (drawn down the side), retrieved through Report > Retrieve Data.
     Private Shared Function NewSheet() As OLAPGrid
-        Client.ConnectDemoCube()
-        Client.Answer(Of Brinolin.frmNewReport)(Sub(f) f.cmdOK.PerformClick())
-        Client.Click("Report", "New Spreadsheet")
-        Client.Run(Sub()
-                       Client.Main._frmProject._layoutManager.AddDimension(OLAPConstants.Axis.Row, "Product", "")
-                       Client.Main._frmProject._layoutManager.AddDimension(OLAPConstants.Axis.Column, "Measures", "")
-                   End Sub)
-        Client.Click("Report", "Retrieve Data")
+        Dim g As OLAPGrid = Client.NewSpreadsheet("Product", "Measures")
         Client.TakeMessages()
-        Return Client.Run(Function() CType(Client.Main._frmProject.reportContainer.SelectedReport.OlapDataContainer.Content.SelectedItem, OLAPGrid))
+        Return g
     End Function
 
     ' The grid row whose side header is this caption, as text cells across All Products and the families.

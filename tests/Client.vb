@@ -71,6 +71,32 @@ Public NotInheritable Class Client
         Assert.True(Run(Function() Main.GetCubes().Count) > 0, "The demo cube did not connect")
     End Sub
 
+    ''' <summary>
+    ''' Report > New Spreadsheet on the first cube, top on the layout manager's Rows (drawn across the top) and
+    ''' side on its Columns (drawn down the side), placed as a drop from the explorer does, then Report > Retrieve Data
+    ''' with no error shown.
+    ''' </summary>
+    Public Shared Function NewSpreadsheet(ByVal top As String, ByVal side As String) As Brinolin.GUI.OLAPControls.OLAPGrid
+        ConnectDemoCube()
+        Answer(Of Brinolin.frmNewReport)(Sub(f) f.cmdOK.PerformClick())
+        Click("Report", "New Spreadsheet")
+        Run(Sub()
+                Main._frmProject._layoutManager.AddDimension(Brinolin.OLAP.Constants.OLAPConstants.Axis.Row, top, String.Empty)
+                Main._frmProject._layoutManager.AddDimension(Brinolin.OLAP.Constants.OLAPConstants.Axis.Column, side, String.Empty)
+            End Sub)
+        Click("Report", "Retrieve Data")
+        AssertNoErrors()
+        Return Run(Function() CType(Main._frmProject.reportContainer.SelectedReport.OlapDataContainer.Content, Brinolin.GUI.OLAPControls.OLAPGrid))
+    End Function
+
+    ''' <summary>The next input box is answered with this text.</summary>
+    Public Shared Sub AnswerInput(ByVal text As String)
+        Answer(Of Brinolin.GUI.Controls.frmInputbox)(Sub(f)
+                                                        f.txtName.Text = text
+                                                        f.cmdOK.PerformClick()
+                                                    End Sub)
+    End Sub
+
     ''' <summary>Runs the action on the UI thread, then lets the queued window messages run.</summary>
     Public Shared Sub Run(ByVal action As Action)
         Run(Of Object)(Function()

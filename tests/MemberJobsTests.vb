@@ -1,23 +1,9 @@
 Imports System.Reflection
 Imports Brinolin.GUI.OLAPControls
-Imports Brinolin.OLAP.Constants
 
 ' Picking members in the dimension manager and named selections, as a user runs them on a spreadsheet of the
 ' demo cube: clicks on the member explorer rows, the Dimension Manager menu and its dialogs.
 Public Class MemberJobsTests
-
-    ' Report > New Spreadsheet with Product on the layout manager's rows and Measures on its columns, retrieved.
-    Private Shared Function ProductSpreadsheet() As OLAPGrid
-        Client.ConnectDemoCube()
-        Client.Answer(Of Brinolin.frmNewReport)(Sub(f) f.cmdOK.PerformClick())
-        Client.Click("Report", "New Spreadsheet")
-        Client.Run(Sub()
-                       Client.Main._frmProject._layoutManager.AddDimension(OLAPConstants.Axis.Row, "Product", String.Empty)
-                       Client.Main._frmProject._layoutManager.AddDimension(OLAPConstants.Axis.Column, "Measures", String.Empty)
-                   End Sub)
-        Client.Click("Report", "Retrieve Data")
-        Return Client.Run(Function() CType(Client.Main._frmProject.reportContainer.SelectedReport.OlapDataContainer.Content, OLAPGrid))
-    End Function
 
     ' The Product member explorer, with Dimension Manager > Maximize Dimensions clicked, so that its rows can be clicked.
     Private Shared Function ProductExplorer() As DimensionMemberContainer
@@ -49,7 +35,7 @@ Public Class MemberJobsTests
     ' drilling the explorer, then Retrieve Data, is the only header.
     <Fact>
     Public Sub PickedMembersBecomeTheReportHeaders()
-        Dim g As OLAPGrid = ProductSpreadsheet()
+        Dim g As OLAPGrid = Client.NewSpreadsheet("Product", "Measures")
         Dim product As DimensionMemberContainer = ProductExplorer()
         ClickRow(product, "All Products")
         Client.Click("Dimension Manager", "Select Children")
@@ -65,7 +51,7 @@ Public Class MemberJobsTests
     ' explorer; picked and retrieved it gives its members; Delete Named Selection takes it away.
     <Fact>
     Public Sub NamedSelectionIsListedAndGivesItsMembers()
-        Dim g As OLAPGrid = ProductSpreadsheet()
+        Dim g As OLAPGrid = Client.NewSpreadsheet("Product", "Measures")
         Dim product As DimensionMemberContainer = ProductExplorer()
         ClickRow(product, "All Products", 2)
         ClickRow(product, "Drink")

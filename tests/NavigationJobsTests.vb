@@ -1,25 +1,9 @@
 Imports System.Reflection
 Imports Brinolin.GUI.OLAPControls
-Imports Brinolin.OLAP.Constants
 
 ' Navigating, filtering, sorting and undoing on a spreadsheet of the demo cube, as a user runs them:
 ' a click on a grid header selects a member, then a menu item acts on it.
 Public Class NavigationJobsTests
-
-    ' Report > New Spreadsheet on the first cube, top on the layout manager's Rows (drawn across the top)
-    ' and side on its Columns (drawn down the side), then Report > Retrieve Data.
-    Private Shared Function NewGrid(ByVal top As String, ByVal side As String) As OLAPGrid
-        Client.ConnectDemoCube()
-        Client.Answer(Of Brinolin.frmNewReport)(Sub(f) f.cmdOK.PerformClick())
-        Client.Click("Report", "New Spreadsheet")
-        Client.Run(Sub()
-                       Client.Main._frmProject._layoutManager.AddDimension(OLAPConstants.Axis.Row, top, String.Empty)
-                       Client.Main._frmProject._layoutManager.AddDimension(OLAPConstants.Axis.Column, side, String.Empty)
-                   End Sub)
-        Client.Click("Report", "Retrieve Data")
-        Client.AssertNoErrors()
-        Return Client.Run(Function() CType(Client.Main._frmProject.reportContainer.SelectedReport.OlapDataContainer.Content.SelectedItem, OLAPGrid))
-    End Function
 
     ' A left click in the middle of a grid cell, as the mouse gives it.
     Private Shared Sub ClickCell(ByVal g As OLAPGrid, ByVal row As Integer, ByVal col As Integer)
@@ -45,7 +29,7 @@ Public Class NavigationJobsTests
     ' J8: drill down on a selected member, drill up, expand, eliminate and restore, isolate.
     <Fact>
     Public Sub NavigateDrillsExpandsEliminatesAndIsolates()
-        Dim g As OLAPGrid = NewGrid("Measures", "Product")
+        Dim g As OLAPGrid = Client.NewSpreadsheet("Measures", "Product")
         ClickSide(g, "Drink")
         Client.Click("Navigation", "Drill Down")
         Client.AssertNoErrors()
@@ -75,7 +59,7 @@ Public Class NavigationJobsTests
     ' report is retrieved.
     <Fact>
     Public Sub FilterAndSortReorderTheRows()
-        Dim g As OLAPGrid = NewGrid("Measures", "Product")
+        Dim g As OLAPGrid = Client.NewSpreadsheet("Measures", "Product")
         Client.Click("Tools", "Filter")
         Client.Run(Sub()
                        g._frmFilter.cmbFilterTypes.SelectedItem = "Above"
@@ -102,7 +86,7 @@ Public Class NavigationJobsTests
     ' J23: Edit > Undo puts back the layout before a drill down; Edit > Redo drills again.
     <Fact>
     Public Sub UndoAndRedoADrillDown()
-        Dim g As OLAPGrid = NewGrid("Measures", "Product")
+        Dim g As OLAPGrid = Client.NewSpreadsheet("Measures", "Product")
         Dim before() As String = SideHeaders(g)
         ClickSide(g, "Food")
         Client.Click("Navigation", "Drill Down")

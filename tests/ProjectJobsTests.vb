@@ -1,7 +1,6 @@
 Imports System.IO
 Imports Brinolin.GUI.Controls
 Imports Brinolin.GUI.OLAPControls
-Imports Brinolin.OLAP.Constants
 
 ' Project files, OLAP servers in the explorer, sheets, the workspace panes and help, each driven
 ' through the main menu as a user does.
@@ -53,15 +52,7 @@ Public Class ProjectJobsTests
 
     Private Shared Function NewProjectWithReport() As OLAPGrid
         NewProject()
-        Client.ConnectDemoCube()
-        Client.Answer(Of frmNewReport)(Sub(f) f.cmdOK.PerformClick())
-        Client.Click("Report", "New Spreadsheet")
-        Client.Run(Sub()
-                       Client.Main._frmProject._layoutManager.AddDimension(OLAPConstants.Axis.Row, "Product", String.Empty)
-                       Client.Main._frmProject._layoutManager.AddDimension(OLAPConstants.Axis.Column, "Measures", String.Empty)
-                   End Sub)
-        Client.Click("Report", "Retrieve Data")
-        Return Client.Run(Function() CType(Client.Main._frmProject.reportContainer.SelectedReport.OlapDataContainer.Content, OLAPGrid))
+        Return Client.NewSpreadsheet("Product", "Measures")
     End Function
 
     Private Shared Function GridTexts(ByVal grid As OLAPGrid) As List(Of String)
@@ -203,22 +194,15 @@ Public Class ProjectJobsTests
         Return Client.Run(Function() Client.Main._frmProject.tabSheets.Tabpages.Cast(Of Tabpage).Select(Function(t) t.Text).ToList())
     End Function
 
-    Private Shared Sub AnswerInput(ByVal text As String)
-        Client.Answer(Of frmInputbox)(Sub(f)
-                                          f.txtName.Text = text
-                                          f.cmdOK.PerformClick()
-                                      End Sub)
-    End Sub
-
     ' Tools > Add Sheet..., Rename Sheet..., Move Sheet... and Delete Sheet on the selected sheet.
     <Fact>
     Public Sub SheetsAreAddedRenamedMovedAndDeleted()
         NewProject()
-        AnswerInput("Plan")
+        Client.AnswerInput("Plan")
         Client.Click("Tools", "Add Sheet")
         Assert.Equal({"Sheet 1", "Sheet 2", "Sheet 3", "Plan"}, SheetNames())
         Client.Run(Sub() Client.Main._frmProject.tabSheets.SelectTabpage(0))
-        AnswerInput("First")
+        Client.AnswerInput("First")
         Client.Click("Tools", "Rename Sheet")
         Client.Answer(Of frmItemCollection)(Sub(f)
                                                 f.cmbItems.SelectedItem = "(End)"

@@ -1,24 +1,8 @@
 Imports Brinolin.GUI.OLAPControls
-Imports Brinolin.OLAP.Constants
 
 ' Quick statistics on a grid selection, and work with several reports, as a user runs them from the
 ' main menu on spreadsheets of the demo cube.
 Public Class ReportsJobsTests
-
-    ' Report > New Spreadsheet with Product on the layout manager's rows (drawn across the top) and
-    ' Measures on its columns, retrieved: Unit Sales of All Products, Drink, Food, Non-Consumable in row Rows.Fixed.
-    Private Shared Function ProductByMeasures() As OLAPGrid
-        Client.ConnectDemoCube()
-        Client.Answer(Of Brinolin.frmNewReport)(Sub(f) f.cmdOK.PerformClick())
-        Client.Click("Report", "New Spreadsheet")
-        Client.Run(Sub()
-                       Client.Main._frmProject._layoutManager.AddDimension(OLAPConstants.Axis.Row, "Product", String.Empty)
-                       Client.Main._frmProject._layoutManager.AddDimension(OLAPConstants.Axis.Column, "Measures", String.Empty)
-                   End Sub)
-        Client.Click("Report", "Retrieve Data")
-        Client.AssertNoErrors()
-        Return Client.Run(Function() CType(Selected().OlapDataContainer.Content, OLAPGrid))
-    End Function
 
     Private Shared Function Selected() As Report
         Return Client.Main._frmProject.reportContainer.SelectedReport
@@ -38,7 +22,7 @@ Public Class ReportsJobsTests
     ' count and average as the cube gives them (1073 + 1637 + 649), and follows a new selection.
     <Fact>
     Public Sub IntelliMathShowsStatisticsOfTheSelection()
-        Dim g As OLAPGrid = ProductByMeasures()
+        Dim g As OLAPGrid = Client.NewSpreadsheet("Product", "Measures")
         SelectFamilies(g)
         Client.Click("Tools", "IntelliMath")
         Dim stat As Func(Of Integer, Double) = Function(row) Client.Run(Function() Double.Parse(CStr(Client.Main._frmProject._frmIntelliMath.flxIntelliMath.GetData(row, 1)).Replace(" ", "")))
@@ -57,7 +41,7 @@ Public Class ReportsJobsTests
     ' To Report > <second report> replaces its members, and Report > Delete Report (answered Yes) removes it.
     <Fact>
     Public Sub AddSelectionToNewReportThenDeleteIt()
-        Dim g As OLAPGrid = ProductByMeasures()
+        Dim g As OLAPGrid = Client.NewSpreadsheet("Product", "Measures")
         Dim source As Report = Client.Run(Function() Selected())
         SelectFamilies(g)
         Client.Click("Report", "Add Selection To New Report", "Spreadsheet")
