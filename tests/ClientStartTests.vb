@@ -47,5 +47,18 @@ Public Class ClientStartTests
         Assert.Empty(unbound)
     End Sub
 
+    ' The toolbar's buttons stand side by side inside the bar, each as high as the bar less its 2 px margins.
+    <Fact>
+    Public Sub ToolbarButtonsLieSideBySideInsideTheBar()
+        Dim outside As List(Of String) = Client.Run(Function()
+                                                        Dim list As New List(Of String)
+                                                        Dim bar As Brinolin.GUI.Controls.CustomToolBar = Client.Main._tbMain
+                                                        For Each item As Brinolin.GUI.Controls.CustomToolBarItem In bar.ToolBarItems
+                                                            If item.Height <> bar.Height - 4 OrElse Not bar.ClientRectangle.Contains(item.Bounds) Then list.Add(item.Text & " " & item.Bounds.ToString())
+                                                        Next
+                                                        Return list
+                                                    End Function)
+        Assert.Empty(outside)
+    End Sub
 
 End Class

@@ -325,6 +325,15 @@ Public Class CustomToolBar
         End Try
     End Sub
 
+    ''' <summary>
+    ''' The items follow the bar's size. Windows gives the auto-sized, docked bar its button height
+    ''' and the maximized window's width before frmMain arranges the items; Mono does so later.
+    ''' </summary>
+    Protected Overrides Sub OnResize(ByVal e As System.EventArgs)
+        MyBase.OnResize(e)
+        RefreshItems()
+    End Sub
+
     Private Sub LocateHelp()
         _cmbHelp.Left = (Me.Width - _cmbHelp.Width) - 4
     End Sub
