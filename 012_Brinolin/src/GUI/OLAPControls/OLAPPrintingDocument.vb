@@ -53,8 +53,8 @@ Namespace GUI.OLAPControls
 
 
         ''' <summary>
-        ''' Setting Report runs Initialize, which turns every print option back to True and restores
-        ''' the portrait margins, so set the options after Report.
+        ''' Setting Report runs Initialize, which turns every print option back to True, so set the
+        ''' options after Report. The page settings stay as Page Setup left them.
         ''' </summary>
         Public Property Report() As Report
             Get
@@ -93,9 +93,13 @@ Namespace GUI.OLAPControls
         Public Sub New()
             MyBase.new()
             Initialize()
+            ' Set once, so the page that Page Setup chooses stays when Report is set for printing.
+            DefaultPageSettings.Landscape = False
+            ' Margins are in hundredths of an inch, so 120 is 1.2 inches on each side.
+            DefaultPageSettings.Margins = New Margins(120, 120, 120, 120)
         End Sub
         Public Sub New(ByVal rpt As Report)
-            MyBase.new()
+            Me.New()
             Try
                 _rpt = rpt
                 Initialize()
@@ -119,9 +123,6 @@ Namespace GUI.OLAPControls
                 _bDataPrinted = False
                 _bSlicerMembersPrinted = False
                 _bNotesPrinted = False
-                DefaultPageSettings.Landscape = False
-                ' Margins are in hundredths of an inch, so 120 is 1.2 inches on each side.
-                DefaultPageSettings.Margins = New Margins(120, 120, 120, 120)
                 If Not _rpt Is Nothing Then
                     _od = _rpt.OlapDataContainer.Content.olapdata
                     Select Case _rpt.OlapDataContainer.OLAPContent
