@@ -356,12 +356,12 @@ Public Class NamedSetList
     End Function
 
     ''' <summary>
-    ''' Does nothing when newName is already used by any set, including the set being edited, so
-    ''' changing only the MDX also needs a new name. Nothing changes when oldName is not found.
+    ''' Does nothing when newName is already used by another set; the set being edited may keep
+    ''' its name and change only the MDX. Nothing changes when oldName is not found.
     ''' </summary>
     Public Sub EditNamedSet(ByVal oldName As String, ByVal newName As String, ByVal mdx As String)
         Try
-            If Not ExistsByName(newName) Then
+            If Not ExistsByName(newName) Or newName = oldName Then
                 Dim ns As NamedSet = Find(oldName)
 
                 If Not ns Is Nothing Then
