@@ -138,6 +138,35 @@ Public Class ProjectJobsTests
         Client.AssertNoErrors()
     End Sub
 
+    ' Issue 18: a project given as the program's one argument opens unchanged. Main.main makes the main window,
+    ' opens the project into it and only then shows it (Application.Run); the first window is put back after.
+    ' A second main window loads the isolated store's cache again, so the cache is emptied first.
+    <Fact>
+    Public Sub ProjectGivenAsArgumentOpensUnchanged()
+        NewProjectWithReport()
+        Dim file As String = Path.Combine(_dir, "argument.cla")
+        AnswerFileDialog(file)
+        Client.Click("File", "Save Project As")
+        Dim first As Brinolin.OLAP.Client.frmMain = Client.Main
+        Dim started As Brinolin.OLAP.Client.frmMain = Client.Run(Function()
+                                                                     CType(GetType(IsolatedStorageHelper).GetField("_cacheList", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).GetValue(Nothing), SortedList).Clear()
+                                                                     Brinolin.OLAP.Client.Main._frmMain = New Brinolin.OLAP.Client.frmMain()
+                                                                     Brinolin.OLAP.Client.Project.Open(file)
+                                                                     Brinolin.OLAP.Client.Main._frmMain.Show()
+                                                                     Return Brinolin.OLAP.Client.Main._frmMain
+                                                                 End Function)
+        Try
+            Assert.Equal(1, Client.Run(Function() started._frmProject.reportContainer.GetReports().Count))
+            Assert.False(Client.Run(Function() started._frmProject.IsDirty))
+        Finally
+            Client.Run(Sub()
+                           Brinolin.OLAP.Client.Main._frmMain = first
+                           started.Dispose()
+                       End Sub)
+        End Try
+        Client.AssertNoErrors()
+    End Sub
+
     ' File > Exit on a changed project asks to save; Cancel keeps the program and the project open.
     <Fact>
     Public Sub ExitCancelledAtSavePromptKeepsProject()

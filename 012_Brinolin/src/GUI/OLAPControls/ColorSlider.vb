@@ -838,14 +838,15 @@ Public Class ColorSlider
     End Sub
 
     ''' <summary>
-    ''' Re-setting the slider values recomputes their pixel positions for the new size.
+    ''' The sliders and their text boxes are placed again for the new size; their values stay, so
+    ''' no ValueChanged is raised.
     ''' </summary>
     Protected Overrides Sub OnSizeChanged(ByVal e As System.EventArgs)
         Try
             If _bCtrlsAdded Then
                 CreateScaleRectangle()
-                SetSliderMaxValue(GetSliderMaxValueInternal())
-                SetSliderMinValue(GetSliderMinValueInternal())
+                SetSliderLocation()
+                SetTextBoxLocation()
             End If
         Catch
         End Try
