@@ -321,6 +321,7 @@ Partial Public Class frmMain
         ' When the editor sets a custom query, the selected report refetches its data.
         AddHandler mdx.CustomQueryEvent, AddressOf mdx_CustomQuerySet
         mdx.ShowDialog()
+        mdx.Dispose()
       End If
     Catch ex As Exception
       ClientHelper.HandleException(ex)

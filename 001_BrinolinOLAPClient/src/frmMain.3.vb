@@ -427,6 +427,7 @@ Partial Public Class frmMain
             _frmExportDimensionToTextfile.FillLevels(_frmExportDimensionToTextfile.DimensionGroup)
 
             _frmExportDimensionToTextfile.ShowDialog()
+            _frmExportDimensionToTextfile.Dispose()
 
         Catch ex As Exception
             ClientHelper.HandleException(ex)

@@ -270,6 +270,7 @@ Partial Public Class frmMain
             ' can receive Nothing.
             frmOptions = New frmOptions(selectedReport)
             frmOptions.ShowDialog()
+            frmOptions.Dispose()
         Catch Ex As Exception
             ClientHelper.HandleException(Ex)
         End Try

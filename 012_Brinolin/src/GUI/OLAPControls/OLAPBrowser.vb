@@ -74,6 +74,7 @@ Namespace GUI.OLAPControls
          Try
             Dim dlg As frmAddServer = New frmAddServer(Me)
             dlg.ShowDialog()
+            dlg.Dispose()
          Catch e As Exception
             Throw New Exception(e.Message, e)
          End Try

@@ -350,6 +350,7 @@ Namespace GUI.OLAPControls
 				' caller.
 				_notes = New frmReportNote(Me)
 				_notes.ShowDialog()
+				_notes.Dispose()
 			Catch ex As Exception
 				HandleException(ex)
 			End Try
@@ -571,6 +572,7 @@ Namespace GUI.OLAPControls
 						document.Report = Me
 						frmPreviewReport.C1PrintPreview1.Document = document
 						frmPreviewReport.ShowDialog()
+						frmPreviewReport.Dispose()
 					Else
 						MessageBox.Show("You must first retrieve data before you can preview a report.", "Claudia 2005", MessageBoxButtons.OK, MessageBoxIcon.Information)
 					End If
