@@ -89,6 +89,31 @@ Public NotInheritable Class Client
         Return Run(Function() CType(Main._frmProject.reportContainer.SelectedReport.OlapDataContainer.Content, Brinolin.GUI.OLAPControls.OLAPGrid))
     End Function
 
+    Private Declare Function XOpenDisplay Lib "libX11.so.6" (ByVal name As IntPtr) As IntPtr
+    Private Declare Function XDefaultRootWindow Lib "libX11.so.6" (ByVal display As IntPtr) As IntPtr
+    Private Declare Function XTranslateCoordinates Lib "libX11.so.6" (ByVal display As IntPtr, ByVal source As IntPtr, ByVal target As IntPtr, ByVal x As Integer, ByVal y As Integer, ByRef targetX As Integer, ByRef targetY As Integer, ByRef child As IntPtr) As Integer
+    Private Declare Function XCloseDisplay Lib "libX11.so.6" (ByVal display As IntPtr) As Integer
+
+    ''' <summary>
+    ''' The control whose window the X server shows at this screen point, the one a click there reaches
+    ''' (Nothing for none); asked on the UI thread once the client's queued messages have run.
+    ''' </summary>
+    Public Shared Function ControlAt(ByVal pt As Drawing.Point) As Control
+        Return Run(Function()
+                       ' A round trip on the client's own connection: the X server has then done all it was asked.
+                       Dim cursor As Drawing.Point = Control.MousePosition
+                       Dim display As IntPtr = XOpenDisplay(IntPtr.Zero)
+                       Dim root As IntPtr = XDefaultRootWindow(display)
+                       Dim window As IntPtr = IntPtr.Zero, child As IntPtr = root, x, y As Integer
+                       Do While child <> IntPtr.Zero
+                           window = child
+                           XTranslateCoordinates(display, root, window, pt.X, pt.Y, x, y, child)
+                       Loop
+                       XCloseDisplay(display)
+                       Return Control.FromChildHandle(window)
+                   End Function)
+    End Function
+
     ''' <summary>The next input box is answered with this text.</summary>
     Public Shared Sub AnswerInput(ByVal text As String)
         Answer(Of Brinolin.GUI.Controls.frmInputbox)(Sub(f)

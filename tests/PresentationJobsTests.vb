@@ -145,6 +145,35 @@ Public Class PresentationJobsTests
         Client.AssertNoErrors()
     End Sub
 
+    ' Issue 17: Tools > View Presentation shows the sheet's reports over the screen, with the keys going to
+    ' them; choosing it again gives the normal view back, with the main window's menu, toolbar and size.
+    <Fact>
+    Public Sub PresentationModeShowsTheReportsFullScreen()
+        NewReport("New Spreadsheet", "[Measures].[Unit Sales]")
+        Dim chart As Report = NewReport("New Chart", "[Measures].[Unit Sales]")
+        Dim area As Brinolin.OLAP.Client.UserForm = Client.Run(Function() Client.Main._frmProject.usrfrmReportContainer)
+        Dim before As Rectangle = Client.Run(Function() Client.Main.Bounds)
+        Dim rc As ReportContainer = Client.Run(Function() Client.Main._frmProject.reportContainer)
+        ' The middle of the part of the chart that its report container shows.
+        Dim middle As Func(Of Point) = Function() Client.Run(Function()
+                                                                 Dim r As Rectangle = Rectangle.Intersect(chart.RectangleToScreen(chart.ClientRectangle), rc.RectangleToScreen(rc.ClientRectangle))
+                                                                 Return New Point(r.X + r.Width \ 2, r.Y + r.Height \ 2)
+                                                             End Function)
+        Client.Click("Tools", "View Presentation")
+        Assert.Equal(Client.Run(Function() Screen.PrimaryScreen.WorkingArea), Client.Run(Function() area.Bounds))
+        Dim shown As Control = Client.ControlAt(middle())
+        Assert.True(Client.Run(Function() shown IsNot Nothing AndAlso chart.Contains(shown)), "The chart is not shown")
+        Assert.True(Client.Run(Function() area.ContainsFocus), "The keys do not go to the reports")
+        Client.Click("Tools", "View Presentation")
+        Assert.Same(Client.Main._frmProject.pnlReports, Client.Run(Function() area.Parent))
+        shown = Client.ControlAt(middle())
+        Assert.True(Client.Run(Function() shown IsNot Nothing AndAlso chart.Contains(shown)), "The chart is not shown in the report area")
+        Assert.Same(Client.Main, Client.Run(Function() Client.Main.mnuMain.GetForm()))
+        Assert.Same(Client.Main, Client.Run(Function() Client.Main._tbMain.Parent))
+        Assert.Equal(before, Client.Run(Function() Client.Main.Bounds))
+        Client.AssertNoErrors()
+    End Sub
+
     ' J26: Edit > Copy Report as comma-separated text puts member captions and values on the clipboard.
     <Fact>
     Public Sub CopyReportPutsCsvOnTheClipboard()

@@ -105,6 +105,12 @@ Public Class UserForm
         Me.Dock = DockStyle.None
         Me.Anchor = AnchorStyles.Top Or AnchorStyles.Left
         Me.TopLevel = True
+        ' Mono leaves the window of a removed child under its hidden foster parent when TopLevel is
+        ' switched on: a new handle makes it a window of the screen. The content is taken out
+        ' meanwhile, as Mono would make its windows anew in the wrong stacking order.
+        Me.Controls.Remove(pnlContent)
+        Me.RecreateHandle()
+        Me.Controls.Add(pnlContent)
         SetReleased(True)
         Me.Location = pt
         If _iWidthRelease > 0 AndAlso _iHeightRelease > 0 Then Me.Size = New Size(_iWidthRelease, _iHeightRelease)

@@ -275,6 +275,9 @@ Partial Public Class frmMain
                 Me._frmProject.usrfrmReportContainer.ReleaseEnabled = True
                 Me._frmProject.usrfrmReportContainer.Release()
                 Me._frmProject.usrfrmReportContainer.HasCloseButton = True
+                ' Mono maximizes a form only through a window manager: where there is none, the
+                ' report area gets the screen's working area itself.
+                Me._frmProject.usrfrmReportContainer.Bounds = Screen.PrimaryScreen.WorkingArea
                 Me._frmProject.usrfrmReportContainer.WindowState = FormWindowState.Maximized
                 Me._frmProject.usrfrmReportContainer.Title = "Presentation Mode"
 
@@ -297,10 +300,14 @@ Partial Public Class frmMain
                 Me.frmMenu = New Form
                 Me.frmMenu.ShowInTaskbar = False
                 AddHandler Me.frmMenu.Closing, AddressOf Me.frmMenu_Closing
-                Me.frmMenu.FormBorderStyle = FormBorderStyle.SizableToolWindow
+                ' Mono draws no menu bar on a tool window, so the window gets a sizable border.
+                Me.frmMenu.FormBorderStyle = FormBorderStyle.Sizable
                 ' The floating window shares the main form's menu, so the enable checks keep
                 ' working while the report fills the screen.
                 Me.frmMenu.Menu = Me.Menu
+                ' Mono leaves the menu on the main form as well, where Windows takes it off: then
+                ' giving it back on leaving presentation mode would change nothing.
+                Me.Menu = Nothing
                 Me.frmMenu.Left = 2
                 Me.frmMenu.Top = 20
                 ' The height leaves 80 pixels above the toolbar. For example, a 28-pixel toolbar
@@ -329,6 +336,9 @@ Partial Public Class frmMain
                     If Not Bmp Is Nothing Then Me._frmProject.reportContainer.BackgroundImage = Bmp
 
                 End If
+                ' Mono activates a shown form only through a window manager: the report area takes
+                ' the focus itself, so that its KeyDown sees the keys that move between the sheets.
+                Me._frmProject.usrfrmReportContainer.Focus()
 
             End If
 

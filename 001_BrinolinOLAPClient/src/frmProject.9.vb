@@ -185,7 +185,11 @@ Partial Public Class frmProject
                     ' Puts the main toolbar back and takes the main menu back from frmMenu
                     ' before that form is closed.
                     Main._frmMain.Controls.Add(Main._frmMain._tbMain)
+                    ' Mono gives a form that gets a menu its designed client size: the main form
+                    ' keeps its bounds.
+                    Dim rectMain As Rectangle = Main._frmMain.Bounds
                     Main._frmMain.Menu = Main._frmMain.frmMenu.Menu
+                    Main._frmMain.Bounds = rectMain
                     Main._frmMain.frmMenu.Close()
                 End If
 

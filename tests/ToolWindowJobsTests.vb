@@ -1,0 +1,47 @@
+Imports Brinolin.OLAP.Client
+
+' Tool windows of the project window released from their panel and docked back, as a user drags them
+' by their title bar.
+Public Class ToolWindowJobsTests
+
+    ' Presses the left button on the control shown at from, moves the cursor to target and lets go there,
+    ' the control getting the mouse events as the X server would deliver them.
+    Private Shared Sub Drag(ByVal from As Point, ByVal target As Point)
+        Dim c As Control = Client.ControlAt(from)
+        Client.Run(Sub()
+                       Dim raise As Action(Of String) = Sub(name) GetType(Control).GetMethod(name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(c, New Object() {New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0)})
+                       Cursor.Position = from
+                       raise("OnMouseDown")
+                       Cursor.Position = target
+                       raise("OnMouseMove")
+                       raise("OnMouseUp")
+                   End Sub)
+    End Sub
+
+    ' Issue 17: the title bar's release button floats the layout manager on screen; dragged by its title
+    ' bar it moves, and dropped on its dock area it is back in its panel.
+    <Fact>
+    Public Sub ReleasedLayoutManagerFloatsAndDocksBack()
+        Client.NewSpreadsheet("Product", "Measures")
+        Dim project As frmProject = Client.Run(Function() Client.Main._frmProject)
+        Dim lm As UserForm = Client.Run(Function() project.usrfrmLayoutManager)
+        ' A floating size, as a project file gives it, whatever size earlier tests left the panel at.
+        Client.Run(Sub() lm.WidthRelease = 350)
+        Client.Run(Sub() lm.HeightRelease = 150)
+        Client.Run(Sub() lm.pnlTitleBar.Controls.OfType(Of Button)().First(Function(b) b.Text = "^").PerformClick())
+        Dim title As Func(Of Point) = Function() Client.Run(Function() lm.PointToScreen(New Point(lm.Width \ 2, 10)))
+        Dim shown As Control = Client.ControlAt(title())
+        Assert.True(Client.Run(Function() shown?.FindForm() Is lm), "The released layout manager is not on screen")
+        Dim floating As Point = title() + New Size(500, -400)
+        Drag(title(), floating)
+        Assert.True(Client.Run(Function() lm.GetReleased()))
+        Assert.Equal(floating, title())
+        Drag(title(), Client.Run(Function() project.PointToScreen(New Point(100, project.Height - 200))))
+        Assert.False(Client.Run(Function() lm.GetReleased()))
+        Assert.Same(project.pnlReport, Client.Run(Function() lm.Parent))
+        shown = Client.ControlAt(title())
+        Assert.True(Client.Run(Function() shown?.FindForm() Is lm), "The docked layout manager is not shown in its panel")
+        Client.AssertNoErrors()
+    End Sub
+
+End Class
