@@ -107,6 +107,19 @@ Public Class ReportDisplayTests
         Assert.True(line(0).XValue <= xs.Min() And line(1).XValue >= xs.Max())
     End Sub
 
+    ' Add Correlation Line draws the chart again, now with the line and its coefficient.
+    <Fact>
+    Public Sub CorrelationLineIsDrawnOnceAdded()
+        Dim pc As PerspectiveChart = NewReport(OLAPConstants.OLAPContent.PerspectiveChart, "[Measures].[Unit Sales]", "[Measures].[Store Sales]")
+        pc.GetOLAPData()
+        Application.DoEvents()
+        Dim drawn As Integer = 0
+        AddHandler pc.PostPaint, Sub(s, e) drawn = pc.Series.Count
+        pc.AddCorrelation()
+        Application.DoEvents()
+        Assert.Equal(2, drawn)
+    End Sub
+
     ' One gauge per cell, its pointer at the cell's value.
     <Fact>
     Public Sub GaugePointerHoldsItsCellValue()

@@ -1,7 +1,8 @@
 ' Stand-in for the Dundas Chart for WinForms library (Dundas.Charting.WinControl), written from how this
 ' program calls it: the Chart control. It paints its areas, series, legends and titles (see ChartPainter),
 ' raises PostPaint once per chart area (sender = the ChartArea) and then for the chart itself, answers
-' HitTest from the last paint, shows the text GetToolTipText handlers supply, and saves its picture.
+' HitTest from the last paint, shows the text GetToolTipText handlers supply, and saves its picture. Adding or
+' removing a series or a point makes it draw itself again.
 Imports System.ComponentModel
 Imports System.Drawing.Imaging
 Imports System.IO
@@ -24,6 +25,7 @@ Namespace Dundas.Charting.WinControl
         Public Sub New()
             SetStyle(ControlStyles.UserPaint Or ControlStyles.AllPaintingInWmPaint Or ControlStyles.OptimizedDoubleBuffer Or ControlStyles.ResizeRedraw, True)
             Serializer = New ChartSerializer(Me)
+            Series.Chart = Me
             Legends.Add("Default")
             MyBase.BackColor = Color.White
         End Sub

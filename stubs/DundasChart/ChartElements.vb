@@ -50,8 +50,36 @@ Namespace Dundas.Charting.WinControl
         End Function
     End Class
 
+    ''' <summary>A series added to or removed from the chart, or a point of one of its series, makes the chart draw itself again.</summary>
     Public Class SeriesCollection
         Inherits NamedCollection(Of Series)
+        Friend Chart As Chart
+
+        Protected Overrides Sub InsertItem(index As Integer, item As Series)
+            item.Chart = Chart
+            MyBase.InsertItem(index, item)
+            Changed(Chart)
+        End Sub
+
+        Protected Overrides Sub SetItem(index As Integer, item As Series)
+            item.Chart = Chart
+            MyBase.SetItem(index, item)
+            Changed(Chart)
+        End Sub
+
+        Protected Overrides Sub RemoveItem(index As Integer)
+            MyBase.RemoveItem(index)
+            Changed(Chart)
+        End Sub
+
+        Protected Overrides Sub ClearItems()
+            MyBase.ClearItems()
+            Changed(Chart)
+        End Sub
+
+        Friend Shared Sub Changed(c As Chart)
+            If c IsNot Nothing Then c.Invalidate()
+        End Sub
     End Class
 
     Public Class LegendCollection
@@ -74,11 +102,23 @@ Namespace Dundas.Charting.WinControl
         Protected Overrides Sub InsertItem(index As Integer, item As DataPoint)
             item.Owner = _series
             MyBase.InsertItem(index, item)
+            SeriesCollection.Changed(_series.Chart)
         End Sub
 
         Protected Overrides Sub SetItem(index As Integer, item As DataPoint)
             item.Owner = _series
             MyBase.SetItem(index, item)
+            SeriesCollection.Changed(_series.Chart)
+        End Sub
+
+        Protected Overrides Sub RemoveItem(index As Integer)
+            MyBase.RemoveItem(index)
+            SeriesCollection.Changed(_series.Chart)
+        End Sub
+
+        Protected Overrides Sub ClearItems()
+            MyBase.ClearItems()
+            SeriesCollection.Changed(_series.Chart)
         End Sub
     End Class
 
@@ -219,6 +259,8 @@ Namespace Dundas.Charting.WinControl
         End Sub
 
         Public Property Name As String
+        ''' <summary>The chart whose Series holds this series (Nothing outside a chart).</summary>
+        Friend Chart As Chart
         Public ReadOnly Property Points As DataPointCollection
         Public Property Type As SeriesChartType = SeriesChartType.Column
         Public Property XAxisType As AxisType
