@@ -133,4 +133,26 @@ Public Class ReportDisplayTests
         Next
     End Sub
 
+    ' Gauge Options with a custom minimum and maximum: the gauges show that scale, their pointers at the
+    ' cube's figures, and the options show it again when opened anew.
+    <Fact>
+    Public Sub GaugeOptionsCustomScaleIsAppliedAndShownAgain()
+        Dim gauge As OLAPGauge = NewReport(OLAPConstants.OLAPContent.Gauge, "[Measures].[Unit Sales]")
+        gauge.GetOLAPData()
+        Dim f As New Brinolin.frmGaugeOptions(gauge, 0)
+        f.Show()
+        f.chkScaleCustomMinMax.Checked = True
+        f.numScaleMin.Value = 0
+        f.numScaleMax.Value = 2000
+        f.cmdOK.PerformClick()
+        For i As Integer = 0 To 2
+            Assert.Equal({0.0, 2000.0}, {gauge.CircularGauges(i).Scales(0).Minimum, gauge.CircularGauges(i).Scales(0).Maximum})
+            Assert.Equal(CubeValue(FamilyNames(i), "[Measures].[Unit Sales]"), gauge.CircularGauges(i).Pointers(0).Value, 6)
+        Next
+        f = New Brinolin.frmGaugeOptions(gauge, 0)
+        Assert.True(f.chkScaleCustomMinMax.Checked)
+        Assert.Equal({0D, 2000D}, {f.numScaleMin.Value, f.numScaleMax.Value})
+        f.Dispose()
+    End Sub
+
 End Class

@@ -31,7 +31,7 @@ Partial Public Class frmGaugeOptions
             numScaleLabelOffset.Maximum = Decimal.MaxValue
             numScaleLabelOffset.Minimum = Decimal.MinValue
             numScaleMax.Maximum = Decimal.MaxValue
-            numScaleMax.Maximum = Decimal.MinValue
+            numScaleMin.Minimum = Decimal.MinValue
             numScaleMin.Maximum = Decimal.MaxValue
             numScaleMax.Minimum = Decimal.MinValue
 
