@@ -114,6 +114,44 @@ Public Class PresentationJobsTests
         Client.AssertNoErrors()
     End Sub
 
+    ' Add Correlation Line draws the chart again at once, with the line and its coefficient.
+    <Fact>
+    Public Sub CorrelationLineIsDrawnOnceAdded()
+        Dim pc As PerspectiveChart = NewReport("New Perspective Chart", "[Measures].[Unit Sales]", "[Measures].[Store Sales]").OlapDataContainer.Content
+        Dim drawn As Integer = 0
+        Client.Run(Sub() AddHandler pc.PostPaint, Sub(s, e) drawn = pc.Series.Count)
+        Client.Click("Perspective Chart", "Add Correlation Line")
+        Assert.Equal(2, drawn)
+        Client.AssertNoErrors()
+    End Sub
+
+    ' Gauge Options with a custom minimum and maximum of 0 and 2000 puts the gauges on that scale, their
+    ' pointers at the cube's figures, and the options show it again when opened anew.
+    <Fact>
+    Public Sub GaugeOptionsCustomScaleIsAppliedAndShownAgain()
+        Dim gauge As OLAPGauge = NewReport("New Gauge", "[Measures].[Unit Sales]").OlapDataContainer.Content
+        Client.Answer(Of Brinolin.frmGaugeOptions)(Sub(f)
+                                                       f.chkScaleCustomMinMax.Checked = True
+                                                       f.numScaleMin.Value = 0
+                                                       f.numScaleMax.Value = 2000
+                                                       f.cmdOK.PerformClick()
+                                                   End Sub)
+        Client.Click("Gauge", "Gauge Options")
+        Dim units() As Double = {1073, 1637, 649} ' Unit Sales of Drink, Food and Non-Consumable in 1997
+        For i As Integer = 0 To 2
+            Dim g As Dundas.Gauges.WinControl.CircularGauge = Client.Run(Function() gauge.CircularGauges(i))
+            Assert.Equal({0, 2000, units(i)}, Client.Run(Function() {g.Scales(0).Minimum, g.Scales(0).Maximum, g.Pointers(0).Value}))
+        Next
+        Dim shown() As Decimal = Nothing
+        Client.Answer(Of Brinolin.frmGaugeOptions)(Sub(f)
+                                                       shown = {If(f.chkScaleCustomMinMax.Checked, 1, 0), f.numScaleMin.Value, f.numScaleMax.Value}
+                                                       f.Close()
+                                                   End Sub)
+        Client.Click("Gauge", "Gauge Options")
+        Assert.Equal({1D, 0D, 2000D}, shown)
+        Client.AssertNoErrors()
+    End Sub
+
     ' J20: Gauge > Gauge Options, type Linear: the report shows linear gauges instead of circular ones.
     <Fact>
     Public Sub GaugeOptionsSwitchToLinearGauges()

@@ -107,19 +107,6 @@ Public Class ReportDisplayTests
         Assert.True(line(0).XValue <= xs.Min() And line(1).XValue >= xs.Max())
     End Sub
 
-    ' Add Correlation Line draws the chart again, now with the line and its coefficient.
-    <Fact>
-    Public Sub CorrelationLineIsDrawnOnceAdded()
-        Dim pc As PerspectiveChart = NewReport(OLAPConstants.OLAPContent.PerspectiveChart, "[Measures].[Unit Sales]", "[Measures].[Store Sales]")
-        pc.GetOLAPData()
-        Application.DoEvents()
-        Dim drawn As Integer = 0
-        AddHandler pc.PostPaint, Sub(s, e) drawn = pc.Series.Count
-        pc.AddCorrelation()
-        Application.DoEvents()
-        Assert.Equal(2, drawn)
-    End Sub
-
     ' One gauge per cell, its pointer at the cell's value.
     <Fact>
     Public Sub GaugePointerHoldsItsCellValue()
@@ -131,28 +118,6 @@ Public Class ReportDisplayTests
             Assert.Equal(CubeValue(FamilyNames(i), "[Measures].[Unit Sales]"), gauge.CircularGauges(2 * i).Pointers(0).Value, 6)
             Assert.Equal(CubeValue(FamilyNames(i), "[Measures].[Store Sales]"), gauge.CircularGauges(2 * i + 1).Pointers(0).Value, 6)
         Next
-    End Sub
-
-    ' Gauge Options with a custom minimum and maximum: the gauges show that scale, their pointers at the
-    ' cube's figures, and the options show it again when opened anew.
-    <Fact>
-    Public Sub GaugeOptionsCustomScaleIsAppliedAndShownAgain()
-        Dim gauge As OLAPGauge = NewReport(OLAPConstants.OLAPContent.Gauge, "[Measures].[Unit Sales]")
-        gauge.GetOLAPData()
-        Dim f As New Brinolin.frmGaugeOptions(gauge, 0)
-        f.Show()
-        f.chkScaleCustomMinMax.Checked = True
-        f.numScaleMin.Value = 0
-        f.numScaleMax.Value = 2000
-        f.cmdOK.PerformClick()
-        For i As Integer = 0 To 2
-            Assert.Equal({0.0, 2000.0}, {gauge.CircularGauges(i).Scales(0).Minimum, gauge.CircularGauges(i).Scales(0).Maximum})
-            Assert.Equal(CubeValue(FamilyNames(i), "[Measures].[Unit Sales]"), gauge.CircularGauges(i).Pointers(0).Value, 6)
-        Next
-        f = New Brinolin.frmGaugeOptions(gauge, 0)
-        Assert.True(f.chkScaleCustomMinMax.Checked)
-        Assert.Equal({0D, 2000D}, {f.numScaleMin.Value, f.numScaleMax.Value})
-        f.Dispose()
     End Sub
 
 End Class
