@@ -2,7 +2,7 @@
 ' program calls it: the Chart control. It paints its areas, series, legends and titles (see ChartPainter),
 ' raises PostPaint once per chart area (sender = the ChartArea) and then for the chart itself, answers
 ' HitTest from the last paint, shows the text GetToolTipText handlers supply, and saves its picture. Adding or
-' removing a series or a point makes it draw itself again.
+' removing a series makes it draw itself again.
 Imports System.ComponentModel
 Imports System.Drawing.Imaging
 Imports System.IO

@@ -50,19 +50,17 @@ Namespace Dundas.Charting.WinControl
         End Function
     End Class
 
-    ''' <summary>A series added to or removed from the chart, or a point of one of its series, makes the chart draw itself again.</summary>
+    ''' <summary>A series added to or removed from the chart makes the chart draw itself again.</summary>
     Public Class SeriesCollection
         Inherits NamedCollection(Of Series)
         Friend Chart As Chart
 
         Protected Overrides Sub InsertItem(index As Integer, item As Series)
-            item.Chart = Chart
             MyBase.InsertItem(index, item)
             Changed(Chart)
         End Sub
 
         Protected Overrides Sub SetItem(index As Integer, item As Series)
-            item.Chart = Chart
             MyBase.SetItem(index, item)
             Changed(Chart)
         End Sub
@@ -77,7 +75,7 @@ Namespace Dundas.Charting.WinControl
             Changed(Chart)
         End Sub
 
-        Friend Shared Sub Changed(c As Chart)
+        Private Shared Sub Changed(c As Chart)
             If c IsNot Nothing Then c.Invalidate()
         End Sub
     End Class
@@ -102,23 +100,11 @@ Namespace Dundas.Charting.WinControl
         Protected Overrides Sub InsertItem(index As Integer, item As DataPoint)
             item.Owner = _series
             MyBase.InsertItem(index, item)
-            SeriesCollection.Changed(_series.Chart)
         End Sub
 
         Protected Overrides Sub SetItem(index As Integer, item As DataPoint)
             item.Owner = _series
             MyBase.SetItem(index, item)
-            SeriesCollection.Changed(_series.Chart)
-        End Sub
-
-        Protected Overrides Sub RemoveItem(index As Integer)
-            MyBase.RemoveItem(index)
-            SeriesCollection.Changed(_series.Chart)
-        End Sub
-
-        Protected Overrides Sub ClearItems()
-            MyBase.ClearItems()
-            SeriesCollection.Changed(_series.Chart)
         End Sub
     End Class
 
@@ -259,8 +245,6 @@ Namespace Dundas.Charting.WinControl
         End Sub
 
         Public Property Name As String
-        ''' <summary>The chart whose Series holds this series (Nothing outside a chart).</summary>
-        Friend Chart As Chart
         Public ReadOnly Property Points As DataPointCollection
         Public Property Type As SeriesChartType = SeriesChartType.Column
         Public Property XAxisType As AxisType
