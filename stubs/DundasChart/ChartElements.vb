@@ -50,8 +50,34 @@ Namespace Dundas.Charting.WinControl
         End Function
     End Class
 
+    ''' <summary>A series added to or removed from the chart makes the chart draw itself again.</summary>
     Public Class SeriesCollection
         Inherits NamedCollection(Of Series)
+        Friend Chart As Chart
+
+        Protected Overrides Sub InsertItem(index As Integer, item As Series)
+            MyBase.InsertItem(index, item)
+            Changed(Chart)
+        End Sub
+
+        Protected Overrides Sub SetItem(index As Integer, item As Series)
+            MyBase.SetItem(index, item)
+            Changed(Chart)
+        End Sub
+
+        Protected Overrides Sub RemoveItem(index As Integer)
+            MyBase.RemoveItem(index)
+            Changed(Chart)
+        End Sub
+
+        Protected Overrides Sub ClearItems()
+            MyBase.ClearItems()
+            Changed(Chart)
+        End Sub
+
+        Private Shared Sub Changed(c As Chart)
+            If c IsNot Nothing Then c.Invalidate()
+        End Sub
     End Class
 
     Public Class LegendCollection
