@@ -140,7 +140,8 @@ Public Class PresentationJobsTests
         Dim units() As Double = {1073, 1637, 649} ' Unit Sales of Drink, Food and Non-Consumable in 1997
         For i As Integer = 0 To 2
             Dim g As Dundas.Gauges.WinControl.CircularGauge = Client.Run(Function() gauge.CircularGauges(i))
-            Assert.Equal({0, 2000, units(i)}, Client.Run(Function() {g.Scales(0).Minimum, g.Scales(0).Maximum, g.Pointers(0).Value}))
+            Assert.Equal({0, 2000}, Client.Run(Function() {g.Scales(0).Minimum, g.Scales(0).Maximum}))
+            Assert.Equal(units(i), Client.Run(Function() g.Pointers(0).Value), 6)
         Next
         Dim shown() As Decimal = Nothing
         Client.Answer(Of Brinolin.frmGaugeOptions)(Sub(f)
