@@ -9,14 +9,7 @@ Public Class PresentationJobsTests
     ' Report > New <kind> on the Sales cube, Product on the columns and Measures on the rows of its layout
     ' manager, the product families and the given measures chosen, then Report > Retrieve Data.
     Private Shared Function NewReport(ByVal menu As String, ByVal ParamArray measures() As String) As Report
-        Client.ConnectDemoCube()
-        Client.Answer(Of Brinolin.frmNewReport)(Sub(f)
-                                                    For r As Integer = 1 To f.flxCubes.Rows.Count - 1
-                                                        If CStr(f.flxCubes.GetData(r, 0)) = "Sales" Then f.flxCubes.Select(r, 0)
-                                                    Next
-                                                    f.cmdOK.PerformClick()
-                                                End Sub)
-        Client.Click("Report", menu)
+        AddReport(menu)
         Client.Run(Sub()
                        Client.Main._frmProject._layoutManager.AddDimension(OLAPConstants.Axis.Column, "Product", "")
                        Client.Main._frmProject._layoutManager.AddDimension(OLAPConstants.Axis.Row, "Measures", "")
@@ -31,6 +24,18 @@ Public Class PresentationJobsTests
         Assert.True(Client.Run(Function() CBool(Selected().OlapDataContainer.Content.DataFetched)), "No data was retrieved")
         Return Selected()
     End Function
+
+    ' Report > New <kind> on the Sales cube, without dimensions or data.
+    Private Shared Sub AddReport(ByVal menu As String)
+        Client.ConnectDemoCube()
+        Client.Answer(Of Brinolin.frmNewReport)(Sub(f)
+                                                    For r As Integer = 1 To f.flxCubes.Rows.Count - 1
+                                                        If CStr(f.flxCubes.GetData(r, 0)) = "Sales" Then f.flxCubes.Select(r, 0)
+                                                    Next
+                                                    f.cmdOK.PerformClick()
+                                                End Sub)
+        Client.Click("Report", menu)
+    End Sub
 
     Private Shared Function Selected() As Report
         Return Client.Main._frmProject.reportContainer.SelectedReport
@@ -149,6 +154,21 @@ Public Class PresentationJobsTests
                                                    End Sub)
         Client.Click("Gauge", "Gauge Options")
         Assert.Equal({1D, 0D, 2000D}, shown)
+        Client.AssertNoErrors()
+    End Sub
+
+    ' A new gauge report has no gauges until Retrieve Data: opening the Gauge menu leaves Gauge Options disabled
+    ' until then, as Chart Options is, instead of letting the options read a first gauge that is not there (index out of range).
+    <Fact>
+    Public Sub GaugeOptionsWaitForRetrievedData()
+        AddReport("New Gauge")
+        Dim options As MenuItem = Client.MenuItem("Gauge", "Gauge Options")
+        Dim openGauge As Action = Sub() Client.Run(Sub() GetType(MenuItem).GetMethod("OnPopup", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(options.Parent, {EventArgs.Empty}))
+        openGauge()
+        Assert.False(Client.Run(Function() options.Enabled))
+        NewReport("New Gauge", "[Measures].[Unit Sales]")
+        openGauge()
+        Assert.True(Client.Run(Function() options.Enabled))
         Client.AssertNoErrors()
     End Sub
 

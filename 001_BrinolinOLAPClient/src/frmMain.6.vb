@@ -342,7 +342,7 @@ Partial Public Class frmMain
             mnuMain.MenuItems.Add(mnuDirty)
 
             ' Options
-            mnuSub = New OLAPMenuitem("Gauge Options...", True)
+            mnuSub = New OLAPMenuitem("Gauge Options...", True, Me, Me.GetType.GetMethod("IsDataRetrievedInOLAPDataConsumer"))
             mnuDirty.MenuItems.Add(mnuSub)
 
             ' New menu for Perspective Charting
