@@ -48,7 +48,8 @@ Public Class MemberJobsTests
     End Sub
 
     ' J7: New Named Selection (its expression made from the picked member, then typed) lists the set in the
-    ' explorer; picked and retrieved it gives its members; Delete Named Selection takes it away.
+    ' explorer; picked and retrieved it gives its members; Edit Named Selection with a new expression reaches
+    ' the report at the next Retrieve Data; Delete Named Selection takes it away.
     <Fact>
     Public Sub NamedSelectionIsListedAndGivesItsMembers()
         Dim g As OLAPGrid = Client.NewSpreadsheet("Product", "Measures")
@@ -70,40 +71,23 @@ Public Class MemberJobsTests
         Assert.Equal({"Drink", "Non-Consumable"}, TopHeaders(g))
         Client.Answer(Of Brinolin.OLAP.Client.frmList)(Sub(f)
                                                            f.cmbItems.SelectedItem = "My Products"
+                                                           ' Clicked after this answer returns, so the edit dialog it opens gets answered too.
+                                                           f.BeginInvoke(New MethodInvoker(AddressOf f.cmdOK.PerformClick))
+                                                       End Sub)
+        Client.Answer(Of frmCreateMemberSet)(Sub(f)
+                                                 f.txtNamedSet.Text = "My Products"
+                                                 f.MdxEditor.MDX = "{[Product].[Food]}"
+                                                 f.cmdOK.PerformClick()
+                                             End Sub)
+        Client.Click("Dimension Manager", "Edit Named Selection")
+        Client.Click("Report", "Retrieve Data")
+        Assert.Equal({"Food"}, TopHeaders(g))
+        Client.Answer(Of Brinolin.OLAP.Client.frmList)(Sub(f)
+                                                           f.cmbItems.SelectedItem = "My Products"
                                                            f.cmdOK.PerformClick()
                                                        End Sub)
         Client.Click("Dimension Manager", "Delete Named Selection")
         Assert.Equal(0, Client.Run(Function() product.NamedSetList.Count))
-        Client.AssertNoErrors()
-    End Sub
-
-    ' Issue 18: Edit Named Selection on a set picked into the report, its expression changed and OK, reaches
-    ' the report: Retrieve Data gives the set's new members.
-    <Fact>
-    Public Sub EditedNamedSelectionReachesTheReport()
-        Dim g As OLAPGrid = Client.NewSpreadsheet("Product", "Measures")
-        Dim product As DimensionMemberContainer = ProductExplorer()
-        ClickRow(product, "All Products", 2)
-        ClickRow(product, "Drink")
-        Dim answerSet = Sub(mdx As String) Client.Answer(Of frmCreateMemberSet)(Sub(f)
-                                                                                  f.txtNamedSet.Text = "My Products"
-                                                                                  f.MdxEditor.MDX = mdx
-                                                                                  f.cmdOK.PerformClick()
-                                                                              End Sub)
-        answerSet("{[Product].[Drink],[Product].[Non-Consumable]}")
-        Client.Click("Dimension Manager", "New Named Selection")
-        ClickRow(product, "Named Set (My Products)")
-        Client.Click("Report", "Retrieve Data")
-        Assert.Equal({"Drink", "Non-Consumable"}, TopHeaders(g))
-        Client.Answer(Of Brinolin.OLAP.Client.frmList)(Sub(f)
-                                                           f.cmbItems.SelectedItem = "My Products"
-                                                           ' Clicked after this answer returns, so the edit dialog it opens gets answered too.
-                                                           f.BeginInvoke(New MethodInvoker(AddressOf f.cmdOK.PerformClick))
-                                                       End Sub)
-        answerSet("{[Product].[Food]}")
-        Client.Click("Dimension Manager", "Edit Named Selection")
-        Client.Click("Report", "Retrieve Data")
-        Assert.Equal({"Food"}, TopHeaders(g))
         Client.AssertNoErrors()
     End Sub
 
