@@ -89,6 +89,16 @@ Public NotInheritable Class Client
         Return Run(Function() CType(Main._frmProject.reportContainer.SelectedReport.OlapDataContainer.Content, Brinolin.GUI.OLAPControls.OLAPGrid))
     End Function
 
+    ''' <summary>Header captions across the top (header row 1 unless another is given).</summary>
+    Public Shared Function TopHeaders(ByVal g As Brinolin.GUI.OLAPControls.OLAPGrid, Optional ByVal row As Integer = 1) As String()
+        Return Run(Function() (From c In Enumerable.Range(g.Cols.Fixed, g.Cols.Count - g.Cols.Fixed) Select CStr(g.GetData(row, c)).Trim()).ToArray())
+    End Function
+
+    ''' <summary>Header captions down the side (header column 0).</summary>
+    Public Shared Function SideHeaders(ByVal g As Brinolin.GUI.OLAPControls.OLAPGrid) As String()
+        Return Run(Function() (From r In Enumerable.Range(g.Rows.Fixed, g.Rows.Count - g.Rows.Fixed) Select CStr(g.GetData(r, 0)).Trim()).ToArray())
+    End Function
+
     Private Declare Function XOpenDisplay Lib "libX11.so.6" (ByVal name As IntPtr) As IntPtr
     Private Declare Function XDefaultRootWindow Lib "libX11.so.6" (ByVal display As IntPtr) As IntPtr
     Private Declare Function XTranslateCoordinates Lib "libX11.so.6" (ByVal display As IntPtr, ByVal source As IntPtr, ByVal target As IntPtr, ByVal x As Integer, ByVal y As Integer, ByRef targetX As Integer, ByRef targetY As Integer, ByRef child As IntPtr) As Integer

@@ -27,10 +27,6 @@ Public Class MemberJobsTests
                    End Sub)
     End Sub
 
-    Private Shared Function TopHeaders(ByVal g As OLAPGrid) As String()
-        Return Client.Run(Function() (From c In Enumerable.Range(g.Cols.Fixed, g.Cols.Count - g.Cols.Fixed) Select CStr(g.GetData(1, c)).Trim()).ToArray())
-    End Function
-
     ' J6: a member clicked in the explorer, then Select Children, gives its children; a member picked after
     ' drilling the explorer, then Retrieve Data, is the only header.
     <Fact>
@@ -39,11 +35,11 @@ Public Class MemberJobsTests
         Dim product As DimensionMemberContainer = ProductExplorer()
         ClickRow(product, "All Products")
         Client.Click("Dimension Manager", "Select Children")
-        Assert.Equal({"Drink", "Food", "Non-Consumable"}, TopHeaders(g))
+        Assert.Equal({"Drink", "Food", "Non-Consumable"}, Client.TopHeaders(g))
         ClickRow(product, "All Products", 2)
         ClickRow(product, "Food")
         Client.Click("Report", "Retrieve Data")
-        Assert.Equal({"Food"}, TopHeaders(g))
+        Assert.Equal({"Food"}, Client.TopHeaders(g))
         Client.AssertNoErrors()
     End Sub
 
@@ -68,7 +64,7 @@ Public Class MemberJobsTests
         Assert.Equal("{[Product].[All Products].[Drink]}", made)
         ClickRow(product, "Named Set (My Products)")
         Client.Click("Report", "Retrieve Data")
-        Assert.Equal({"Drink", "Non-Consumable"}, TopHeaders(g))
+        Assert.Equal({"Drink", "Non-Consumable"}, Client.TopHeaders(g))
         Client.Answer(Of Brinolin.OLAP.Client.frmList)(Sub(f)
                                                            f.cmbItems.SelectedItem = "My Products"
                                                            ' Clicked after this answer returns, so the edit dialog it opens gets answered too.
@@ -81,7 +77,7 @@ Public Class MemberJobsTests
                                              End Sub)
         Client.Click("Dimension Manager", "Edit Named Selection")
         Client.Click("Report", "Retrieve Data")
-        Assert.Equal({"Food"}, TopHeaders(g))
+        Assert.Equal({"Food"}, Client.TopHeaders(g))
         Client.Answer(Of Brinolin.OLAP.Client.frmList)(Sub(f)
                                                            f.cmbItems.SelectedItem = "My Products"
                                                            f.cmdOK.PerformClick()

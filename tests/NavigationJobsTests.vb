@@ -16,14 +16,9 @@ Public Class NavigationJobsTests
                    End Sub)
     End Sub
 
-    ' The header column down the side.
-    Private Shared Function SideHeaders(ByVal g As OLAPGrid) As String()
-        Return Client.Run(Function() (From r In Enumerable.Range(g.Rows.Fixed, g.Rows.Count - g.Rows.Fixed) Select CStr(g.GetData(r, 0)).Trim()).ToArray())
-    End Function
-
     ' The side header cell showing this caption.
     Private Shared Sub ClickSide(ByVal g As OLAPGrid, ByVal caption As String)
-        ClickCell(g, g.Rows.Fixed + Array.IndexOf(SideHeaders(g), caption), 0)
+        ClickCell(g, g.Rows.Fixed + Array.IndexOf(Client.SideHeaders(g), caption), 0)
     End Sub
 
     ' J8: drill down on a selected member, drill up, expand, eliminate and restore, isolate.
@@ -33,25 +28,25 @@ Public Class NavigationJobsTests
         ClickSide(g, "Drink")
         Client.Click("Navigation", "Drill Down")
         Client.AssertNoErrors()
-        Assert.Equal(New String() {"Drink", "Beverages", "Alcoholic Beverages"}, SideHeaders(g))
+        Assert.Equal(New String() {"Drink", "Beverages", "Alcoholic Beverages"}, Client.SideHeaders(g))
         ClickSide(g, "Drink")
         Client.Click("Navigation", "Drill Up")
-        Assert.Equal(New String() {"All Products", "Drink", "Food", "Non-Consumable"}, SideHeaders(g))
+        Assert.Equal(New String() {"All Products", "Drink", "Food", "Non-Consumable"}, Client.SideHeaders(g))
         ClickSide(g, "Drink")
         Client.Click("Navigation", "Expand Member")
-        Assert.Equal(New String() {"All Products", "Drink", "Beverages", "Alcoholic Beverages", "Food", "Non-Consumable"}, SideHeaders(g))
+        Assert.Equal(New String() {"All Products", "Drink", "Beverages", "Alcoholic Beverages", "Food", "Non-Consumable"}, Client.SideHeaders(g))
         ClickSide(g, "Food")
         Client.Click("Navigation", "Eliminate")
-        Assert.DoesNotContain("Food", SideHeaders(g))
+        Assert.DoesNotContain("Food", Client.SideHeaders(g))
         ' Restore acts on the dimension manager's active box, as a click on its title bar makes it.
         Client.Run(Sub() Client.Main._frmProject._DimensionManager.ActiveExplorer = Client.Main._frmProject._DimensionManager.GetDimension("Product", String.Empty))
         Client.AnswerMessageBox(DialogResult.OK)
         Client.Click("Navigation", "Restore Eliminated Members")
-        Assert.Contains("Food", SideHeaders(g))
+        Assert.Contains("Food", Client.SideHeaders(g))
         ClickSide(g, "Drink")
         Client.Click("Navigation", "Isolate")
         Client.AssertNoErrors()
-        Assert.Equal(New String() {"Drink"}, SideHeaders(g))
+        Assert.Equal(New String() {"Drink"}, Client.SideHeaders(g))
     End Sub
 
     ' J9: Tools > Filter keeps the products above 1000 units; Tools > Sort orders them by units,
@@ -69,7 +64,7 @@ Public Class NavigationJobsTests
                    End Sub)
         Client.Click("Report", "Retrieve Data")
         Client.AssertNoErrors()
-        Assert.Equal(New String() {"All Products", "Drink", "Food"}, SideHeaders(g))
+        Assert.Equal(New String() {"All Products", "Drink", "Food"}, Client.SideHeaders(g))
         Client.Click("Tools", "Sort")
         Client.Run(Sub()
                        g._frmSort.cmbOrderDirection.SelectedItem = "Descending"
@@ -79,7 +74,7 @@ Public Class NavigationJobsTests
                    End Sub)
         Client.Click("Report", "Retrieve Data")
         Client.AssertNoErrors()
-        Assert.Equal(New String() {"All Products", "Food", "Drink"}, SideHeaders(g))
+        Assert.Equal(New String() {"All Products", "Food", "Drink"}, Client.SideHeaders(g))
         Assert.Equal("1,637.00", Client.Run(Function() g.GetCellText(g.Rows.Fixed + 1, g.Cols.Fixed)))
     End Sub
 
@@ -87,17 +82,17 @@ Public Class NavigationJobsTests
     <Fact>
     Public Sub UndoAndRedoADrillDown()
         Dim g As OLAPGrid = Client.NewSpreadsheet("Measures", "Product")
-        Dim before() As String = SideHeaders(g)
+        Dim before() As String = Client.SideHeaders(g)
         ClickSide(g, "Food")
         Client.Click("Navigation", "Drill Down")
-        Dim drilled() As String = SideHeaders(g)
+        Dim drilled() As String = Client.SideHeaders(g)
         Assert.Equal("Food", drilled(0))
         Client.Click("Edit", "Undo")
         Client.AssertNoErrors()
-        Assert.Equal(before, SideHeaders(g))
+        Assert.Equal(before, Client.SideHeaders(g))
         Client.Click("Edit", "Redo")
         Client.AssertNoErrors()
-        Assert.Equal(drilled, SideHeaders(g))
+        Assert.Equal(drilled, Client.SideHeaders(g))
     End Sub
 
 End Class

@@ -22,15 +22,6 @@ Public Class QueryJobsTests
         Return CType(rpt.OlapDataContainer.Content.SelectedItem, OLAPGrid)
     End Function
 
-    ' Header captions across the top (header row 1) and down the side (header column 0).
-    Private Shared Function TopHeaders(ByVal g As OLAPGrid, Optional ByVal row As Integer = 1) As String()
-        Return Client.Run(Function() (From c In Enumerable.Range(g.Cols.Fixed, g.Cols.Count - g.Cols.Fixed) Select CStr(g.GetData(row, c)).Trim()).ToArray())
-    End Function
-
-    Private Shared Function SideHeaders(ByVal g As OLAPGrid) As String()
-        Return Client.Run(Function() (From r In Enumerable.Range(g.Rows.Fixed, g.Rows.Count - g.Rows.Fixed) Select CStr(g.GetData(r, 0)).Trim()).ToArray())
-    End Function
-
     ' A spreadsheet with Product on the layout manager's rows and Measures on its columns, retrieved.
     Private Shared Function ProductByMeasures() As OLAPGrid
         Dim rpt As Report = NewReport("New Spreadsheet")
@@ -47,8 +38,8 @@ Public Class QueryJobsTests
     Public Sub NewSpreadsheetRetrievesDemoCubeData()
         Dim g As OLAPGrid = ProductByMeasures()
         Assert.True(g.DataFetched)
-        Assert.Equal(New String() {"All Products", "Drink", "Food", "Non-Consumable"}, TopHeaders(g))
-        Assert.Equal("Unit Sales", SideHeaders(g)(0))
+        Assert.Equal(New String() {"All Products", "Drink", "Food", "Non-Consumable"}, Client.TopHeaders(g))
+        Assert.Equal("Unit Sales", Client.SideHeaders(g)(0))
         Dim expected() As String = {"3,359.00", "1,073.00", "1,637.00", "649.00"}
         For i As Integer = 0 To 3
             Assert.Equal(expected(i), Client.Run(Function() g.GetCellText(g.Rows.Fixed, g.Cols.Fixed + i)))
@@ -69,12 +60,12 @@ Public Class QueryJobsTests
         Dim g As OLAPGrid = Grid(rpt)
         Assert.Equal(3, g.Rows.Fixed)
         Dim cs As ADOMD.Cellset = g.CellSet
-        Dim top1 = TopHeaders(g, 1), top2 = TopHeaders(g, 2)
+        Dim top1 = Client.TopHeaders(g, 1), top2 = Client.TopHeaders(g, 2)
         For c As Integer = 0 To cs.Axes(1).Positions.Count - 1
             Assert.Equal(cs.Axes(1).Positions(c).Members(0).Caption, top1(c))
             Assert.Equal(cs.Axes(1).Positions(c).Members(1).Caption, top2(c))
         Next
-        Assert.Equal((From p As ADOMD.Position In cs.Axes(0).Positions Select p.Members(0).Caption).ToArray(), SideHeaders(g))
+        Assert.Equal((From p As ADOMD.Position In cs.Axes(0).Positions Select p.Members(0).Caption).ToArray(), Client.SideHeaders(g))
     End Sub
 
     ' J5: Navigation > Switch Dimensions swaps the axes of the query.
@@ -84,8 +75,8 @@ Public Class QueryJobsTests
         Client.Click("Navigation", "Switch Dimensions")
         Client.Click("Report", "Retrieve Data")
         Client.AssertNoErrors()
-        Assert.Equal(New String() {"All Products", "Drink", "Food", "Non-Consumable"}, SideHeaders(g))
-        Assert.Equal("Unit Sales", TopHeaders(g)(0))
+        Assert.Equal(New String() {"All Products", "Drink", "Food", "Non-Consumable"}, Client.SideHeaders(g))
+        Assert.Equal("Unit Sales", Client.TopHeaders(g)(0))
     End Sub
 
 End Class

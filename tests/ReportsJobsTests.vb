@@ -49,7 +49,7 @@ Public Class ReportsJobsTests
         Dim copy As Report = Client.Run(Function() Selected())
         Assert.NotSame(source, copy)
         Dim cg As OLAPGrid = Client.Run(Function() CType(copy.OlapDataContainer.Content, OLAPGrid))
-        Assert.Equal(New String() {"Drink", "Food", "Non-Consumable"}, Client.Run(Function() (From c In Enumerable.Range(cg.Cols.Fixed, cg.Cols.Count - cg.Cols.Fixed) Select CStr(cg.GetData(1, c)).Trim()).ToArray()))
+        Assert.Equal(New String() {"Drink", "Food", "Non-Consumable"}, Client.TopHeaders(cg))
         Assert.Equal("1,637.00", Client.Run(Function() cg.GetCellText(cg.Rows.Fixed, cg.Cols.Fixed + 1)))
         Dim title As String = Client.Run(Function() copy.Text)
         Assert.Contains(title, WindowMenu())
