@@ -55,6 +55,53 @@ Public Class CalculationJobsTests
         Next
     End Sub
 
+    ' The alias given in the Member Names frame of the Tools pane for this member, then its context menu item.
+    Private Shared Sub AddMemberNameFromTree(ByVal memberName As String, ByVal uniqueName As String, ByVal item As String)
+        Client.Run(Sub()
+                       Dim tree As MemberNameTree = Client.Main._frmProject.MyMemberNameTree
+                       tree.AddMemberNameByName(memberName, uniqueName)
+                       tree.FinishEditing()
+                       tree.Select(tree.Rows.Count - 1, 0)
+                       Client.Main._frmProject.AddMemberName(New Brinolin.GUI.Controls.CustomMenuItem(item, True), EventArgs.Empty)
+                   End Sub)
+    End Sub
+
+    ' Issue 24: Add Member Name To All Reports gives every spreadsheet the alias, shown after Retrieve Data.
+    <Fact>
+    Public Sub MemberNameAliasGoesToAllReports()
+        Dim sheets As OLAPGrid() = {NewSheet(), NewSheet()}
+        AddMemberNameFromTree("Beverages and Drinks", "[Product].[All Products].[Drink]", "Add Member Name To All Reports")
+        For Each g As OLAPGrid In sheets
+            Client.Run(Sub() Client.Main._frmProject.reportContainer.SelectedReport = Client.Main._frmProject.reportContainer.GetReports.Cast(Of Report)().First(Function(r) r.OlapDataContainer.Content Is g))
+            Client.Click("Report", "Retrieve Data")
+            Assert.Contains("Beverages and Drinks", Client.TopHeaders(g))
+        Next
+        Client.AssertNoErrors()
+    End Sub
+
+    ' Issue 24: in Report > Member Names, Enter in an edited name cell ends the edit and keeps the text; the
+    ' dialog stays open until its own button is pressed.
+    <Fact>
+    Public Sub EnterInMemberNamesCellEndsOnlyTheEdit()
+        NewSheet()
+        AddMemberNameFromTree("Soft Drinks", "[Product].[All Products].[Drink]", "Add Member Name To Selected Report")
+        Dim stayedOpen As Boolean, kept As String = Nothing
+        Client.Answer(Of frmMemberName)(Sub(f)
+                                            f.flxMemberNames.StartEditing(1, 1)
+                                            f.flxMemberNames.Editor.Text = "All Drinks"
+                                            ' The key as the message loop hands it on: first to the editor's and the form's key processing.
+                                            Dim enter As Message = Message.Create(f.flxMemberNames.Editor.Handle, &H100, New IntPtr(Keys.Enter), IntPtr.Zero)
+                                            f.flxMemberNames.Editor.PreProcessControlMessage(enter)
+                                            stayedOpen = f.Visible
+                                            kept = CStr(f.flxMemberNames.GetData(1, 1))
+                                            If stayedOpen Then f.cmdOK.PerformClick()
+                                        End Sub)
+        Client.Click("Report", "Member Names")
+        Assert.True(stayedOpen, "Enter closed the dialog")
+        Assert.Equal("All Drinks", kept)
+        Client.AssertNoErrors()
+    End Sub
+
     ' J10: Report > Slider Options... sets the scale 0..10000; the colour selectors' blue and red colour
     ' the cells as the grid's owner-draw reads them (ends of the scale, a value between); Report > Reset
     ' Slider Colors ends the colouring.
@@ -92,13 +139,7 @@ Public Class CalculationJobsTests
     <Fact>
     Public Sub MemberNameAliasAndMemberPropertyShowInTheGrid()
         Dim g As OLAPGrid = NewSheet()
-        Client.Run(Sub()
-                       Dim tree As MemberNameTree = Client.Main._frmProject.MyMemberNameTree
-                       tree.AddMemberNameByName("Drinks", "[Product].[All Products].[Drink]")
-                       tree.FinishEditing()
-                       tree.Select(tree.Rows.Count - 1, 0)
-                       Client.Main._frmProject.AddMemberName(New Brinolin.GUI.Controls.CustomMenuItem("Add Member Name To Selected Report", True), EventArgs.Empty)
-                   End Sub)
+        AddMemberNameFromTree("Drinks", "[Product].[All Products].[Drink]", "Add Member Name To Selected Report")
         Dim ticked As String = Nothing
         Client.Answer(Of Brinolin.frmMemberProperty)(Sub(f)
                                                          f.cmbDimensions.SelectedItem = f.cmbDimensions.Items.Cast(Of DimensionGroup)().First(Function(d) d.Dimension = "Product")

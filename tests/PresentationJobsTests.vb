@@ -173,7 +173,8 @@ Public Class PresentationJobsTests
         Client.AssertNoErrors()
     End Sub
 
-    ' J20: Gauge > Gauge Options, type Linear: the report shows linear gauges instead of circular ones.
+    ' J20: Gauge > Gauge Options, type Linear: the report shows linear gauges, with their pointers, instead of
+    ' circular ones.
     <Fact>
     Public Sub GaugeOptionsSwitchToLinearGauges()
         Dim gauge As OLAPGauge = NewReport("New Gauge", "[Measures].[Unit Sales]").OlapDataContainer.Content
@@ -185,6 +186,9 @@ Public Class PresentationJobsTests
         Client.Click("Gauge", "Gauge Options")
         Assert.True(Client.Run(Function() gauge.LinearGauges.Count) > 0)
         Assert.Equal(0, Client.Run(Function() gauge.CircularGauges.Count))
+        ' Issue 24: the linear pointers are drawn, at the cube's figures.
+        Assert.True(Client.Run(Function() gauge.LinearGauges(0).Pointers(0).Width) > 0, "The linear pointer has no width")
+        Assert.Equal(1073, Client.Run(Function() gauge.LinearGauges(0).Pointers(0).Value), 6)
         Client.AssertNoErrors()
     End Sub
 

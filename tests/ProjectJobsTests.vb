@@ -44,7 +44,7 @@ Public Class ProjectJobsTests
         If Client.Run(Function() Client.Main.IsProjectOpen() AndAlso Client.Main._frmProject.IsDirty AndAlso Client.Main._frmProject.reportContainer.GetReports().Count > 0) Then Client.AnswerMessageBox(DialogResult.No)
     End Sub
 
-    Private Shared Sub NewProject()
+    Friend Shared Sub NewProject()
         AnswerSavePromptNo()
         Client.Click("File", "New Project")
         Client.TakeMessages()

@@ -44,4 +44,24 @@ Public Class ToolWindowJobsTests
         Client.AssertNoErrors()
     End Sub
 
+    ' Issue 24: the database explorer released and docked back stands above the layout manager, which keeps
+    ' the place and height it had before the release.
+    <Fact>
+    Public Sub DockedBackDatabaseExplorerLeavesLayoutManagerInPlace()
+        ProjectJobsTests.NewProject()
+        Client.NewSpreadsheet("Product", "Measures")
+        Dim project As frmProject = Client.Run(Function() Client.Main._frmProject)
+        Dim de As UserForm = Client.Run(Function() project.usrfrmDatabaseExplorer)
+        Dim before As Rectangle = Client.Run(Function() project.pnlReport.Bounds)
+        Client.Run(Sub() de.WidthRelease = 350)
+        Client.Run(Sub() de.HeightRelease = 300)
+        Client.Run(Sub() de.pnlTitleBar.Controls.OfType(Of Button)().First(Function(b) b.Text = "^").PerformClick())
+        Dim title As Func(Of Point) = Function() Client.Run(Function() de.PointToScreen(New Point(de.Width \ 2, 10)))
+        Drag(title(), title() + New Size(500, 0))
+        Drag(title(), Client.Run(Function() project.PointToScreen(New Point(100, project.pnlSearchPanel.Height + 100))))
+        Assert.False(Client.Run(Function() de.GetReleased()))
+        Assert.Equal(before, Client.Run(Function() project.pnlReport.Bounds))
+        Client.AssertNoErrors()
+    End Sub
+
 End Class

@@ -636,6 +636,7 @@ Partial Public Class frmProject
             ' keep the sizes the user chose. Example: Height 800 and LayoutManagerHeight 0.25
             ' give pnlTop 600.
             If reportContainer.GetReportCount = 1 Then
+                pnlTop.Dock = DockStyle.Top
                 pnlTop.Height = (1 - AppSettings.LayoutManagerHeight) * Me.Height
                 pnlDimensions.Height = AppSettings.DimensionManagerHeight * Me.Height
             End If

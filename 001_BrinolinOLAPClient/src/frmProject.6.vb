@@ -544,7 +544,7 @@ Partial Public Class frmProject
                ' skipped, and no duplicate check is made here.
                For Each rep As Report In reportContainer.GetReports
                   Select Case rep.OlapDataContainer.OLAPContent
-                     Case OLAPConstants.OLAPContent.GridReport, OLAPConstants.OLAPContent.ReportDesigner
+                     Case OLAPConstants.OLAPContent.Spreadsheet, OLAPConstants.OLAPContent.ReportDesigner
                         If Not mn Is Nothing Then
                            Dim mnl As MemberNameList
                            mnl = CType(rep.OlapDataContainer.Content.GetMemberNameList(), MemberNameList)

@@ -48,7 +48,7 @@ namespace Brinolin.OLAP.Constants
 			// None: no content yet. The rest are types the client only names in its checks and icon
 			// lists; no view is built for them.
 			None=-1,
-			ClusterChart=6, Crosstab=7, DataNotRequired=8, EXPLORER=9, GridReport=10, Image=11, OLAPCustomData=12,
+			ClusterChart=6, Crosstab=7, DataNotRequired=8, EXPLORER=9, Image=11, OLAPCustomData=12,
 			OLAPData=13, OlapPivot=14, OWCGrid=15, Pivot=16, PivotChart=17, PivotTable=18, Textbox=19
 		}
 

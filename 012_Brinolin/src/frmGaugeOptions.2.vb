@@ -165,8 +165,7 @@ Partial Public Class frmGaugeOptions
 
                 ' Load pointer properties
                 cmbPointerType.SelectedItem = (_og.CircularGauges(0).Pointers.Item(0).Type).ToString
-                ' Reads the first pointer of the first circular gauge. A linear gauge loads only
-                ' its pointer type.
+                ' Reads the first pointer of the first circular gauge.
                 cmbPointerStyle.SelectedItem = (_og.CircularGauges(0).Pointers.Item(0).NeedleStyle).ToString
                 chkShowNeedleCap.Checked = _og.CircularGauges(0).Pointers.Item(0).NeedleCapVisible
                 chkCapOnTopOfNeedle.Checked = _og.CircularGauges(0).Pointers.Item(0).NeedleCapOnTop
@@ -271,6 +270,7 @@ Partial Public Class frmGaugeOptions
 
                 ' Load pointer properties
                 cmbPointerType.SelectedItem = _og.LinearGauges.Item(0).Pointers.Item(0).Type.ToString
+                numPointerWidth.Value = _og.LinearGauges.Item(0).Pointers.Item(0).Width
 
                 ' Load frame properties
                 cmbFrameStyle.SelectedItem = (_og.LinearGauges.Item(0).BackFrame.Style).ToString

@@ -67,7 +67,6 @@ Namespace C1.Win.C1FlexGrid
             Controls.Add(_vs) : Controls.Add(_hs) : Controls.Add(_tb)
             AddHandler _vs.Scroll, AddressOf ScrollBarScroll
             AddHandler _hs.Scroll, AddressOf ScrollBarScroll
-            AddHandler _tb.KeyDown, AddressOf EditorKeyDown
             AddHandler _tb.LostFocus, Sub() If _editing Then FinishEditing()
             Size = New Size(240, 150)
             StructureChanged()
@@ -897,13 +896,14 @@ Namespace C1.Win.C1FlexGrid
             Return True
         End Function
 
-        Private Sub EditorKeyDown(sender As Object, e As KeyEventArgs)
-            If e.KeyCode = Keys.Enter OrElse e.KeyCode = Keys.Escape Then
-                FinishEditing(e.KeyCode = Keys.Escape)
-                e.Handled = True
-                e.SuppressKeyPress = True
+        ''' <summary>Enter ends the edit and Escape cancels it, before the form's AcceptButton or CancelButton sees the key.</summary>
+        Protected Overrides Function ProcessDialogKey(keyData As Keys) As Boolean
+            If _editing AndAlso (keyData = Keys.Enter OrElse keyData = Keys.Escape) Then
+                FinishEditing(keyData = Keys.Escape)
+                Return True
             End If
-        End Sub
+            Return MyBase.ProcessDialogKey(keyData)
+        End Function
 
 #End Region
 
