@@ -18,6 +18,15 @@ Public Class QueryJobsTests
         Client.Run(Sub() Client.Main._frmProject._layoutManager.AddDimension(axis, dimension, String.Empty))
     End Sub
 
+    ' The control gets this mouse event, left button at pt in its own coordinates, as the X server delivers it.
+    Private Shared Sub Raise(ByVal c As Control, ByVal name As String, ByVal pt As Point)
+        Client.Run(Sub() GetType(Control).GetMethod(name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(c, New Object() {New MouseEventArgs(MouseButtons.Left, 1, pt.X, pt.Y, 0)}))
+    End Sub
+
+    Private Shared Function Nodes(ByVal list As TreeNodeCollection) As IEnumerable(Of OLAPNode)
+        Return list.Cast(Of OLAPNode)().SelectMany(Function(n) {n}.Concat(Nodes(n.Nodes)))
+    End Function
+
     Private Shared Function Grid(ByVal rpt As Report) As OLAPGrid
         Return CType(rpt.OlapDataContainer.Content.SelectedItem, OLAPGrid)
     End Function
@@ -45,6 +54,30 @@ Public Class QueryJobsTests
             Assert.Equal(expected(i), Client.Run(Function() g.GetCellText(g.Rows.Fixed, g.Cols.Fixed + i)))
         Next
         Assert.Equal("9,570.30", Client.Run(Function() g.GetCellText(g.Rows.Fixed + 1, g.Cols.Fixed)))
+    End Sub
+
+    ' J 6.1: Product pressed in the database explorer follows the pointer on the drag panel and, let go over
+    ' the layout manager's Rows, joins the query. Mono still hands the hidden panel the move queued before
+    ' the release; the panel stays hidden.
+    <Fact>
+    Public Sub ExplorerDimensionDroppedOnRowsJoinsQuery()
+        Dim rpt As Report = NewReport("New Spreadsheet")
+        Lay(OLAPConstants.Axis.Column, "Measures")
+        Dim project As Brinolin.OLAP.Client.frmProject = Client.Run(Function() Client.Main._frmProject)
+        Dim node As OLAPNode = Client.Run(Function() Nodes(project.olapBrowser.Nodes).First(Function(n) n.NodeType = OLAPNode.OLAPNodeType.Dimension AndAlso n.Dimension = "Product"))
+        Client.Run(Sub() node.EnsureVisible())
+        Raise(project.olapBrowser, "OnMouseDown", Client.Run(Function() node.Bounds.Location + New Size(5, 5)))
+        ' tmrDragPanel (100 ms) shows the panel and gives it the mouse.
+        Threading.Thread.Sleep(500)
+        Dim panel As Brinolin.OLAP.Client.DragPanel = Client.Run(Function() project._dragPanel)
+        Dim target As Point = Client.Run(Function() project._layoutManager.Rows.PointToScreen(New Point(20, 20)))
+        For Each name As String In {"OnMouseMove", "OnMouseUp", "OnMouseMove"}
+            Raise(panel, name, Client.Run(Function() panel.PointToClient(target)))
+        Next
+        Assert.False(Client.Run(Function() panel.Visible))
+        Client.Click("Report", "Retrieve Data")
+        Client.AssertNoErrors()
+        Assert.Equal(New String() {"All Products", "Drink", "Food", "Non-Consumable"}, Client.TopHeaders(Grid(rpt)))
     End Sub
 
     ' Issue 9: with two dimensions on one axis the grid gets one header row per dimension, each

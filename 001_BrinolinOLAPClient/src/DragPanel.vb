@@ -148,6 +148,9 @@ Public Class DragPanel
             ' While captured, mouse events keep coming to this panel even when the pointer is
             ' over other controls. So e.X and e.Y are panel-relative and can be negative.
             ' OnMouseUp releases the capture.
+            ' A move queued before OnMouseUp released the capture still reaches the hidden panel
+            ' under Mono; it would show the panel again, so it is ignored.
+            If Not Me.Capture Then Return
             Me.Capture = True
             bDragDropAllowed = _bDragDropAllowed
 

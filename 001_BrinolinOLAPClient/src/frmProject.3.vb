@@ -478,8 +478,6 @@ Partial Public Class frmProject
             'waar zijn we bezig aan het slepen
             Dim mousePoint As Point = Control.MousePosition
 
-            ' Capture routes mouse input to the drag panel while it follows the cursor.
-            _dragPanel.Capture = True
             _dragPanel.Refresh()
             _dragPanel.BringToFront()
             ' The panel is placed 10 px left of the cursor and centred on it vertically. For
@@ -487,6 +485,9 @@ Partial Public Class frmProject
             _dragPanel.Left = Me.PointToClient(mousePoint).X - 10
             _dragPanel.Top = CInt(Me.PointToClient(mousePoint).Y - (_dragPanel.Height / 2))
             _dragPanel.Visible = True
+            ' Capture routes mouse input to the drag panel while it follows the cursor. It is
+            ' taken once the panel is shown: Mono's X11 backend can't grab a hidden window.
+            _dragPanel.Capture = True
 
         Catch ex As Exception
             HandleException(ex)

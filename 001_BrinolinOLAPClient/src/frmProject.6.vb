@@ -453,11 +453,12 @@ Partial Public Class frmProject
    Private Sub MyFunctionsTree_DragStart(ByVal sender As Object, ByVal e As Brinolin.GUI.OLAPControls.DragStartEventArgs) Handles MyFunctionsTree.DragStart
       Try
          If CType(Main._frmMain.IsSelectedReportOlapDataConsumer, Boolean) = True Then
-            _dragPanel.Capture = True
             _dragPanel.DragType = DragPanel.DragObject.Function
             _dragPanel.Function = e.Function
             _dragPanel.Refresh()
             _dragPanel.Visible = True
+            ' Taken once the panel is shown: Mono's X11 backend can't grab a hidden window.
+            _dragPanel.Capture = True
             _dragPanel.BringToFront()
             ' Places the panel so the cursor sits 10 px inside its left edge and at its vertical
             ' middle. With mouse Y 200 and Height 25, Top is CInt(187.5) = 188, since CInt rounds
