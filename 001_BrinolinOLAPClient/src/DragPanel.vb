@@ -151,7 +151,6 @@ Public Class DragPanel
             ' A move queued before OnMouseUp released the capture still reaches the hidden panel
             ' under Mono; it would show the panel again, so it is ignored.
             If Not Me.Capture Then Return
-            Me.Capture = True
             bDragDropAllowed = _bDragDropAllowed
 
             p = PointToScreen(New Point(e.X, e.Y))
