@@ -99,6 +99,14 @@ Public NotInheritable Class Client
         Return Run(Function() (From r In Enumerable.Range(g.Rows.Fixed, g.Rows.Count - g.Rows.Fixed) Select CStr(g.GetData(r, 0)).Trim()).ToArray())
     End Function
 
+    ''' <summary>
+    ''' The control gets this mouse event, left button at pt in its own coordinates, as the X server delivers
+    ''' it; called on the UI thread.
+    ''' </summary>
+    Public Shared Sub RaiseMouse(ByVal c As Control, ByVal name As String, ByVal pt As Drawing.Point)
+        GetType(Control).GetMethod(name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(c, New Object() {New MouseEventArgs(MouseButtons.Left, 1, pt.X, pt.Y, 0)})
+    End Sub
+
     Private Declare Function XOpenDisplay Lib "libX11.so.6" (ByVal name As IntPtr) As IntPtr
     Private Declare Function XDefaultRootWindow Lib "libX11.so.6" (ByVal display As IntPtr) As IntPtr
     Private Declare Function XTranslateCoordinates Lib "libX11.so.6" (ByVal display As IntPtr, ByVal source As IntPtr, ByVal target As IntPtr, ByVal x As Integer, ByVal y As Integer, ByRef targetX As Integer, ByRef targetY As Integer, ByRef child As IntPtr) As Integer

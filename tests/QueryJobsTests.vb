@@ -18,11 +18,6 @@ Public Class QueryJobsTests
         Client.Run(Sub() Client.Main._frmProject._layoutManager.AddDimension(axis, dimension, String.Empty))
     End Sub
 
-    ' The control gets this mouse event, left button at pt in its own coordinates, as the X server delivers it.
-    Private Shared Sub Raise(ByVal c As Control, ByVal name As String, ByVal pt As Point)
-        Client.Run(Sub() GetType(Control).GetMethod(name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(c, New Object() {New MouseEventArgs(MouseButtons.Left, 1, pt.X, pt.Y, 0)}))
-    End Sub
-
     Private Shared Function Nodes(ByVal list As TreeNodeCollection) As IEnumerable(Of OLAPNode)
         Return list.Cast(Of OLAPNode)().SelectMany(Function(n) {n}.Concat(Nodes(n.Nodes)))
     End Function
@@ -66,13 +61,13 @@ Public Class QueryJobsTests
         Dim project As Brinolin.OLAP.Client.frmProject = Client.Run(Function() Client.Main._frmProject)
         Dim node As OLAPNode = Client.Run(Function() Nodes(project.olapBrowser.Nodes).First(Function(n) n.NodeType = OLAPNode.OLAPNodeType.Dimension AndAlso n.Dimension = "Product"))
         Client.Run(Sub() node.EnsureVisible())
-        Raise(project.olapBrowser, "OnMouseDown", Client.Run(Function() node.Bounds.Location + New Size(5, 5)))
+        Client.Run(Sub() Client.RaiseMouse(project.olapBrowser, "OnMouseDown", node.Bounds.Location + New Size(5, 5)))
         ' tmrDragPanel (100 ms) shows the panel and gives it the mouse.
         Threading.Thread.Sleep(500)
         Dim panel As Brinolin.OLAP.Client.DragPanel = Client.Run(Function() project._dragPanel)
         Dim target As Point = Client.Run(Function() project._layoutManager.Rows.PointToScreen(New Point(20, 20)))
         For Each name As String In {"OnMouseMove", "OnMouseUp", "OnMouseMove"}
-            Raise(panel, name, Client.Run(Function() panel.PointToClient(target)))
+            Client.Run(Sub() Client.RaiseMouse(panel, name, panel.PointToClient(target)))
         Next
         Assert.False(Client.Run(Function() panel.Visible))
         Client.Click("Report", "Retrieve Data")

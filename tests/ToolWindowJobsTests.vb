@@ -9,12 +9,11 @@ Public Class ToolWindowJobsTests
     Private Shared Sub Drag(ByVal from As Point, ByVal target As Point)
         Dim c As Control = Client.ControlAt(from)
         Client.Run(Sub()
-                       Dim raise As Action(Of String) = Sub(name) GetType(Control).GetMethod(name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(c, New Object() {New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0)})
                        Cursor.Position = from
-                       raise("OnMouseDown")
+                       Client.RaiseMouse(c, "OnMouseDown", Point.Empty)
                        Cursor.Position = target
-                       raise("OnMouseMove")
-                       raise("OnMouseUp")
+                       Client.RaiseMouse(c, "OnMouseMove", Point.Empty)
+                       Client.RaiseMouse(c, "OnMouseUp", Point.Empty)
                    End Sub)
     End Sub
 
