@@ -5,11 +5,12 @@ Imports Brinolin.OLAP.Data
 Imports Brinolin.OLAP.Statistics
 
 ' Reports show the sample cube's figures: each control is made by an OLAPDataContainer as a new report
-' makes it, shown in a form, given the report's dimensions and run with GetOLAPData.
+' makes it, shown in a form, given the report's dimensions and run with GetOLAPData. All of it runs on the
+' client's UI thread (Client.Run): Mono's libgdiplus is not safe for forms drawn on two threads at once.
 Public Class ReportDisplayTests
     Implements IDisposable
 
-    Private ReadOnly _form As New Form With {.Width = 640, .Height = 480}
+    Private ReadOnly _form As Form = Client.Run(Function() New Form With {.Width = 640, .Height = 480})
 
     Private Const Families As String = "[Product].[All Products]"
     Private Shared ReadOnly FamilyNames() As String = {"Drink", "Food", "Non-Consumable"}
@@ -33,7 +34,7 @@ Public Class ReportDisplayTests
     End Function
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        _form.Dispose()
+        Client.Run(Sub() _form.Dispose())
     End Sub
 
     ' A value as the cube computes it for 1997 (the default time member).
@@ -49,75 +50,83 @@ Public Class ReportDisplayTests
     <InlineData(False)>
     <InlineData(True)>
     Public Sub SpreadsheetCellShowsCubeValueWithDecimalsAndDivideBy(ByVal withSlicer As Boolean)
-        Dim saved As CultureInfo = CultureInfo.CurrentCulture
-        Try
-            System.Threading.Thread.CurrentThread.CurrentCulture = CultureInfo.InvariantCulture
-            Dim grid As OLAPGrid = NewReport(OLAPConstants.OLAPContent.Spreadsheet, "[Measures].[Unit Sales]")
-            If withSlicer Then grid.OLAPData.DimensionList.Add("Gender", String.Empty, DimensionContainer.DimensionType.Slicer)
-            grid.OLAPData.NoOfDecimals = 2
-            grid.OLAPData.DivideByEnabled = True
-            grid.OLAPData.DivideByNumber = 1000
-            grid.GetOLAPData()
-            Assert.True(grid.DataFetched)
-            For i As Integer = 0 To 2
-                Dim expected As String = (CubeValue(FamilyNames(i), "[Measures].[Unit Sales]") / 1000).ToString("0.00")
-                Assert.Equal(expected, grid.GetCellText(grid.Rows.Fixed + i, grid.Cols.Fixed))
-            Next
-            Assert.NotNull(grid.CreateImage())
-        Finally
-            System.Threading.Thread.CurrentThread.CurrentCulture = saved
-        End Try
+        Client.Run(Sub()
+                       Dim saved As CultureInfo = CultureInfo.CurrentCulture
+                       Try
+                           System.Threading.Thread.CurrentThread.CurrentCulture = CultureInfo.InvariantCulture
+                           Dim grid As OLAPGrid = NewReport(OLAPConstants.OLAPContent.Spreadsheet, "[Measures].[Unit Sales]")
+                           If withSlicer Then grid.OLAPData.DimensionList.Add("Gender", String.Empty, DimensionContainer.DimensionType.Slicer)
+                           grid.OLAPData.NoOfDecimals = 2
+                           grid.OLAPData.DivideByEnabled = True
+                           grid.OLAPData.DivideByNumber = 1000
+                           grid.GetOLAPData()
+                           Assert.True(grid.DataFetched)
+                           For i As Integer = 0 To 2
+                               Dim expected As String = (CubeValue(FamilyNames(i), "[Measures].[Unit Sales]") / 1000).ToString("0.00")
+                               Assert.Equal(expected, grid.GetCellText(grid.Rows.Fixed + i, grid.Cols.Fixed))
+                           Next
+                           Assert.NotNull(grid.CreateImage())
+                       Finally
+                           System.Threading.Thread.CurrentThread.CurrentCulture = saved
+                       End Try
+                   End Sub)
     End Sub
 
     ' One series per measure, with one point per row member holding the cube's value.
     <Fact>
     Public Sub ChartHasOnePointPerRowMemberWithCubeValues()
-        Dim chart As OLAPChart = NewReport(OLAPConstants.OLAPContent.Chart, "[Measures].[Unit Sales]")
-        chart.GetOLAPData()
-        Assert.True(chart.DataFetched)
-        Assert.Equal(1, chart.Series.Count)
-        Dim points = chart.Series(0).Points
-        Assert.Equal(3, points.Count)
-        For i As Integer = 0 To 2
-            Assert.Equal(FamilyNames(i), points(i).AxisLabel)
-            Assert.Equal(CubeValue(FamilyNames(i), "[Measures].[Unit Sales]"), points(i).YValues(0), 6)
-        Next
+        Client.Run(Sub()
+                       Dim chart As OLAPChart = NewReport(OLAPConstants.OLAPContent.Chart, "[Measures].[Unit Sales]")
+                       chart.GetOLAPData()
+                       Assert.True(chart.DataFetched)
+                       Assert.Equal(1, chart.Series.Count)
+                       Dim points = chart.Series(0).Points
+                       Assert.Equal(3, points.Count)
+                       For i As Integer = 0 To 2
+                           Assert.Equal(FamilyNames(i), points(i).AxisLabel)
+                           Assert.Equal(CubeValue(FamilyNames(i), "[Measures].[Unit Sales]"), points(i).YValues(0), 6)
+                       Next
+                   End Sub)
     End Sub
 
     ' Each point sits at (first measure, second measure); the correlation line is the least-squares
     ' line of 008 Statistics across the X axis.
     <Fact>
     Public Sub PerspectivePointsSitAtMeasuresAndCorrelationMatchesStatistics()
-        Dim pc As PerspectiveChart = NewReport(OLAPConstants.OLAPContent.PerspectiveChart, "[Measures].[Unit Sales]", "[Measures].[Store Sales]")
-        pc.GetOLAPData()
-        Assert.True(pc.DataFetched)
-        Dim xs(2), ys(2) As Double
-        For i As Integer = 0 To 2
-            xs(i) = CubeValue(FamilyNames(i), "[Measures].[Unit Sales]")
-            ys(i) = CubeValue(FamilyNames(i), "[Measures].[Store Sales]")
-            Assert.Equal(xs(i), pc.Series(0).Points(i).XValue, 6)
-            Assert.Equal(ys(i), pc.Series(0).Points(i).YValues(0), 6)
-        Next
-        pc.CorrelationAdded = True
-        Dim info = Statistics.GetCorrelationInfo(xs, ys)
-        Dim line = pc.Series(1).Points
-        For Each p In line
-            Assert.Equal(info.a + info.b * p.XValue, p.YValues(0), 6)
-        Next
-        Assert.True(line(0).XValue <= xs.Min() And line(1).XValue >= xs.Max())
+        Client.Run(Sub()
+                       Dim pc As PerspectiveChart = NewReport(OLAPConstants.OLAPContent.PerspectiveChart, "[Measures].[Unit Sales]", "[Measures].[Store Sales]")
+                       pc.GetOLAPData()
+                       Assert.True(pc.DataFetched)
+                       Dim xs(2), ys(2) As Double
+                       For i As Integer = 0 To 2
+                           xs(i) = CubeValue(FamilyNames(i), "[Measures].[Unit Sales]")
+                           ys(i) = CubeValue(FamilyNames(i), "[Measures].[Store Sales]")
+                           Assert.Equal(xs(i), pc.Series(0).Points(i).XValue, 6)
+                           Assert.Equal(ys(i), pc.Series(0).Points(i).YValues(0), 6)
+                       Next
+                       pc.CorrelationAdded = True
+                       Dim info = Statistics.GetCorrelationInfo(xs, ys)
+                       Dim line = pc.Series(1).Points
+                       For Each p In line
+                           Assert.Equal(info.a + info.b * p.XValue, p.YValues(0), 6)
+                       Next
+                       Assert.True(line(0).XValue <= xs.Min() And line(1).XValue >= xs.Max())
+                   End Sub)
     End Sub
 
     ' One gauge per cell, its pointer at the cell's value.
     <Fact>
     Public Sub GaugePointerHoldsItsCellValue()
-        Dim gauge As OLAPGauge = NewReport(OLAPConstants.OLAPContent.Gauge, "[Measures].[Unit Sales]", "[Measures].[Store Sales]")
-        gauge.GetOLAPData()
-        Assert.True(gauge.DataFetched)
-        Assert.Equal(6, gauge.CircularGauges.Count)
-        For i As Integer = 0 To 2
-            Assert.Equal(CubeValue(FamilyNames(i), "[Measures].[Unit Sales]"), gauge.CircularGauges(2 * i).Pointers(0).Value, 6)
-            Assert.Equal(CubeValue(FamilyNames(i), "[Measures].[Store Sales]"), gauge.CircularGauges(2 * i + 1).Pointers(0).Value, 6)
-        Next
+        Client.Run(Sub()
+                       Dim gauge As OLAPGauge = NewReport(OLAPConstants.OLAPContent.Gauge, "[Measures].[Unit Sales]", "[Measures].[Store Sales]")
+                       gauge.GetOLAPData()
+                       Assert.True(gauge.DataFetched)
+                       Assert.Equal(6, gauge.CircularGauges.Count)
+                       For i As Integer = 0 To 2
+                           Assert.Equal(CubeValue(FamilyNames(i), "[Measures].[Unit Sales]"), gauge.CircularGauges(2 * i).Pointers(0).Value, 6)
+                           Assert.Equal(CubeValue(FamilyNames(i), "[Measures].[Store Sales]"), gauge.CircularGauges(2 * i + 1).Pointers(0).Value, 6)
+                       Next
+                   End Sub)
     End Sub
 
 End Class

@@ -1,7 +1,9 @@
 ' Stand-in for the Dundas Gauge for WinForms library (Dundas.Gauges.WinControl), written from how this
 ' program calls it: a plain GDI+ picture of the gauges. A circular gauge is a dial (frame, scale arc with
 ' ranges, tick marks and labels, pointer at its value); a linear gauge is a bar scale with a marker, bar or
-' thermometer pointer. Fonts are scaled with the gauge (a 300-pixel gauge shows them at their own size).
+' thermometer pointer. Fonts are scaled with the gauge (a 300-pixel gauge shows them at their own size); the
+' painter disposes the fonts it makes, since Mono's libgdiplus can fail when the finalizer thread frees a font
+' while the UI thread draws text.
 Imports System.Drawing.Drawing2D
 Imports System.Linq
 
@@ -60,12 +62,16 @@ Namespace Dundas.Gauges.WinControl
             If l.Text = "" OrElse r.Height < 2 Then Return
             Dim f As Font = _c.Font
             If l.ResizeMode = ResizeMode.AutoFit Then
-                Dim w As Single = _g.MeasureString(l.Text, New Font(_c.Font.FontFamily, r.Height * 0.6F, GraphicsUnit.Pixel)).Width
+                Dim w As Single
+                Using measure As New Font(_c.Font.FontFamily, r.Height * 0.6F, GraphicsUnit.Pixel)
+                    w = _g.MeasureString(l.Text, measure).Width
+                End Using
                 f = New Font(_c.Font.FontFamily, Math.Max(4, r.Height * 0.6F * Math.Min(1, r.Width / w)), GraphicsUnit.Pixel)
             End If
             Using sf As New StringFormat With {.Alignment = StringAlignment.Center, .LineAlignment = StringAlignment.Center, .Trimming = StringTrimming.EllipsisCharacter}
                 _g.DrawString(l.Text, f, Brushes.Black, r, sf)
             End Using
+            If f IsNot _c.Font Then f.Dispose()
         End Sub
 
         Private Sub DrawCircular(gauge As CircularGauge, r As RectangleF)
@@ -108,6 +114,7 @@ Namespace Dundas.Gauges.WinControl
                 For Each v As Double In LabelValues(sc, ls)
                     DrawText(FormatValue(v, ls.FormatString), f, Polar(c, lr, AngleOf(sc, v)), ls.FontAngle)
                 Next
+                f.Dispose()
             Next
             For Each p As CircularPointer In gauge.Pointers
                 Dim sc As CircularScale = If(gauge.Scales.FirstOrDefault(Function(x) x.Name = p.ScaleName), gauge.Scales.FirstOrDefault)
@@ -200,6 +207,7 @@ Namespace Dundas.Gauges.WinControl
                 For Each v As Double In LabelValues(sc, ls)
                     DrawText(FormatValue(v, ls.FormatString), f, pt(pos(v), across + lo), ls.FontAngle)
                 Next
+                f.Dispose()
             Next
             For Each p As LinearPointer In gauge.Pointers
                 Dim sc As LinearScale = If(gauge.Scales.FirstOrDefault(Function(x) x.Name = p.ScaleName), gauge.Scales.FirstOrDefault)
