@@ -130,31 +130,34 @@ Public Class PresentationJobsTests
         Client.AssertNoErrors()
     End Sub
 
-    ' Gauge Options with a custom minimum and maximum of 0 and 2000 puts the gauges on that scale, their
-    ' pointers at the cube's figures, and the options show it again when opened anew.
+    ' Gauge Options with a custom minimum and maximum of 0 and 2000 and a pointer width of 12 puts the gauges on that
+    ' scale, their pointers at the cube's figures; issue 28: every gauge keeps the options through Retrieve Data, and
+    ' the options show them again when opened anew.
     <Fact>
-    Public Sub GaugeOptionsCustomScaleIsAppliedAndShownAgain()
+    Public Sub GaugeOptionsAreAppliedAndShownAgain()
         Dim gauge As OLAPGauge = NewReport("New Gauge", "[Measures].[Unit Sales]").OlapDataContainer.Content
         Client.Answer(Of Brinolin.frmGaugeOptions)(Sub(f)
                                                        f.chkScaleCustomMinMax.Checked = True
                                                        f.numScaleMin.Value = 0
                                                        f.numScaleMax.Value = 2000
+                                                       f.numPointerWidth.Value = 12
                                                        f.cmdOK.PerformClick()
                                                    End Sub)
         Client.Click("Gauge", "Gauge Options")
+        Client.Click("Report", "Retrieve Data")
         Dim units() As Double = {1073, 1637, 649} ' Unit Sales of Drink, Food and Non-Consumable in 1997
         For i As Integer = 0 To 2
             Dim g As Dundas.Gauges.WinControl.CircularGauge = Client.Run(Function() gauge.CircularGauges(i))
-            Assert.Equal({0, 2000}, Client.Run(Function() {g.Scales(0).Minimum, g.Scales(0).Maximum}))
+            Assert.Equal({0, 2000, 12}, Client.Run(Function() {g.Scales(0).Minimum, g.Scales(0).Maximum, g.Pointers(0).Width}))
             Assert.Equal(units(i), Client.Run(Function() g.Pointers(0).Value), 6)
         Next
         Dim shown() As Decimal = Nothing
         Client.Answer(Of Brinolin.frmGaugeOptions)(Sub(f)
-                                                       shown = {If(f.chkScaleCustomMinMax.Checked, 1, 0), f.numScaleMin.Value, f.numScaleMax.Value}
+                                                       shown = {If(f.chkScaleCustomMinMax.Checked, 1, 0), f.numScaleMin.Value, f.numScaleMax.Value, f.numPointerWidth.Value}
                                                        f.Close()
                                                    End Sub)
         Client.Click("Gauge", "Gauge Options")
-        Assert.Equal({1D, 0D, 2000D}, shown)
+        Assert.Equal({1D, 0D, 2000D, 12D}, shown)
         Client.AssertNoErrors()
     End Sub
 

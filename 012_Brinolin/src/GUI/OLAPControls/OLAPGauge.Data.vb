@@ -9,18 +9,13 @@ Partial Public Class OLAPGauge
     ''' Axes(1).Positions(c), and its pointer holds the cell value on the scale SetValue derives from
     ''' the cellset's smallest and largest values, unless the gauge options fix the scale. An empty
     ''' cell counts as 0, and a text value leaves the pointer at NaN. Without row and column
-    ''' dimensions no gauge is built.
+    ''' dimensions no gauge is built. GetOLAPData gives the new gauges the options of those they replace.
     ''' </summary>
     Public Sub AddData()
         Dim v As Object
         Dim bNumeric As Boolean
         Dim d As Double
-        Dim custom As Object = Nothing
-        Dim s As Object
         Try
-            ' A scale fixed in the gauge options outlives the rebuild: every new gauge takes it over.
-            If _bScaleCustomMinMax AndAlso CircularGauges.Count > 0 Then custom = CircularGauges(0).Scales(0)
-            If _bScaleCustomMinMax AndAlso LinearGauges.Count > 0 Then custom = LinearGauges(0).Scales(0)
             ResetGauge()
             _bDataFetched = False
             If Not CanGetData() Then Exit Sub
@@ -39,14 +34,8 @@ Partial Public Class OLAPGauge
                     End If
                     If _enmGaugeType = GaugeType.Linear Then
                         AddLinearGauge(d, GetLabel(r, c), bNumeric)
-                        s = LinearGauges(LinearGauges.Count - 1).Scales(0)
                     Else
                         AddCircularGauge(d, GetLabel(r, c), bNumeric)
-                        s = CircularGauges(CircularGauges.Count - 1).Scales(0)
-                    End If
-                    If custom IsNot Nothing Then
-                        s.Minimum = custom.Minimum
-                        s.Maximum = custom.Maximum
                     End If
                 Next
             Next

@@ -618,6 +618,9 @@ Partial Public Class OLAPGauge : Inherits GaugeContainer
                 _info.Refresh()
                 ' Enlarged gauges are put back before AddData builds the new ones.
                 DeselectGauge()
+                ' The options are read from the gauges that AddData replaces, so the new ones take them over.
+                Dim go As frmGaugeOptions = Nothing
+                If CircularGauges.Count + LinearGauges.Count > 0 Then go = New frmGaugeOptions(Me, _iGaugeOptionTabpage)
                 AddData()
 				' Only a two-axis result can be shown: axis 0 and axis 1 give each gauge its
 				' label.
@@ -638,7 +641,7 @@ Partial Public Class OLAPGauge : Inherits GaugeContainer
 					Exit Sub
                 Else
                     Me.Visible = True
-					Dim go As New frmGaugeOptions(Me, _iGaugeOptionTabpage)
+					If go Is Nothing Then go = New frmGaugeOptions(Me, _iGaugeOptionTabpage)
                     go.SaveProperties()
                     PositionLabels()
                 End If
