@@ -55,6 +55,35 @@ Public Class CalculationJobsTests
         Next
     End Sub
 
+    ' Issue 28: "Add" dragged from the Functions frame and let go over the spreadsheet opens the function editor,
+    ' whose OK adds the function to the report: DrinkPlusFood holds Drink + Food.
+    <Fact>
+    Public Sub FunctionDroppedOnTheReportIsAdded()
+        Dim g As OLAPGrid = NewSheet()
+        Dim project As Brinolin.OLAP.Client.frmProject = Client.Run(Function() Client.Main._frmProject)
+        Client.Run(Sub()
+                       Dim tree As MyFunctionsTree = project.MyFunctionsTree
+                       Dim row As Integer = Enumerable.Range(0, tree.Rows.Count).First(Function(r) CStr(tree.GetData(r, 0)) = "Add")
+                       tree.Select(row, 0)
+                       Client.RaiseMouse(tree, "OnMouseDown", tree.GetCellRect(row, 0).Location)
+                       Cursor.Position = g.PointToScreen(New Point(g.Width \ 2, g.Height \ 2))
+                   End Sub)
+        Client.Answer(Of frmAddFormula)(Sub(f)
+                                            f.txtFomulaName.Text = "DrinkPlusFood"
+                                            f.cmbDimensions.SelectedItem = f.cmbDimensions.Items.Cast(Of DimensionGroup)().First(Function(d) d.Dimension = "Product")
+                                            f.flxVariables.Select(1, 1)
+                                            f.SetText("[Product].[All Products].[Drink]")
+                                            f.SetText("[Product].[All Products].[Food]")
+                                            f.cmdOK.PerformClick()
+                                        End Sub)
+        Client.Run(Sub() Client.RaiseMouse(project._dragPanel, "OnMouseUp", Point.Empty))
+        WaitClosed(Of frmAddFormula)()
+        Client.AssertNoErrors()
+        Dim column As Integer = Array.IndexOf(Client.TopHeaders(g), "DrinkPlusFood")
+        Assert.True(column >= 0, "The function is not in the report")
+        Assert.Equal("2,710.00", Client.Run(Function() g.GetCellText(g.Rows.Fixed, g.Cols.Fixed + column)))
+    End Sub
+
     ' The alias given in the Member Names frame of the Tools pane for this member, then its context menu item.
     Private Shared Sub AddMemberNameFromTree(ByVal memberName As String, ByVal uniqueName As String, ByVal item As String)
         Client.Run(Sub()

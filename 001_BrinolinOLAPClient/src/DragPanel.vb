@@ -299,7 +299,7 @@ Public Class DragPanel
                         fiFormula.Formula = formula
 
                         ' 4.
-                        Dim f As New frmAddFormula(report, alDimensionGroups, fiFormula, frmAddFormula.FormulaMode.Edit)
+                        Dim f As New frmAddFormula(report, alDimensionGroups, fiFormula, frmAddFormula.FormulaMode.Add)
 
                         ' Show is modeless, so this handler returns while the editor stays
                         ' open above the owning form.
