@@ -53,7 +53,8 @@ Public Class QueryJobsTests
 
     ' J 6.1: Product pressed in the database explorer follows the pointer on the drag panel and, let go over
     ' the layout manager's Rows, joins the query. Mono still hands the hidden panel the move queued before
-    ' the release; the panel stays hidden.
+    ' the release; the panel stays hidden. Issue 28: the project window, which took the mouse on the press,
+    ' gives it back, and a click whose release reaches that window starts no drag.
     <Fact>
     Public Sub ExplorerDimensionDroppedOnRowsJoinsQuery()
         Dim rpt As Report = NewReport("New Spreadsheet")
@@ -61,15 +62,19 @@ Public Class QueryJobsTests
         Dim project As Brinolin.OLAP.Client.frmProject = Client.Run(Function() Client.Main._frmProject)
         Dim node As OLAPNode = Client.Run(Function() Nodes(project.olapBrowser.Nodes).First(Function(n) n.NodeType = OLAPNode.OLAPNodeType.Dimension AndAlso n.Dimension = "Product"))
         Client.Run(Sub() node.EnsureVisible())
+        Dim panel As Brinolin.OLAP.Client.DragPanel = Client.Run(Function() project._dragPanel)
+        Client.Run(Sub() Client.RaiseMouse(project.olapBrowser, "OnMouseDown", node.Bounds.Location + New Size(5, 5)))
+        Client.Run(Sub() Client.RaiseMouse(project, "OnMouseUp", Point.Empty))
+        Threading.Thread.Sleep(500)
+        Assert.False(Client.Run(Function() panel.Visible Or project.Capture), "A click started a drag")
         Client.Run(Sub() Client.RaiseMouse(project.olapBrowser, "OnMouseDown", node.Bounds.Location + New Size(5, 5)))
         ' tmrDragPanel (100 ms) shows the panel and gives it the mouse.
         Threading.Thread.Sleep(500)
-        Dim panel As Brinolin.OLAP.Client.DragPanel = Client.Run(Function() project._dragPanel)
         Dim target As Point = Client.Run(Function() project._layoutManager.Rows.PointToScreen(New Point(20, 20)))
         For Each name As String In {"OnMouseMove", "OnMouseUp", "OnMouseMove"}
             Client.Run(Sub() Client.RaiseMouse(panel, name, panel.PointToClient(target)))
         Next
-        Assert.False(Client.Run(Function() panel.Visible))
+        Assert.False(Client.Run(Function() panel.Visible Or project.Capture))
         Client.Click("Report", "Retrieve Data")
         Client.AssertNoErrors()
         Assert.Equal(New String() {"All Products", "Drink", "Food", "Non-Consumable"}, Client.TopHeaders(Grid(rpt)))

@@ -486,7 +486,10 @@ Partial Public Class frmProject
             _dragPanel.Top = CInt(Me.PointToClient(mousePoint).Y - (_dragPanel.Height / 2))
             _dragPanel.Visible = True
             ' Capture routes mouse input to the drag panel while it follows the cursor. It is
-            ' taken once the panel is shown: Mono's X11 backend can't grab a hidden window.
+            ' taken once the panel is shown: Mono's X11 backend can't grab a hidden window. This
+            ' form gives back the capture its drag handler took, as Windows does when another
+            ' control takes it.
+            Me.Capture = False
             _dragPanel.Capture = True
 
         Catch ex As Exception

@@ -441,9 +441,13 @@ Partial Public Class frmProject
       End Try
    End Sub
 
-   Private Sub OLAPBrowser_dragPanelDraggedEnd(ByVal sender As Object, ByVal e As System.EventArgs) Handles olapBrowser.DimensionDraggedEnd
+   Private Sub OLAPBrowser_dragPanelDraggedEnd(ByVal sender As Object, ByVal e As System.EventArgs) Handles olapBrowser.DimensionDraggedEnd, Me.MouseUp
       tmrDragPanel.Enabled = False
       _dragPanel.Visible = False
+      ' While a drag handler's capture holds the mouse for this form, a release before the drag
+      ' panel takes it comes here instead of to the explorer: it ends the drag, and the capture is
+      ' given back.
+      Me.Capture = False
    End Sub
 
    ''' <summary>
