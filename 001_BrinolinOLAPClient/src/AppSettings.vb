@@ -404,7 +404,7 @@ Public Class AppSettings
         Try
             Dim oDoc As XmlDocument = GetXMLDocument()
             ' A value already present is not added again, so the list holds no duplicates. The
-            ' value is placed in a single-quoted XPath literal.
+            ' value is placed in a double-quoted XPath literal.
             Dim exists As Boolean = ExistsKey(listKey, key, value)
             If Not exists Then
                 Dim makeNode As XmlNode
@@ -443,9 +443,8 @@ Public Class AppSettings
         Dim containsKey As Boolean = False
         Try
 
-            ' The value is placed in a double-quoted XPath literal, while ExistsKey uses single
-            ' quotes.
-            Dim oKey As XmlNode = doc.SelectSingleNode("XML/appSettings/" + listKey + "[" + key + "=""" + value + """]/" + key)
+            ' The value is placed in a double-quoted XPath literal, as in ExistsKey.
+            Dim oKey As XmlNode = doc.SelectSingleNode("XML/appSettings/" + listKey + "/" + key + "[.=""" + value + """]")
             If Not oKey Is Nothing Then
                 Return oKey
             Else
@@ -462,7 +461,7 @@ Public Class AppSettings
         Dim containsKey As Boolean = False
         Try
             Dim oDoc As XmlDocument = GetXMLDocument()
-            Dim oKey As XmlNode = oDoc.SelectSingleNode("XML/appSettings/" + listKey + "[" + key + "='" + value + "']")
+            Dim oKey As XmlNode = oDoc.SelectSingleNode("XML/appSettings/" + listKey + "[" + key + "=""" + value + """]")
             If Not oKey Is Nothing Then
                 containsKey = True
             End If
