@@ -448,6 +448,7 @@ Public Class DragPanel
             End If
 
             e.Graphics.FillRectangle(myBrush, rect)
+            myBrush.Dispose()
 
             ' Centres the text vertically. Example: text 14 high in the 22-high panel gives y
             ' = 4.
@@ -461,6 +462,7 @@ Public Class DragPanel
                 e.Graphics.DrawString(sDisplayString, Me.Font, Brushes.White, rect, format)
                 e.Graphics.DrawString(sDisplayString, Me.Font, Brushes.Gray, rect, format)
             End If
+            format.Dispose()
 
         Catch ex As Exception
             ClientHelper.HandleException(ex)
