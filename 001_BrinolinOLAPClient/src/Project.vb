@@ -626,7 +626,9 @@ Public Class Project
             For Each node In lrs
                 attr = node.Attributes.GetNamedItem("Report")
                 rptLink = Main._frmMain._frmProject.reportContainer.FindReport(attr.InnerText)
-                rpt.OlapDataContainer.Content.LinkedReports.Add(rptLink)
+                If Not rptLink Is Nothing Then
+                    rpt.OlapDataContainer.Content.LinkedReports.Add(rptLink)
+                End If
             Next
         Catch exp As Exception
             Throw New Exception(exp.Message, exp)
@@ -1116,6 +1118,7 @@ Public Class Project
                                 If System.IO.File.Exists(node.InnerText) Then
                                     Try
                                         Dim img As Image = Image.FromFile(node.InnerText)
+                                        img.Dispose()
                                         CType(newReport.OlapDataContainer.Content, OLAPChart).BackImage = node.InnerText
                                     Catch exp As Exception
                                         CType(newReport.OlapDataContainer.Content, OLAPChart).BackImage = String.Empty
