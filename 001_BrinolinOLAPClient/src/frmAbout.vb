@@ -28,18 +28,25 @@ Public Class frmAbout
             Try ' To draw the linear gradient to the form
                 Dim brush As Brush = New SolidBrush(Color.White)
                 g.FillRectangle(brush, 0, 0, Convert.ToInt32(Me.Width), Convert.ToInt32(Me.Height / 2 - 38))
+                brush.Dispose()
                 brush = New SolidBrush(Color.Black)
                 Dim font As Font = New Font("Arial", 14)
                 g.DrawString("About", font, brush, 7, 10)
+                font.Dispose()
                 font = New Font("Arial", 20, FontStyle.Bold)
                 ' The gradient runs to Width + 50, so the title never reaches the pure light-blue
                 ' end.
+                brush.Dispose()
                 brush = New Drawing2D.LinearGradientBrush(New Point(0, 10), New Point(Me.Width + 50, 10), Color.MidnightBlue, Color.LightBlue)
 
                 g.DrawString("Claudia Win 2005", font, brush, 15, 32)
+                font.Dispose()
                 font = New Font("Arial", 8, FontStyle.Bold)
+                brush.Dispose()
                 brush = New SolidBrush(Color.LightGray)
                 g.DrawString("C O N T O S O", font, brush, Me.Width - 85, 5)
+                font.Dispose()
+                brush.Dispose()
 
                 ' The path spans 14 pixels above the strip and is 60 high, so the 5-pixel strip
                 ' lies inside it. The white centre sits at Height / 2 - 36, inside the strip.
@@ -49,9 +56,12 @@ Public Class frmAbout
                 pthGrBrush.CenterColor = Color.White
                 pthGrBrush.SurroundColors = colors
                 g.FillRectangle(pthGrBrush, 0, Convert.ToInt32(Me.Height / 2 - 38), Me.Width, 5)
+                pthGrBrush.Dispose()
             Catch exp As Exception
 
             End Try
+            path.Dispose()
+            g.Dispose()
         Catch exp2 As Exception
 
         Finally
@@ -89,10 +99,13 @@ Public Class frmAbout
                 pthGrBrush.CenterColor = Color.White
                 pthGrBrush.SurroundColors = colors
                 g.FillRectangle(pthGrBrush, 0, Convert.ToInt32(Me.Height / 2 - 38), Me.Width, 5)
+                pthGrBrush.Dispose()
 
             Catch exp As Exception
 
             End Try
+            path.Dispose()
+            g.Dispose()
         Catch exp2 As Exception
 
         Finally
