@@ -96,15 +96,20 @@ Imports Brinolin.OLAP.Controls
                 ' example, Height 210 gives 105 - 38 = 67 pixels.
                 g.FillRectangle(brush, 0, 0, Me.Width, CInt((Me.Height / 2) - 38))
 
+                brush.Dispose()
                 brush = New SolidBrush(Color.Black)
                 font = New Font("Arial", 14)
                 g.DrawString("Welcome to", font, brush, 7, 10)
 
+                font.Dispose()
                 font = New Font("Arial", 20, FontStyle.Bold)
+                brush.Dispose()
                 brush = New Drawing2D.LinearGradientBrush(New Point(0, 10), New Point(Me.Width + 50, 10), Color.MidnightBlue, Color.LightBlue)
                 g.DrawString("Claudia Win 2005", font, brush, 15, 32)
 
+                font.Dispose()
                 font = New Font("Arial", 8, FontStyle.Bold)
+                brush.Dispose()
                 brush = New SolidBrush(Color.LightGray)
                 g.DrawString("C O N T O S O", font, brush, Me.Width - 85, 5)
 
@@ -120,6 +125,12 @@ Imports Brinolin.OLAP.Controls
                 g.FillRectangle(pthGrBrush, 0, CInt((Me.Height / 2) - 38), Me.Width, 5)
             Catch w As Exception
 
+            Finally
+                If Not brush Is Nothing Then brush.Dispose()
+                If Not font Is Nothing Then font.Dispose()
+                If Not pthGrBrush Is Nothing Then pthGrBrush.Dispose()
+                path.Dispose()
+                g.Dispose()
             End Try
 
 
@@ -167,6 +178,10 @@ Imports Brinolin.OLAP.Controls
                 g.FillRectangle(pthGrBrush, 0, CInt((Me.Height / 2) - 38), Me.Width, 5)
             Catch w As Exception
 
+            Finally
+                If Not pthGrBrush Is Nothing Then pthGrBrush.Dispose()
+                path.Dispose()
+                g.Dispose()
             End Try
 
 
