@@ -106,6 +106,8 @@ Partial Public Class frmMain
         undoRedoForm.Top = MousePosition.Y
         ' Modal, so the toolbar handler does not return until the list is closed.
         undoRedoForm.ShowDialog()
+        undoRedoForm.Dispose()
+        undoRedoForm = Nothing
       End If
     Catch ex As Exception
       HandleException(ex)
