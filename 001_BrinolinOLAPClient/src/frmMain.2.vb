@@ -236,7 +236,7 @@ Partial Public Class frmMain
           _frmProject.SetIntelliMathData(_frmProject._olapGrid.Selection)
         End If
       ElseIf Not _frmProject._frmIntelliMath Is Nothing Then
-        _frmProject._frmIntelliMath.Visible = False
+        _frmProject._frmIntelliMath.Close()
         _frmProject._frmIntelliMath = Nothing
       End If
     End Set
@@ -491,7 +491,7 @@ Partial Public Class frmMain
   ''' <summary>
   ''' Returns Yes when no project was open or it was closed, Cancel when the user cancelled, and the
   ''' save result when saving did not succeed. After a handled exception it returns
-  ''' DialogResult.None, which callers treat as not cancelled.
+  ''' DialogResult.Cancel, so callers keep the project open.
   ''' </summary>
   Private Function CloseProjectImpl() As DialogResult
     Try
@@ -534,6 +534,7 @@ Partial Public Class frmMain
       Return result
     Catch ex As Exception
       ClientHelper.HandleException(ex)
+      Return DialogResult.Cancel
     Finally
       Me.Cursor = Cursors.Default
     End Try
