@@ -63,6 +63,7 @@ Partial Public Class frmMain
             Dim r As Report = _frmProject.reportContainer.SelectedReport
             Dim od As OlapData = r.OlapDataContainer.Content.olapdata
             Dim active As DimensionMemberContainer = _frmProject._DimensionManager.ActiveExplorer
+            If active Is Nothing Then Exit Sub
             ' Nothing to do when the dimension is neither in the report's query nor carrying an
             ' unapplied selection in the explorer.
             If Not od.DimensionList.ExistsDimension(active.Dimension, active.Hierarchy) And Not active.IsDirty Then Exit Sub
