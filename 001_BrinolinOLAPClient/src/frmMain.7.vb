@@ -386,7 +386,7 @@ Partial Public Class frmMain
             mnuItemView.MenuItems.Add(mnuItem)
 
             mnuItem = New OLAPMenuitem("Dashboard View", True, Me, Me.GetType.GetMethod("IsReportSelected"))
-            mnuItem.Shortcut = Shortcut.CtrlV
+            mnuItem.Shortcut = Shortcut.None
             mnuItemView.MenuItems.Add(mnuItem)
 
             mnuItem = New OLAPMenuitem("-", True)
