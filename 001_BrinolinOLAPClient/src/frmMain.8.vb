@@ -28,13 +28,15 @@ Partial Public Class frmMain
 #End Region
 
     Public Sub ManageDimensions()
+        Dim frmDimManager As frmDimensionManagerManager = Nothing
+        Dim rs As ADODB.Recordset = Nothing
+        Dim rs2 As ADODB.Recordset = Nothing
         Try
             ' Without an open project or a selected report there is no cube to list, so the
             ' dialog is not shown.
             If _frmProject Is Nothing Then Exit Sub
             If _frmProject.reportContainer.SelectedReport Is Nothing Then Exit Sub
             Dim isVisible As Boolean
-            Dim frmDimManager As frmDimensionManagerManager
             Dim olapInfo As OLAP.Data.OLAPData = _frmProject.reportContainer.SelectedReport.OlapDataContainer.Content.olapdata
             ' Metadata queries run on this shared connection, so it must be set before
             ' GetDimensions and GetHierarchies. It stays set for later callers.
@@ -44,10 +46,10 @@ Partial Public Class frmMain
             ' The dialog raises AddDimensions while it is still shown modally, so changes
             ' apply before ShowDialog returns.
             AddHandler frmDimManager.AddDimensions, AddressOf AddDimensions
-            Dim rs As ADODB.Recordset = Brinolin.GUI.OLAPControls.OLAPMetaData.GetDimensions(olapInfo.Server, olapInfo.Database, olapInfo.Cube, Nothing)
+            rs = Brinolin.GUI.OLAPControls.OLAPMetaData.GetDimensions(olapInfo.Server, olapInfo.Database, olapInfo.Cube, Nothing)
             While Not rs.EOF
                 Dim DimName As String = Convert.ToString(rs.Fields("DIMENSION_NAME").Value)
-                Dim rs2 As ADODB.Recordset = Brinolin.GUI.OLAPControls.OLAPMetaData.GetHierarchies(olapInfo.Server, olapInfo.Database, olapInfo.Cube, DimName)
+                rs2 = Brinolin.GUI.OLAPControls.OLAPMetaData.GetHierarchies(olapInfo.Server, olapInfo.Database, olapInfo.Cube, DimName)
                 ' Any nonzero count takes the loop, including the -1 that ADO returns when the
                 ' count is unknown; the loop itself is bounded by EOF. Only a count of 0 takes
                 ' the single-row branch.
@@ -69,6 +71,7 @@ Partial Public Class frmMain
                     Dim HierName As String = String.Empty
                     isVisible = _frmProject._DimensionManager.IsDimensionVisible(DimName, HierName)
                     frmDimManager._flxDimensionsManager.AddDimension(DimName, DimName, HierName, isVisible)
+                    rs2.Close()
                 End If
                 rs.MoveNext()
             End While
@@ -76,6 +79,12 @@ Partial Public Class frmMain
             frmDimManager.ShowDialog()
         Catch ex As Exception
             ClientHelper.HandleException(ex)
+        Finally
+            If Not rs2 Is Nothing AndAlso rs2.State = CInt(ADODB.ObjectStateEnum.adStateOpen) Then rs2.Close()
+            If Not rs Is Nothing AndAlso rs.State = CInt(ADODB.ObjectStateEnum.adStateOpen) Then rs.Close()
+            If Not frmDimManager Is Nothing Then
+                frmDimManager.Dispose()
+            End If
         End Try
     End Sub
 
@@ -328,7 +337,7 @@ Partial Public Class frmMain
                     If idxImage >= 0 Then
                         psImage = CType(_frmProject._presentationImage.Item(idxImage), PresentationImage)
                         _frmProject._presentationImage.RemoveAt(idxImage)
-                        _frmProject._presentationImage.Insert(idxTabSheets, psImage)
+                        _frmProject._presentationImage.Insert(Math.Min(idxTabSheets, _frmProject._presentationImage.Count), psImage)
                     End If
 
                 Next
@@ -458,7 +467,7 @@ Partial Public Class frmMain
                 If found Then Exit For
             Next
             If found Then Return m
-            Return m
+            Return Nothing
         Catch ex As Exception
             ' Errors are rethrown wrapped; RefreshToolbar relies on its own handler to catch
             ' them.
@@ -477,7 +486,7 @@ Partial Public Class frmMain
 
             For Each button In _tbMain.ToolBarItems
                 m = FindMenuItem(button.Text)
-                If m.GetEnabledStatus Then
+                If Not m Is Nothing AndAlso m.GetEnabledStatus Then
                     button.Enabled = True
                 Else
                     button.Enabled = False
