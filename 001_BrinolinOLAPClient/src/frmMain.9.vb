@@ -394,6 +394,7 @@ Partial Public Class frmMain
             IntelliSelectForm.MemberColor = _frmProject._DimensionManager.ColorMemberWithData
             IntelliSelectForm.MeasureFilter = _frmProject._DimensionManager.IntelliSelectMeasure
             IntelliSelectForm.ShowDialog()
+            IntelliSelectForm.Dispose()
         Catch exc As Exception
 
             ClientHelper.HandleException(exc)
