@@ -353,10 +353,10 @@ Partial Public Class frmMain
         Dim _oldvalue As Boolean
         Try
             selectedReport = _frmProject.reportContainer.SelectedReport
-            If Not selectedReport.CanUndo Then Exit Sub
             ' Remembers the linked-report setting so that the Finally block can put it back
             ' after the undo is applied.
             _oldvalue = selectedReport.OlapDataContainer.Content.UpdateLinkedReports
+            If Not selectedReport.CanUndo Then Exit Sub
             ' Linked reports are not updated while the snapshot is applied.
             selectedReport.OlapDataContainer.Content.UpdateLinkedReports = False
 
@@ -466,10 +466,10 @@ Partial Public Class frmMain
         Try
 
             selectedReport = _frmProject.reportContainer.SelectedReport
-            If Not selectedReport.CanRedo Then Exit Sub
             ' Remembers the linked-report setting so that the Finally block can put it back
             ' after the redo is applied.
             _oldvalue = selectedReport.OlapDataContainer.Content.UpdateLinkedReports
+            If Not selectedReport.CanRedo Then Exit Sub
             ' Linked reports are not updated while the snapshot is applied.
             selectedReport.OlapDataContainer.Content.UpdateLinkedReports = False
 
