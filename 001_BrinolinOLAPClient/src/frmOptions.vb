@@ -68,12 +68,13 @@ Public Class frmOptions
         Try
             ' The key is opened for writing under LocalMachine. Any failure is handled inside this
             ' method, so the OK handler still closes the form.
-            Dim reg As RegistryKey = Registry.LocalMachine.OpenSubKey(UPDATEREGPATH, True)
+            Using reg As RegistryKey = Registry.LocalMachine.OpenSubKey(UPDATEREGPATH, True)
             If Not (reg Is Nothing) Then
                 ' Writes "TRUE" or "FALSE", the only spelling GetUpdatingComponents accepts. If
                 ' the key does not exist, nothing is written and no error is raised.
                 reg.SetValue("AutoUpdate", update.ToString.ToUpper)
             End If
+            End Using
         Catch ex As Exception
             ClientHelper.HandleException(ex)
         End Try
@@ -84,7 +85,7 @@ Public Class frmOptions
     ''' </summary>
     Private Function GetUpdatingComponents() As Boolean
         Try
-            Dim reg As RegistryKey = Registry.LocalMachine.OpenSubKey(UPDATEREGPATH)
+            Using reg As RegistryKey = Registry.LocalMachine.OpenSubKey(UPDATEREGPATH)
             If Not (reg Is Nothing) Then
                 Dim val As String = reg.GetValue("AutoUpdate")
                 ' Only the exact text "TRUE" counts as on. A missing value, a missing key or any
@@ -97,6 +98,7 @@ Public Class frmOptions
             Else
                 Return False
             End If
+            End Using
         Catch ex As Exception
             ClientHelper.HandleException(ex)
         End Try
@@ -186,7 +188,7 @@ Public Class frmOptions
                     Main._frmMain._frmProject.tmrAutoSave.Enabled = False
                 End If
                 AppSettings.Autosave = chkAutoSave.Checked
-                AppSettings.AutosaveMin = Integer.Parse(numAutosave.Value)
+                If chkAutoSave.Checked Then AppSettings.AutosaveMin = Integer.Parse(numAutosave.Value)
 
                 SetUpdatingComponents(chkUpdateComponents.Checked)
                 Me.Close()
