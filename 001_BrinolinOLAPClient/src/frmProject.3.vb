@@ -74,7 +74,7 @@ Partial Public Class frmProject
             usrfrmIntelliChart.Title = "IntelliChart"
             usrfrmIntelliChart.CanResize = False
             usrfrmIntelliChart.Location = New Point(2, 2)
-            usrfrmIntelliChart.Size = New Size(pnlReports.Width - 4, pnlReports.Height - 4)
+            usrfrmIntelliChart.Size = New Size(pnlIntelliChart.Width - 4, pnlIntelliChart.Height - 4)
             usrfrmIntelliChart.Anchor = AnchorStyles.Left Or AnchorStyles.Right Or AnchorStyles.Top Or AnchorStyles.Bottom
             usrfrmIntelliChart.ReleaseEnabled = True
 
