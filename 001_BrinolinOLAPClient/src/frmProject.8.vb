@@ -117,7 +117,7 @@ Partial Public Class frmProject
 
             ElseIf sName = usrfrmSearchPanel.Name Then
 
-                pnl = pnlBrowser
+                pnl = pnlSearchPanel
                 usrfrmSearchPanel.TopLevel = False
                 pnlSearchPanel.Controls.Add(usrfrmSearchPanel)
                 pnlSearchPanel.Visible = True
@@ -348,7 +348,7 @@ Partial Public Class frmProject
                 If userformReleased Is Nothing Then Exit Sub
                 If userformReleased.GetReleased Then
 
-                    Dim br As New Drawing2D.HatchBrush(Drawing2D.HatchStyle.Percent20, Color.FromArgb(100, System.Drawing.Color.SteelBlue), System.Drawing.Color.LightSteelBlue)
+                    Using br As New Drawing2D.HatchBrush(Drawing2D.HatchStyle.Percent20, Color.FromArgb(100, System.Drawing.Color.SteelBlue), System.Drawing.Color.LightSteelBlue)
                     ' The hatch is inset 4 pixels. For example, a 200 x 100 panel gives a
                     ' rectangle at (4, 4) sized 192 x 92.
                     Dim rect As New Rectangle(4, 4, paintPanel.Width - 8, paintPanel.Height - 8)
@@ -363,6 +363,7 @@ Partial Public Class frmProject
                     gr.DrawRectangle(p, rect)
                     gr.DrawString(message, _fntDrop, Brushes.SteelBlue, x, y)
                     System.Windows.Forms.Application.DoEvents()
+                    End Using
                 End If
             End If
         Catch ex As Exception
