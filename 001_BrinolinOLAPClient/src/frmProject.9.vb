@@ -360,12 +360,16 @@ Partial Public Class frmProject
             Dim background As Image = Image.FromFile(path)
             Dim imgBackground As New Bitmap(reportContainer.Width, reportContainer.Height)
             Dim bmpBackground As New Bitmap(background)
+            background.Dispose()
             Dim gBackground As Graphics
             gBackground = Graphics.FromImage(imgBackground)
             gBackground.DrawImage(bmpBackground, reportContainer.Bounds)
+            gBackground.Dispose()
             If scale Then
+                bmpBackground.Dispose()
                 Return imgBackground
             Else
+                imgBackground.Dispose()
                 Return bmpBackground
             End If
         Catch ex As Exception
