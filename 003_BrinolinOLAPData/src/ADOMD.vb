@@ -414,7 +414,7 @@ Public Class MDXList
                 If currentSet.uniqueName = uniqueName Then
                     ' raise the MDXSetBeforeRemoved event if necessary
                     RaiseEvent MDXSetBeforeRemoved(Me, New System.EventArgs)
-                    Me.Remove(currentSet)
+                    MyBase.Remove(currentSet)
                     RaiseEvent MDXSetRemoved(Me, New MDXSetEventArgs(currentSet.Dimension, currentSet.Hierarchy))
                     Exit For
                 End If
