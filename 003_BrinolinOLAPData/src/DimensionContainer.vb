@@ -74,16 +74,18 @@ Public Class DimensionContainer
     End Sub
 
     ''' <summary>
-    ''' Orders by ascending Index for ArrayList.Sort. It never returns 0, so equal indices compare
-    ''' as 1. Index 0 against Index 2 gives -1.
+    ''' Orders by ascending Index for ArrayList.Sort. Equal indices compare
+    ''' as 0. Index 0 against Index 2 gives -1.
     ''' </summary>
     Public Function CompareTo(ByVal obj As Object) As Integer Implements System.IComparable.CompareTo
         Try
             Dim other As DimensionContainer = CType(obj, DimensionContainer)
             If other.Index > Me.Index Then
                 Return -1
-            Else
+            ElseIf other.Index < Me.Index Then
                 Return 1
+            Else
+                Return 0
             End If
 
         Catch ex As Exception
