@@ -146,7 +146,7 @@ Imports System.Runtime.Serialization
             If convertToSlicer And Not dimension = "Measures" Then
                 dimContainer.SetDimensionType(DimensionContainer.DimensionType.Slicer)
             Else
-                Remove(dimContainer)
+                MyBase.Remove(dimContainer)
             End If
             ' Starting at index + 1 leaves the vacated slot's lower neighbours alone. With Rows 0,
             ' 1 and 2 and Row 1 removed, the old 2 becomes 1.
@@ -292,7 +292,7 @@ Imports System.Runtime.Serialization
             Dim dimContainer As DimensionContainer = Me.GetDimension(dimension, hierarchy, DimensionContainer.DimensionType.Slicer)
             If Not dimContainer Is Nothing Then
                 RaiseEvent DimensionBeforeRemoved(Me, New EventArgs)
-                Remove(dimContainer)
+                MyBase.Remove(dimContainer)
                 RaiseEvent DimensionRemoved(Me, New DimensionListEventArgs(dimContainer))
             End If
         Catch ex As Exception
