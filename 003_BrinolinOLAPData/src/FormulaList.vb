@@ -196,9 +196,10 @@ Public Class FormulaList
 			' list changes.
 			RaiseEvent FormulaBeforeAdded(Me, New EventArgs)
 
-			MyBase.Add(value)
+			Dim index As Integer = MyBase.Add(value)
 
 			RaiseEvent FormulaAdded(Me, New FormulaEventArgs(value.Dimension, value.Hierarchy))
+			Return index
 		Catch ex As Exception
 			Throw New Exception(ex.Message, ex)
 		End Try
