@@ -262,7 +262,7 @@ Public Class DataLayerTests
         Assert.Equal(3.0, Convert.ToDouble(MDXBuilder.GetCount(od, "Product", "", "[Product].[All Products].Children")(0).Value))
     End Sub
 
-    ' Acceptance query 7 (the INSTR ">1" quirk kept) and 11: SearchForPropertyValues closes its connection first.
+    ' Acceptance query 7 (INSTR finds a match at any position, the first included) and 11: SearchForPropertyValues closes its connection first.
     <Fact>
     Public Sub SearchesFilterByNameAndProperty()
         Dim od As OLAPData = NewReport()
@@ -272,7 +272,7 @@ Public Class DataLayerTests
         names.AddRange(From m As XmlElement In doc.SelectNodes("//Dimension[@name='Product']//M") Select m.GetAttribute("name"))
         Assert.Equal(names.Where(Function(n) n.StartsWith("Ba")), Captions(MDXBuilder.SearchForMembers(od, "Product", "", "Ba", Constant.SearchMode.Left), 0))
         Assert.Equal(names.Where(Function(n) n.EndsWith("es")), Captions(MDXBuilder.SearchForMembers(od, "Product", "", "es", Constant.SearchMode.Right), 0))
-        Assert.Equal(names.Where(Function(n) InStr(n, "B", CompareMethod.Text) > 1), Captions(MDXBuilder.SearchForMembers(od, "Product", "", "B", Constant.SearchMode.InStr), 0))
+        Assert.Equal(names.Where(Function(n) InStr(n, "B", CompareMethod.Text) > 0), Captions(MDXBuilder.SearchForMembers(od, "Product", "", "B", Constant.SearchMode.InStr), 0))
         Assert.Equal({"Valley Foods", "Maple Corner"}, Captions(MDXBuilder.SearchForPropertyValues(od, "Store", "", "Store Name", "Store Type", "Small", Constant.SearchMode.Left), 0))
     End Sub
 

@@ -185,7 +185,7 @@ Partial Public Class MDXBuilder
                     sb.Append(") ")
                 Case SearchMode.InStr
                     sb.Append("""" + text + """")
-                    sb.Append(")>1) ")
+                    sb.Append(")>0) ")
             End Select
             sb.Append("on axis(0) FROM ")
             sb.Append("[" + od.Cube + "]")
@@ -247,7 +247,7 @@ Partial Public Class MDXBuilder
                     sb.Append(") ")
                 Case SearchMode.InStr
                     sb.Append("""" + text + """")
-                    sb.Append(")>1) ")
+                    sb.Append(")>0) ")
             End Select
             sb.Append("on axis(0) FROM ")
 
@@ -483,7 +483,7 @@ Partial Public Class MDXBuilder
                             mdxSet = [dim].MDXList.Item(0)
                             sb.Append(mdxSet.MDX & ",")
                             Exit For
-                        ElseIf namedSetCount Then
+                        ElseIf GetNamedSetMemberCount(olapData, [dim].Dimension, [dim].Hierarchy, NamedSet.NamedSetLocation.Client) <> 0 Then
                             Dim ns As String = GetNamedSetSetFirstMember(olapData, [dim].Dimension, [dim].Hierarchy)
                             sb.Append(ns & ",")
                         End If
@@ -573,6 +573,9 @@ Partial Public Class MDXBuilder
                 If ns.Dimension = dimension And ns.Hierarchy = hierarchy And ns.Location = location Then
                     cs = GetNamedSetCellSet(ns.Name, od)
                     count += cs.Axes(0).Positions.Count
+                    Dim nsConn As ADODB.Connection = CType(cs.ActiveConnection, ADODB.Connection)
+                    cs.Close()
+                    nsConn.Close()
                 End If
             Next
             Return count
@@ -1125,6 +1128,9 @@ Partial Public Class MDXBuilder
                     End If
                 End If
             Next
+            If IsEven(intNumberOFSingleQuots) = False Then
+                text = text.Insert(0, "'")
+            End If
             Return text
         Catch ex As Exception
             Throw New Exception(ex.Message, ex)
@@ -1228,14 +1234,18 @@ Partial Public Class MDXBuilder
 
     Public Shared Function GETNETADO(ByVal server As String, ByVal database As String, ByVal cube As String, ByVal mdx As String) As DataSet
         Try
-            Dim _conn As OleDbConnection = New OleDbConnection("Provider=MSOLAP.2;Integrated Security=SSPI;Persist Security Info=False;Data Source=localhost;Initial Catalog=FoodMart 2000;Client Cache Size=25;Auto Synch Period=10000")
+            Dim _conn As OleDbConnection = New OleDbConnection("Provider=MSOLAP.2;Integrated Security=SSPI;Persist Security Info=False;Data Source=" & server & ";Initial Catalog=" & database & ";Client Cache Size=25;Auto Synch Period=10000")
             Dim _cmd As OleDbCommand = New OleDbCommand(mdx, _conn)
             Dim _oledb As OleDbDataAdapter = New OleDbDataAdapter(_cmd)
             Dim _dataset As DataSet = New DataSet
             _cmd.Connection = _conn
             _cmd.CommandText = mdx
             _conn.Open()
-            _oledb.Fill(_dataset)
+            Try
+                _oledb.Fill(_dataset)
+            Finally
+                _conn.Close()
+            End Try
             Return _dataset
         Catch ex As Exception
             Throw New Exception(ex.Message, ex)
@@ -1326,11 +1336,13 @@ Partial Public Class MDXBuilder
                 If olapdata.NamedSetList.Count <> 0 Then
                     Dim namedSet As namedSet
                     For Each namedSet In olapdata.NamedSetList
-                        If sb.ToString.IndexOf("WITH") < 0 Then
-                            sb.Append("WITH ")
+                        If namedSet.Location = NamedSet.NamedSetLocation.Client Then
+                            If sb.ToString.IndexOf("WITH") < 0 Then
+                                sb.Append("WITH ")
+                            End If
+                            sb.Append(" SET [" + namedSet.Name + "] AS '")
+                            sb.Append("{" + AdjustSingleQuot(namedSet.MDX) + "}' ")
                         End If
-                        sb.Append(" SET [" + namedSet.Name + "] AS '")
-                        sb.Append("{" + namedSet.MDX + "}' ")
                     Next
                 End If
                 Dim pc As String
