@@ -21,13 +21,14 @@ Public Class Serializer
             'Create a new XmlSerializer object to serialize the OLAPData object.
             Dim Serializer As New System.Xml.Serialization.XmlSerializer(GetType(OLAPData))
             ' StreamWriter creates the file, or overwrites an existing one, and writes UTF-8 text.
-            Dim writer As TextWriter = New StreamWriter(ReportPath)
+            Using writer As TextWriter = New StreamWriter(ReportPath)
 
             'Serialize the OLAPData object into the file at ReportPath.
             'You must have write permission to the directory otherwise an
             'exception will be thrown.
             Serializer.Serialize(writer, olapData)
             writer.Close()
+            End Using
 
         Catch ex As Exception
             ' Every failure reaches the caller as a plain System.Exception with the same message.
@@ -54,13 +55,14 @@ Public Class Serializer
             Dim Serializer As New System.Xml.Serialization.XmlSerializer(GetType(OLAPData))
 
             'Open the file and read values from it.
-            Dim readFile As New System.IO.FileStream(fileName, System.IO.FileMode.Open)
+            Using readFile As New System.IO.FileStream(fileName, System.IO.FileMode.Open)
             ' A missing file throws when the FileStream opens, and XML that does not fit OLAPData
             ' throws here. Both reach the caller wrapped as below.
             Dim result As OLAPData = CType(Serializer.Deserialize(readFile), OLAPData)
             readFile.Close()
 
             Return (result)
+            End Using
 
         Catch ex As Exception
             Throw New System.Exception(ex.Message, ex)
