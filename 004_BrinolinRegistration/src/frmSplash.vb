@@ -48,7 +48,9 @@ Public Class frmSplash
                 iY = Me.Height - Me.prgbarUpdate.Height - 4 - fontHeight
 
                 sText = "Updating " & Me.prgbarUpdate.Value.ToString & " components of " & Me.prgbarUpdate.Maximum & "."
-                gr.DrawString(sText, New Font(Me.Font.Name, Me.Font.Size - 2, FontStyle.Regular), Brushes.Black, iX, iY)
+                Using smallFont As New Font(Me.Font.Name, Me.Font.Size - 2, FontStyle.Regular)
+                    gr.DrawString(sText, smallFont, Brushes.Black, iX, iY)
+                End Using
             End If
         Catch ex As Exception
 
