@@ -669,7 +669,7 @@ Public Class ContainerArranger
 
             selectedControl = container.GetCtrlFromProperty(container, type, "Selected", True)
 
-            MoveItems(container, itm_BaseControl, itemMove, Before, type)
+            MoveItems(container, itm_BaseControl, selectedControl, Before, type)
 
         Catch ex As Exception
             Throw New Exception(ex.Message, ex)
