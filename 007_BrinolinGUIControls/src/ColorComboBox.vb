@@ -64,7 +64,9 @@ Public Class ColorComboBox
             ' and the text starts at X+18.
             e.Graphics.FillRectangle(_SolidBrush, e.Bounds.X + 2, e.Bounds.Y + 2, e.Bounds.Height - 4, e.Bounds.Height - 4)
             _SolidBrush.Color = Color.Black
-            e.Graphics.DrawString(item, New Font("Arial", 8, FontStyle.Regular), _SolidBrush, e.Bounds.X + e.Bounds.Height + 2, e.Bounds.Y + 1)
+            Using itemFont As New Font("Arial", 8, FontStyle.Regular)
+                e.Graphics.DrawString(item, itemFont, _SolidBrush, e.Bounds.X + e.Bounds.Height + 2, e.Bounds.Y + 1)
+            End Using
 
         Catch ex As Exception
 
