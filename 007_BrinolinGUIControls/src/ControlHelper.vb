@@ -14,6 +14,8 @@ Public Class ControlHelper
             Return form.txtName.Text
         Catch ex As Exception
             Throw New ApplicationException(ex.Message, ex)
+        Finally
+            If form IsNot Nothing Then form.Dispose()
         End Try
 
     End Function
@@ -28,6 +30,8 @@ Public Class ControlHelper
             Return form.txtName.Text
         Catch ex As Exception
             Throw New ApplicationException(ex.Message, ex)
+        Finally
+            If form IsNot Nothing Then form.Dispose()
         End Try
     End Function
 
@@ -44,6 +48,8 @@ Public Class ControlHelper
 
         Catch ex As Exception
             Throw New ApplicationException(ex.Message, ex)
+        Finally
+            If form IsNot Nothing Then form.Dispose()
         End Try
     End Function
 
