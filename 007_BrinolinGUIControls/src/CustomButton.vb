@@ -57,10 +57,11 @@ Public Class CustomButton
                 b = New SolidBrush(Color.Snow)
             End If
             e.Graphics.FillRectangle(b, e.ClipRectangle)
+            b.Dispose()
 
             ' Text centred from its measured size. With a width of 75 and a text width of 35,
             ' it starts at x = 20.
-            e.Graphics.DrawString(Me.Text, Me.Font, New SolidBrush(Color.Black), (Me.Width - e.Graphics.MeasureString(Me.Text, Me.Font).Width) / 2, (Me.Height - e.Graphics.MeasureString(Me.Text, Me.Font).Height) / 2)
+            e.Graphics.DrawString(Me.Text, Me.Font, Brushes.Black, (Me.Width - e.Graphics.MeasureString(Me.Text, Me.Font).Width) / 2, (Me.Height - e.Graphics.MeasureString(Me.Text, Me.Font).Height) / 2)
             ' Width-1 and Height-1 keep the right and bottom lines inside the client area.
             e.Graphics.DrawRectangle(Pens.SteelBlue, New Rectangle(0, 0, Me.Width - 1, Me.Height - 1))
         Catch ex As Exception
@@ -72,20 +73,24 @@ Public Class CustomButton
     ''' Invalidate forces a repaint so the colour follows the flag at once.
     ''' </summary>
     Protected Overrides Sub OnGotFocus(ByVal e As System.EventArgs)
+        MyBase.OnGotFocus(e)
         _bGotFocus = True
         Me.Invalidate()
     End Sub
 
     Protected Overrides Sub OnLostFocus(ByVal e As System.EventArgs)
+        MyBase.OnLostFocus(e)
         _bGotFocus = False
         Me.Invalidate()
     End Sub
     Protected Overrides Sub OnMouseEnter(ByVal eventargs As System.EventArgs)
+        MyBase.OnMouseEnter(eventargs)
         _bGotFocus = True
         Me.Invalidate()
     End Sub
 
     Protected Overrides Sub OnMouseLeave(ByVal eventargs As System.EventArgs)
+        MyBase.OnMouseLeave(eventargs)
         _bGotFocus = False
         Me.Invalidate()
     End Sub
