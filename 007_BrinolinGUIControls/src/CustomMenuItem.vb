@@ -66,6 +66,10 @@ Public Class CustomMenuItem : Inherits MenuItem
             _sMethod = method
             _instance = instance
             _instanceEnabled = instanceEnabled
+            _sMethodEnabled = methodEnabled
+            If instanceEnabled IsNot Nothing AndAlso methodEnabled IsNot Nothing Then
+                _MethodInfoEnabled = instanceEnabled.GetType().GetMethod(methodEnabled)
+            End If
             SetMethod(method)
             Initialize()
         Catch e As Exception
@@ -315,7 +319,7 @@ Public Class CustomMenuItem : Inherits MenuItem
                     e.Graphics.FillRectangle(myBrush, e.Bounds.Left, e.Bounds.Top, 16, e.Bounds.Height)
                     myBrush.Color = Color.LightSteelBlue
                     e.Graphics.FillRectangle(myGradientBrush, e.Bounds.Left + 1, e.Bounds.Top, e.Bounds.Width - 2, e.Bounds.Height)
-                    e.Graphics.DrawRectangle(New Pen(SystemColors.Highlight), e.Bounds.Left + 1, e.Bounds.Top, e.Bounds.Width - 2, e.Bounds.Height - 1)
+                    e.Graphics.DrawRectangle(SystemPens.Highlight, e.Bounds.Left + 1, e.Bounds.Top, e.Bounds.Width - 2, e.Bounds.Height - 1)
                 Else
                     myBrush.Color = Color.White
                     e.Graphics.FillRectangle(myBrush, e.Bounds.Left, e.Bounds.Top, e.Bounds.Width, e.Bounds.Height)
@@ -324,9 +328,10 @@ Public Class CustomMenuItem : Inherits MenuItem
                     myBrush.Color = Color.Black
                 End If
             ElseIf _bIsHeader Then
+                myGradientBrush.Dispose()
                 myGradientBrush = New System.Drawing.Drawing2D.LinearGradientBrush(New RectangleF(e.Bounds.X, e.Bounds.Y, e.Bounds.Width, e.Bounds.Height), Color.GhostWhite, Color.White, Drawing2D.LinearGradientMode.Horizontal)
                 e.Graphics.FillRectangle(myGradientBrush, e.Bounds.Left + 1, e.Bounds.Top, e.Bounds.Width - 2, e.Bounds.Height)
-                e.Graphics.DrawRectangle(New Pen(Color.LightGray), e.Bounds.Left + 1, e.Bounds.Top, e.Bounds.Width - 2, e.Bounds.Height - 1)
+                e.Graphics.DrawRectangle(Pens.LightGray, e.Bounds.Left + 1, e.Bounds.Top, e.Bounds.Width - 2, e.Bounds.Height - 1)
             End If
 
             myBrush.Color = Color.Black
@@ -352,7 +357,7 @@ Public Class CustomMenuItem : Inherits MenuItem
                     e.Graphics.DrawString(sShortCut, _oFont, myBrush, iShortCutX, iShortCutY)
                 End If
             Else
-                e.Graphics.DrawLine(New Pen(Color.Gray, 1), e.Bounds.Left + e.Bounds.Height + 20, e.Bounds.Top + 2, e.Bounds.Width - e.Bounds.Height + 1, e.Bounds.Top + 2)
+                e.Graphics.DrawLine(Pens.Gray, e.Bounds.Left + e.Bounds.Height + 20, e.Bounds.Top + 2, e.Bounds.Width - e.Bounds.Height + 1, e.Bounds.Top + 2)
             End If
             e.Graphics.SmoothingMode = Drawing2D.SmoothingMode.AntiAlias
             If _image IsNot Nothing Then
@@ -404,6 +409,8 @@ Public Class CustomMenuItem : Inherits MenuItem
 			' item partly drawn.
 			ClientHelper.HandleException(ex)
 		Finally
+			If myBrush IsNot Nothing Then myBrush.Dispose()
+			If myGradientBrush IsNot Nothing Then myGradientBrush.Dispose()
 		End Try
 	End Sub
 
@@ -434,7 +441,9 @@ Public Class CustomMenuItem : Inherits MenuItem
 		Try
 			' Measured with Arial 10 while drawing uses Arial 8. Three spaces separate the text
 			' from the shortcut.
-			size = e.Graphics.MeasureString(CType(MyBase.Text & IIf(Me.Shortcut <> Shortcut.None And Me.Text <> "-", "   " & Me.GetShortcutText, String.Empty), String), New Font("Arial", 10))
+			Using measureFont As New Font("Arial", 10)
+				size = e.Graphics.MeasureString(CType(MyBase.Text & IIf(Me.Shortcut <> Shortcut.None And Me.Text <> "-", "   " & Me.GetShortcutText, String.Empty), String), measureFont)
+			End Using
 			If _bDrawRightImage Then
 				If _image IsNot Nothing Then
 					' Width is the text plus a 20-pixel margin, plus the image width and 2 when
@@ -602,12 +611,14 @@ Public Class CustomMenuItemAttribute : Inherits Attribute
 
     Public Function CompareTo(ByVal obj As Object) As Integer Implements System.IComparable.CompareTo
         Try
-            ' Sorts by Index ascending. Equal indexes return -1, so 0 is never returned. obj is
+            ' Sorts by Index ascending. Equal indexes return 0. obj is
             ' read late-bound, and an object without an index member throws a wrapped exception.
             If obj.index < _iIndex Then
                 Return 1
-            Else
+            ElseIf obj.index > _iIndex Then
                 Return -1
+            Else
+                Return 0
             End If
         Catch exception As Exception
             Throw New Exception(exception.Message, exception)
