@@ -89,10 +89,10 @@ Public Class CustomToolBar
             SetStyle(ControlStyles.AllPaintingInWmPaint, True)
             SetStyle(ControlStyles.DoubleBuffer, True)
 
-            ButtonSize = New Size(_iButtonHeight, _iButtonHeight)
             _ToolBarItems = New CustomToolBarItems()
             _bShowText = False
             _iButtonHeight = 35
+            ButtonSize = New Size(_iButtonHeight, _iButtonHeight)
 
             _cmbHelp = New System.Windows.Forms.ComboBox()
             _cmbHelp.Width = 200
@@ -308,6 +308,8 @@ Public Class CustomToolBar
             Else
                 e.Graphics.FillRectangle(myGradientBrush, rctButton)
             End If
+            brush.Dispose()
+            myGradientBrush.Dispose()
 
             ' A 6 px band at the top fades from white to the system control colour, and a 10
             ' px band at the bottom fades back to white. Both are drawn over the background in
@@ -315,10 +317,12 @@ Public Class CustomToolBar
             rctButton = New RectangleF(0, 0, Me.Width, 6)
             myGradientBrush = New Drawing2D.LinearGradientBrush(rctButton, Color.White, SystemColors.Control, Drawing2D.LinearGradientMode.Vertical)
             e.Graphics.FillRectangle(myGradientBrush, rctButton)
+            myGradientBrush.Dispose()
 
             rctButton = New RectangleF(0, Me.Height - 10, Me.Width, 10)
             myGradientBrush = New Drawing2D.LinearGradientBrush(rctButton, SystemColors.Control, Color.White, Drawing2D.LinearGradientMode.Vertical)
             e.Graphics.FillRectangle(myGradientBrush, rctButton)
+            myGradientBrush.Dispose()
 
         Catch ex As Exception
             HandleException(ex)
@@ -347,7 +351,9 @@ Public Class CustomToolBar
         Dim width As Int32
         Try
             ' Measured with the toolbar's Font, not the combo box's own font.
-            width = CType(_cmbHelp.CreateGraphics.MeasureString(_cmbHelp.Text, Me.Font).Width, Int32) + 20
+            Using g As Graphics = _cmbHelp.CreateGraphics()
+                width = CType(g.MeasureString(_cmbHelp.Text, Me.Font).Width, Int32) + 20
+            End Using
             If width < 200 Then
                 width = 200
             End If
