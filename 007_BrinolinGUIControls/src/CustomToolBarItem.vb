@@ -91,7 +91,9 @@ Public Class CustomToolBarItem
             End If
 
             Me.BackColor = Color.Transparent
-            e.Graphics.FillRectangle(New SolidBrush(BackColor), rctButton)
+            Using brushBack As New SolidBrush(BackColor)
+                e.Graphics.FillRectangle(brushBack, rctButton)
+            End Using
             rctButton = New RectangleF(0, 0, Me.Width, Me.Height)
 
             Dim path As New Drawing2D.GraphicsPath
@@ -126,6 +128,8 @@ Public Class CustomToolBarItem
 
             ' Fill it and draw it to screen.
             e.Graphics.FillEllipse(pthGradientBrush, rctButton)
+            pthGradientBrush.Dispose()
+            path.Dispose()
 
             If Me.Enabled Then
                 If _bMouseEnter Then
@@ -146,7 +150,9 @@ Public Class CustomToolBarItem
             ' Drawn after the image so a disabled button dims the image as well (alpha 120 of
             ' 255).
             If Not Me.Enabled Then
-                e.Graphics.FillEllipse(New SolidBrush(Color.FromArgb(120, Color.Gainsboro)), rctButton)
+                Using brushDim As New SolidBrush(Color.FromArgb(120, Color.Gainsboro))
+                    e.Graphics.FillEllipse(brushDim, rctButton)
+                End Using
             End If
 
             ' The label is cut with ".." to fit the item width.
@@ -156,8 +162,11 @@ Public Class CustomToolBarItem
             Dim y As Int32 = Me.Height - (e.Graphics.MeasureString(str, Font).Height) - 2
 
             If _ToolBar.ShowText Then
-                e.Graphics.DrawString(str, Font, New SolidBrush(_ToolBar.TextColor), x, y)
+                Using brushLabel As New SolidBrush(_ToolBar.TextColor)
+                    e.Graphics.DrawString(str, Font, brushLabel, x, y)
+                End Using
             End If
+            brushText.Dispose()
 
         Catch ex As Exception
             HandleException(ex)
