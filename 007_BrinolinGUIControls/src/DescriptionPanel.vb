@@ -84,6 +84,9 @@ Public Class DescriptionPanel
         Catch ex As Exception
             HandleException(ex)
         Finally
+            If shadowBrush IsNot Nothing Then shadowBrush.Dispose()
+            If gBackgroundFont IsNot Nothing Then gBackgroundFont.Dispose()
+            If gPath IsNot Nothing Then gPath.Dispose()
 
         End Try
 
