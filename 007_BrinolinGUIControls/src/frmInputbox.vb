@@ -11,7 +11,7 @@ Partial Public Class frmInputbox
             ''set labels etc
             Me.lblMessage.Text = message
             Me.DescriptionPanel1.Description = description
-            Me.Text = "Claudia 2005"
+            Me.Text = title
 
         Catch ex As Exception
 
@@ -32,7 +32,7 @@ Partial Public Class frmInputbox
             ''set labels etc
             Me.lblMessage.Text = message
             Me.DescriptionPanel1.Description = description
-            Me.Text = "Claudia 2005"
+            Me.Text = title
             Me.txtName.Text = initValue
 
         Catch ex As Exception
