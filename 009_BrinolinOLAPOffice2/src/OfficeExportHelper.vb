@@ -59,8 +59,8 @@ Public Class OfficeExportHelper
     End Sub
 
     Private Shared Sub ExportToExcel(ByVal exportList As OfficeExportList)
+        Dim objExcel As Excel._Application = Nothing
         Try
-            Dim objExcel As Excel._Application
             Try
                 ' If Excel cannot be created, the user sees a message and the method returns
                 ' without an error.
@@ -99,6 +99,10 @@ Public Class OfficeExportHelper
             ' Excel is shown only after all data is written.
             objExcel.Visible = True
         Catch ex As Exception
+            If objExcel IsNot Nothing AndAlso Not objExcel.Visible Then
+                objExcel.DisplayAlerts = False
+                objExcel.Quit()
+            End If
             Throw New Exception(ex.Message, ex)
         End Try
 

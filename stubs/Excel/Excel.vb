@@ -12,6 +12,12 @@ Imports System.Runtime.InteropServices
 Public Class _Application
     Private _visible As Boolean
     Public ReadOnly Property Workbooks As New Workbooks
+    Public Property DisplayAlerts As Boolean = True
+
+    ' Ends the application: its workbooks are closed without saving.
+    Public Sub Quit()
+        Workbooks.Items.Clear()
+    End Sub
 
     Public Property Visible As Boolean
         Get
