@@ -28,9 +28,9 @@ Public Class OfficeExportList
             ' The match is on the exact type, so subclasses are dropped as well. Any other
             ' type is ignored without an error, and Nothing throws.
             If value.GetType Is GetType(ExcelExport) Then
-                MyBase.Add(value)
+                Return MyBase.Add(value)
             ElseIf value.GetType Is GetType(PowerpointExport) Then
-                MyBase.Add(value)
+                Return MyBase.Add(value)
             End If
         Catch ex As Exception
             Throw New Exception(ex.Message, ex)
@@ -130,6 +130,8 @@ Public Class OfficeExportList
         Try
             If obj.NamedExport < NamedExport Then
                 Return 1
+            ElseIf obj.NamedExport = NamedExport Then
+                Return 0
             Else
                 Return -1
             End If
