@@ -83,12 +83,13 @@ Public Class PowerpointHelper
     End Sub
 
     Public Shared Sub ExportPresentationImages(ByVal powerpointFile As String, ByVal imagePath As String)
+        Dim PowerPointApp As PowerPoint.Application = Nothing
+        Dim presentation As PowerPoint.Presentation = Nothing
         Try
             ' Switches the thread to en-US for the PowerPoint calls. The Finally block restores
             ' the saved culture, also after the Exit Sub below and after any exception.
             SetCulture()
             '	open the presentation
-            Dim PowerPointApp As PowerPoint.Application
             Try
                 PowerPointApp = New PowerPoint.ApplicationClass
 
@@ -101,7 +102,7 @@ Public Class PowerpointHelper
 
             PowerPointApp.Activate()
             ' Opened for editing, not read-only.
-            PowerPointApp.Presentations.Open(powerpointFile, [ReadOnly]:=Office.MsoTriState.msoFalse)
+            presentation = PowerPointApp.Presentations.Open(powerpointFile, [ReadOnly]:=Office.MsoTriState.msoFalse)
             ' The first matching case wins. Matching is case-sensitive, so a path ending in ".PNG"
             ' falls to Case Else and is written as JPEG.
             Select Case True
@@ -110,6 +111,7 @@ Public Class PowerpointHelper
                 Case imagePath.EndsWith("gif")
                     PowerPointApp.ActivePresentation.SaveAs(imagePath, PowerPoint.PpSaveAsFileType.ppSaveAsGIF, Office.MsoTriState.msoFalse)
                 Case imagePath.EndsWith("emf")
+                    PowerPointApp.ActivePresentation.SaveAs(imagePath, PowerPoint.PpSaveAsFileType.ppSaveAsEMF, Office.MsoTriState.msoFalse)
                 Case imagePath.EndsWith("bmp")
                     PowerPointApp.ActivePresentation.SaveAs(imagePath, PowerPoint.PpSaveAsFileType.ppSaveAsBMP, Office.MsoTriState.msoFalse)
                 Case imagePath.EndsWith("png")
@@ -121,6 +123,8 @@ Public Class PowerpointHelper
         Catch ex As Exception
             Throw New Exception(ex.Message, ex)
         Finally
+            If presentation IsNot Nothing Then presentation.Close()
+            If PowerPointApp IsNot Nothing AndAlso PowerPointApp.Presentations.Count = 0 Then PowerPointApp.Quit()
             ResetCulture()
         End Try
     End Sub

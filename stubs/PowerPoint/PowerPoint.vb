@@ -13,6 +13,7 @@ Public Enum PpSaveAsFileType
     ppSaveAsJPG = 17
     ppSaveAsPNG = 18
     ppSaveAsBMP = 19
+    ppSaveAsEMF = 23
 End Enum
 
 Public Enum PpSlideLayout
@@ -39,6 +40,11 @@ Public Class _Application
     ' There is no window to bring to the front.
     Public Sub Activate()
     End Sub
+
+    Public Sub Quit()
+        _presentations.Items.Clear()
+        _presentations.Active = Nothing
+    End Sub
 End Class
 
 Public Class Application
@@ -51,14 +57,23 @@ End Class
 
 Public Class Presentations
     Friend Active As _Presentation
+    Friend ReadOnly Items As New List(Of _Presentation)
 
-    Public Function Add(Optional WithWindow As MsoTriState = MsoTriState.msoTrue) As _Presentation
-        Active = New _Presentation
-        Return Active
+    Public ReadOnly Property Count As Integer
+        Get
+            Return Items.Count
+        End Get
+    End Property
+
+    Public Function Add(Optional WithWindow As MsoTriState = MsoTriState.msoTrue) As Presentation
+        Dim presentation As New Presentation(Me)
+        Active = presentation
+        Items.Add(presentation)
+        Return presentation
     End Function
 
-    Public Function Open(FileName As String, Optional [ReadOnly] As MsoTriState = MsoTriState.msoFalse, Optional Untitled As MsoTriState = MsoTriState.msoFalse, Optional WithWindow As MsoTriState = MsoTriState.msoTrue) As _Presentation
-        Dim presentation As New _Presentation
+    Public Function Open(FileName As String, Optional [ReadOnly] As MsoTriState = MsoTriState.msoFalse, Optional Untitled As MsoTriState = MsoTriState.msoFalse, Optional WithWindow As MsoTriState = MsoTriState.msoTrue) As Presentation
+        Dim presentation As New Presentation(Me)
         For Each line As String In File.ReadAllLines(FileName)
             Dim f() As String = line.Split(ControlChars.Tab)
             If f(0) = "slide" Then
@@ -75,12 +90,24 @@ Public Class Presentations
             End If
         Next
         Active = presentation
+        Items.Add(presentation)
         Return presentation
     End Function
 End Class
 
 Public Class _Presentation
+    Private ReadOnly _owner As Presentations
+
+    Friend Sub New(owner As Presentations)
+        _owner = owner
+    End Sub
+
     Public ReadOnly Property Slides As New Slides
+
+    Public Sub Close()
+        _owner.Items.Remove(Me)
+        If _owner.Active Is Me Then _owner.Active = _owner.Items.LastOrDefault()
+    End Sub
 
     Public Sub SaveAs(FileName As String, Optional FileFormat As PpSaveAsFileType = PpSaveAsFileType.ppSaveAsPresentation, Optional EmbedTrueTypeFonts As MsoTriState = MsoTriState.msoFalse)
         If FileFormat = PpSaveAsFileType.ppSaveAsPresentation Then
@@ -101,14 +128,37 @@ Public Class _Presentation
             Case PpSaveAsFileType.ppSaveAsGIF : format = ImageFormat.Gif : extension = ".gif"
             Case PpSaveAsFileType.ppSaveAsBMP : format = ImageFormat.Bmp : extension = ".bmp"
             Case PpSaveAsFileType.ppSaveAsPNG : format = ImageFormat.Png : extension = ".png"
+            Case PpSaveAsFileType.ppSaveAsEMF : format = ImageFormat.Emf : extension = ".emf"
         End Select
         Dim folder As String = Path.Combine(Path.GetDirectoryName(Path.GetFullPath(FileName)), Path.GetFileNameWithoutExtension(FileName))
         Directory.CreateDirectory(folder)
         For i As Integer = 1 To Slides.Count
             Using image As Bitmap = Slides.Item(i).Render()
-                image.Save(Path.Combine(folder, "Slide" & i & extension), format)
+                If format Is ImageFormat.Emf Then
+                    ' GDI+ has no metafile encoder: the slide is drawn into a recorded metafile.
+                    Using rg As Graphics = Graphics.FromImage(image)
+                        Dim hdc As IntPtr = rg.GetHdc()
+                        Try
+                            Using mf As New Metafile(Path.Combine(folder, "Slide" & i & extension), hdc, New Rectangle(Point.Empty, image.Size), MetafileFrameUnit.Pixel, EmfType.EmfPlusDual), g As Graphics = Graphics.FromImage(mf)
+                                g.DrawImageUnscaled(image, 0, 0)
+                            End Using
+                        Finally
+                            rg.ReleaseHdc(hdc)
+                        End Try
+                    End Using
+                Else
+                    image.Save(Path.Combine(folder, "Slide" & i & extension), format)
+                End If
             End Using
         Next
+    End Sub
+End Class
+
+Public Class Presentation
+    Inherits _Presentation
+
+    Friend Sub New(owner As Presentations)
+        MyBase.New(owner)
     End Sub
 End Class
 
