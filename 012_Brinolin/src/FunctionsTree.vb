@@ -48,7 +48,7 @@ Public Class FunctionsTree
 
 
         Catch ex As Exception
-
+            ClientHelper.HandleException(ex)
         End Try
 
     End Sub
@@ -214,7 +214,7 @@ Public Class FunctionsTree
             End If
             ' Indent is (level - 1) * 13 plus a 30 px margin, so w is 17 for the root, 30 for a
             ' category, 43 for a name and 56 for a syntax row.
-            Dim bGradBrush As New LinearGradientBrush(e.Bounds, Color.DarkKhaki, Color.DarkKhaki, LinearGradientMode.Horizontal)
+            Using bGradBrush As New LinearGradientBrush(e.Bounds, Color.DarkKhaki, Color.DarkKhaki, LinearGradientMode.Horizontal)
 
             ' Calc indent level * 13
             Level = (Me.Rows(e.Row).Node.Level - 1) * 13
@@ -228,6 +228,7 @@ Public Class FunctionsTree
             Else
                 e.Graphics.FillRectangle(Brushes.White, e.Bounds)
             End If
+            End Using
 
             ' Draw node bitmaps
             If e.Row <> Me.Rows.Count - 1 Then
