@@ -218,6 +218,9 @@ Namespace GUI.OLAPControls.Axes
 
             Catch Excep As System.Exception
                 ClientHelper.HandleException(Excep)
+            Finally
+                If myBlackPen IsNot Nothing Then myBlackPen.Dispose()
+                myFont.Dispose()
             End Try
         End Sub
         Protected Overrides Sub OnMouseMove(ByVal e As System.Windows.Forms.MouseEventArgs)
