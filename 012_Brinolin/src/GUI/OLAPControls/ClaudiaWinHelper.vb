@@ -70,8 +70,10 @@ Public Class ClaudiaWinHelper
             Dim grad1 As Drawing2D.LinearGradientBrush
             grad1 = New Drawing2D.LinearGradientBrush(rect, Color.SteelBlue, Color.LightSteelBlue, LinearGradientMode.Horizontal)
             e.Graphics.FillRectangle(grad1, rect)
+            grad1.Dispose()
             e.Graphics.SmoothingMode = SmoothingMode.HighQuality
             e.Graphics.DrawString(txt, font, Brushes.White, 4, ptY)
+            font.Dispose()
             ' Height - 1 is the last visible row; drawing at Height would be clipped.
             e.Graphics.DrawLine(Pens.Gray, 0, pnlText.Height - 1, pnlText.Width, pnlText.Height - 1)
 
@@ -86,11 +88,15 @@ Public Class ClaudiaWinHelper
             gr.SmoothingMode = SmoothingMode.HighQuality
             Dim rec As RectangleF
             rec = New RectangleF(4, y, 16, 16)
-            gr.FillEllipse(New SolidBrush(Color.FromArgb(200, Color.White.R, Color.White.G, Color.White.B)), rec)
+            Using br As New SolidBrush(Color.FromArgb(200, Color.White.R, Color.White.G, Color.White.B))
+                gr.FillEllipse(br, rec)
+            End Using
 
             ' A 10-pixel circle offset by 3 sits centred in the 16-pixel one: (16 - 10) / 2 = 3.
             rec = New RectangleF(7, y + 3, 10, 10)
-            gr.FillEllipse(New SolidBrush(Color.LightGray), rec)
+            Using br As New SolidBrush(Color.LightGray)
+                gr.FillEllipse(br, rec)
+            End Using
 
             rec = New RectangleF(4, y, 16, 16)
             gr.DrawEllipse(Pens.Gray, rec)
@@ -116,11 +122,15 @@ Public Class ClaudiaWinHelper
             Dim grad1 As Drawing2D.LinearGradientBrush
             grad1 = New Drawing2D.LinearGradientBrush(rect, Color.LightGray, Color.Beige, LinearGradientMode.Horizontal)
             e.Graphics.FillRectangle(grad1, rect)
+            grad1.Dispose()
+            font.Dispose()
 
             ' A gray line, a 2-pixel beige line and another gray line form a groove at y 170,
             ' below the last link, which ends at 140.
             e.Graphics.DrawLine(Pens.Gray, 0, startY, pnlMain.Width, startY)
-            e.Graphics.DrawLine(New Pen(Color.Beige, 2), 0, startY + 1, pnlMain.Width, startY + 1)
+            Using pn As New Pen(Color.Beige, 2)
+                e.Graphics.DrawLine(pn, 0, startY + 1, pnlMain.Width, startY + 1)
+            End Using
             e.Graphics.DrawLine(Pens.Gray, 0, startY + 3, pnlMain.Width, startY + 3)
 
             ' These y values equal the Top of the four link labels set in the designer (64, 84,
