@@ -609,6 +609,9 @@ Public Class ColorSlider
                 gr.DrawLine(pn, _rectF.X + 6, GetPosOnScale(A), _rectF.X + _rectF.Width - 6, GetPosOnScale(A))
                 gr.DrawString(A.ToString(sFormat), Font, sb, _rectF.X - 2 - gr.MeasureString(A.ToString(sFormat), Font).Width, GetPosOnScale(A) - gr.MeasureString(A.ToString(sFormat), Font).Height / 2)
             Next
+            sb.Dispose()
+            pn.Dispose()
+            br.Dispose()
         Catch ex As Exception
             Throw New Exception(ex.Message, ex)
         End Try
@@ -695,6 +698,7 @@ Public Class ColorSlider
             Rf = New RectangleF(0, 0, Me.Width, Me.Height)
             Dim br As LinearGradientBrush = New LinearGradientBrush(Rf, Color.LightGray, Color.White, LinearGradientMode.ForwardDiagonal)
             e.Graphics.FillRectangle(br, Rf)
+            br.Dispose()
             LocateColorSelectors()
             DrawSlider(e.Graphics)
         Catch ex As Exception
@@ -842,6 +846,7 @@ Public Class ColorSlider
     ''' no ValueChanged is raised.
     ''' </summary>
     Protected Overrides Sub OnSizeChanged(ByVal e As System.EventArgs)
+        MyBase.OnSizeChanged(e)
         Try
             If _bCtrlsAdded Then
                 CreateScaleRectangle()
@@ -866,6 +871,7 @@ Public Class ColorSlider
     End Sub
 
     Protected Overrides Sub OnMouseDown(ByVal e As System.Windows.Forms.MouseEventArgs)
+        MyBase.OnMouseDown(e)
         Try
             Focus()
         Catch ex As Exception
