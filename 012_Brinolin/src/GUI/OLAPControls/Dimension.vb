@@ -131,6 +131,7 @@ Namespace GUI.OLAPControls
                 End If
 
                 e.Graphics.FillRectangle(bg, r)
+                bg.Dispose()
 
                 'DRAW BOX
                 e.Graphics.DrawRectangle(Pens.Black, 0, 0, CInt(Me.Width - 1), CInt(Me.Height - 1))
@@ -138,6 +139,7 @@ Namespace GUI.OLAPControls
                 'DRAW TEXT
                 r = New RectangleF(nMargin, nTop, Me.Width - 15, Me.Height)
                 e.Graphics.DrawString(strText, Me.Font, Brushes.Black, r, stringFormat)
+                stringFormat.Dispose()
 
 
                 'DRAW X
@@ -350,7 +352,7 @@ Namespace GUI.OLAPControls
                     End If
 
                     ' Locate the parent where the mouse is
-                    If (CType(Me.GetLayoutManager, Control).Bounds.Contains(CType(Me.GetLayoutManager, Control).PointToClient(Control.MousePosition))) Then
+                    If (CType(Me.GetLayoutManager, Control).ClientRectangle.Contains(CType(Me.GetLayoutManager, Control).PointToClient(Control.MousePosition))) Then
 
                         Dim parent As Object
                         Dim index As Integer
