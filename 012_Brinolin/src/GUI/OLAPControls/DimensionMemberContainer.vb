@@ -157,6 +157,8 @@ Public Class DimensionMemberContainer
 
 			'Finally fill the rectangle That represent the titlebar
 			oGraphics.FillRectangle(oGradientBrush, 0, 0, Convert.ToInt32(pnlTitleBar.Width), Convert.ToInt32(pnlTitleBar.Height))
+			oGradientBrush.Dispose()
+			oGraphicsPath.Dispose()
 
 			'Draw the text in titlebar
 			DrawTitleText(oGraphics)
@@ -221,7 +223,7 @@ Public Class DimensionMemberContainer
 			Dim iTextLeft As Int16
 			Dim iTextTop As Int16
 			Dim oRectF As RectangleF
-			Dim oFormat As New StringFormat
+			Dim oFormat As StringFormat
 
 			iTextLeft = 2
 			iTextTop = 1
@@ -255,6 +257,8 @@ Public Class DimensionMemberContainer
 				' sign.
 				oRectF = New RectangleF(iTextLeft, iTextTop, pnlTitleBar.Width - 13, pnlTitleBar.Height)
 				oGraphics.DrawString(text, f, Brushes.White, oRectF, oFormat)
+				f.Dispose()
+				oFormat.Dispose()
 
 			Catch ex As Exception
 				Throw New Exception(ex.Message, ex)
@@ -285,6 +289,7 @@ Public Class DimensionMemberContainer
 			' values to stay visible.
 			oGraphics.DrawLine(oDarkPen, Me.Width - 1, 0, Me.Width - 1, Me.Height)
 			oGraphics.DrawLine(oDarkPen, 0, Me.Height - 1, Me.Width, Me.Height - 1)
+			oDarkPen.Dispose()
 
 		Catch ex As Exception
 			Throw New Exception(ex.Message, ex)
@@ -358,7 +363,7 @@ Public Class DimensionMemberContainer
 					If _bCtrlKeyDown Then
 						For Each dimContainer As DimensionMemberContainer In _container.GetDimensions
 							If Me.Cursor Is Cursors.SizeWE Then
-								iNewSize = New Drawing.Size(e.X, Me.Height)
+								iNewSize = New Drawing.Size(e.X, dimContainer.Height)
 							End If
 
 							If iNewSize.Width < 60 Then
@@ -369,7 +374,7 @@ Public Class DimensionMemberContainer
 							End If
 
 							If bAllowed Then
-								Me.Size = iNewSize
+								dimContainer.Size = iNewSize
 							End If
 							dimContainer._bMaximized = True
 						Next
@@ -416,7 +421,7 @@ Public Class DimensionMemberContainer
 				RaiseEvent DimensionMoving(Me, New DimensionMovingEventArgs(Me))
 
 
-				If _container.Bounds.Contains(_container.PointToClient(Control.MousePosition)) Then
+				If _container.ClientRectangle.Contains(_container.PointToClient(Control.MousePosition)) Then
 
 					Dim p As Point = _container.PointToClient(Control.MousePosition)
 
@@ -603,10 +608,11 @@ Public Class DimensionMemberContainer
 				'CHANGE THE DISPLAY MODE FROM MAXIMIZED AND MINIMIZED STATE
 				'--------------------------------------
 				If _bCtrlKeyDown Then
+					Dim bNewState As Boolean = Not Maximized
 					For Each dimContainer As DimensionMemberContainer In _container.GetDimensions
 						' Every container gets the opposite of this control's state, so mixed
 						' states end up the same.
-						dimContainer.Maximized = Not Maximized
+						dimContainer.Maximized = bNewState
 					Next
 				Else
 					Maximized = Not Maximized
@@ -1044,7 +1050,6 @@ Public Class DimensionMemberContainer
             'Update the flexgrids amount of rows
             SetRows()
             scrollToRow = GetMemberCellSet(True).Axes(0).Positions.Count
-            scrollToRow += _namedSetList.GetRows(_container.OLAPData)
             scrollToRow += _searchResultList.GetRow(searchResult)
             MemberGrid.TopRow = scrollToRow
         Catch ex As Exception
@@ -1148,8 +1153,8 @@ Public Class DimensionMemberContainer
                     memberCount += 1
                     selectedMember = CType(item, ADOMD.Member)
                     uniqueName = selectedMember.UniqueName
+                    oMemberSet.Append(uniqueName & ",")
                 End If
-                oMemberSet.Append(uniqueName & ",")
             End If
         Next
 
