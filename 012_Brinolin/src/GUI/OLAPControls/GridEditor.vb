@@ -53,7 +53,7 @@ Friend Class GridEditor
     ''' </summary>
     Private Sub GetEditorLocation(ByVal text As String, ByRef r1 As Integer, ByRef r2 As Integer, ByRef c1 As Integer, ByRef c2 As Integer)
         Try
-            Dim g As System.Drawing.Graphics = Me.CreateGraphics
+            Using g As System.Drawing.Graphics = Me.CreateGraphics
             Dim rect As Rectangle
             Dim bExist As Boolean = False
 
@@ -89,6 +89,7 @@ Friend Class GridEditor
             Dim i2 As Integer = Convert.ToInt32(Decimal.Truncate(r22))
             i2 += 1
             r2 = r1 + i2 - 1
+            End Using
         Catch ex As Exception
 
         End Try
@@ -278,7 +279,9 @@ next_:
                 End If
             End If
 
+            Dim ir2Old As Integer = Me._ir2
             GetEditorLocation(Me.Text, _ir1, _ir2, _ic1, _ic2)
+            Me._ir2 = ir2Old
 
 
             If _ir1 <> Me._ir1 _
@@ -324,7 +327,7 @@ next_:
 
             If Me.Width < Me._iWidth Then
                 ' Width is an Integer, so d is rounded on each step and can overshoot.
-                Me.Width += d
+                Me.Width += Math.Max(1D, d)
             End If
 
             If Me.Height >= Me._iHeight And _
