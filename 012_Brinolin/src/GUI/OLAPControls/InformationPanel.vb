@@ -42,10 +42,11 @@ Public Class InformationPanel
             lblDB.Left = picDB.Left + picDB.Width
             lblDB.Text = database
             w = g.MeasureString(cube, lblDB.Font).Width
-            lblCube.Width = w + 400
+            lblCube.Width = w + 8
             picCube.Left = picDB.Left + lblDB.Width + 12
             lblCube.Left = picCube.Left + picCube.Width
             lblCube.Text = cube
+            g.Dispose()
         Catch ex As Exception
             Brinolin.GUI.Controls.ClientHelper.HandleException(ex)
         End Try
