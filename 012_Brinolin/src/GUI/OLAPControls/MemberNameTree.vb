@@ -113,6 +113,9 @@ Namespace GUI.OLAPControls
 
                     e.Graphics.FillRectangle(Brushes.White, e.Bounds)
                 End If
+                oLocalPen.Dispose()
+                oPen.Dispose()
+                oBrush.Dispose()
 
 
                 ' draw the text:
@@ -138,7 +141,7 @@ Namespace GUI.OLAPControls
             Try
                 Return IsolatedStorageHelper.GetFile(IsolatedStorageHelper.FileType.MemberNames)
             Catch ex As Exception
-                HandleException(ex)
+                Throw New Exception(ex.Message, ex)
             End Try
         End Function
 
