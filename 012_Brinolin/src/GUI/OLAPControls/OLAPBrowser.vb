@@ -206,6 +206,8 @@ Namespace GUI.OLAPControls
                nodeServer.FirstNode.Expand()
             End If
 
+            _bConnected = True
+
             ' raise event
             RaiseEvent AfterConnectingServer(Me, New OLAPBrowserEventArgs(conn.Server, conn.Provider))
 
@@ -1169,12 +1171,12 @@ Namespace GUI.OLAPControls
 
             End Select
 
-            ' perform some presentation logics
-            Me.ResumeLayout(True)
-
          Catch ex As System.Exception
             Throw New Exception(ex.Message, ex)
          Finally
+            ' perform some presentation logics
+            Me.ResumeLayout(True)
+
             '
             ' close the recordset
             If Not rs Is Nothing Then
@@ -1193,6 +1195,7 @@ Namespace GUI.OLAPControls
       ''' Any mouse release ends a dimension drag. Expand and collapse end it as well.
       ''' </summary>
       Protected Overloads Overrides Sub OnMouseUp(ByVal e As System.Windows.Forms.MouseEventArgs)
+         MyBase.OnMouseUp(e)
 
          RaiseEvent DimensionDraggedEnd(Me, New System.EventArgs)
 
