@@ -1268,12 +1268,12 @@ Namespace GUI.OLAPControls
                     ' Release builds turn it back on in Finally.
                     Me.DrawFormulaText = False
                     sFileName = dlgSaveFile.FileName
-                    ' The format is chosen from the last three letters of the file name, not from
-                    ' the selected filter.
-                    Select Case sFileName.Substring(sFileName.Length - 3).ToUpper
+                    ' The format is chosen from the extension of the file name, not from the
+                    ' selected filter.
+                    Select Case IO.Path.GetExtension(sFileName).TrimStart("."c).ToUpper
                         Case "GIF"
                             Me.SaveAsImage(sFileName, Dundas.Charting.WinControl.ChartImageFormat.Gif)
-                        Case "JPG"
+                        Case "JPG", "JPEG"
                             Me.SaveAsImage(sFileName, Dundas.Charting.WinControl.ChartImageFormat.Jpeg)
                         Case "BMP"
                             Me.SaveAsImage(sFileName, Dundas.Charting.WinControl.ChartImageFormat.Bmp)
@@ -1343,6 +1343,7 @@ Namespace GUI.OLAPControls
 #End If
 
                 Dim bSerieType As Boolean = True
+                Dim target As Dundas.Charting.WinControl.Series = series
                 ' Bar types and column types cannot share a chart. The message and early exit only
                 ' happen when suppress is False; with suppress True the check never blocks.
                 Select Case chartType
@@ -1368,7 +1369,7 @@ Namespace GUI.OLAPControls
                             End Select
                         Next
                 End Select
-                series.Type = chartType
+                target.Type = chartType
                 Me._seriesChartType = chartType
 #If Not debug Then
             Catch exc As Exception
@@ -1698,7 +1699,9 @@ Namespace GUI.OLAPControls
             Catch exc As Exception
                 ClientHelper.HandleException(exc)
             Finally
-                Me.Cursor = Cursors.Default
+                If Me.Cursor Is Cursors.WaitCursor Then
+                    Me.Cursor = Cursors.Default
+                End If
             End Try
 #End If
         End Sub
@@ -1914,12 +1917,17 @@ Namespace GUI.OLAPControls
                             ' aligned for GetChartSumRectangleIndex and SetChartSumStyle.
                             _chartSumRectangles.Add(rs)
                             If sum <> 0 Then
-                                e.ChartGraphics.FillRectangle(New SolidBrush(cs.BackColor), rs)
-                                e.ChartGraphics.DrawRectangle(New Pen(cs.BorderColor), rs.X, rs.Y, rs.Width, rs.Height)
-                                Dim stringFormat As New System.Drawing.StringFormat
-                                stringFormat.LineAlignment = System.Drawing.StringAlignment.Center
-                                stringFormat.Alignment = System.Drawing.StringAlignment.Center
-                                e.ChartGraphics.DrawString(s, cs.Font, System.Drawing.Brushes.Black, rs, stringFormat)
+                                Using br As New SolidBrush(cs.BackColor)
+                                    e.ChartGraphics.FillRectangle(br, rs)
+                                End Using
+                                Using pn As New Pen(cs.BorderColor)
+                                    e.ChartGraphics.DrawRectangle(pn, rs.X, rs.Y, rs.Width, rs.Height)
+                                End Using
+                                Using stringFormat As New System.Drawing.StringFormat
+                                    stringFormat.LineAlignment = System.Drawing.StringAlignment.Center
+                                    stringFormat.Alignment = System.Drawing.StringAlignment.Center
+                                    e.ChartGraphics.DrawString(s, cs.Font, System.Drawing.Brushes.Black, rs, stringFormat)
+                                End Using
 
                             End If
                             sum = 0
@@ -1929,7 +1937,9 @@ Namespace GUI.OLAPControls
                 If _olapData.DirtyFlag Then
                     ' A faint tint with alpha 12 covers the whole control while the data is out of
                     ' date. The next retrieval clears DirtyFlag and removes it.
-                    e.ChartGraphics.FillRectangle(New System.Drawing.SolidBrush(System.Drawing.Color.FromArgb(12, System.Drawing.SystemColors.InactiveCaption)), New System.Drawing.RectangleF(0, 0, Me.Width, Me.Height))
+                    Using tint As New System.Drawing.SolidBrush(System.Drawing.Color.FromArgb(12, System.Drawing.SystemColors.InactiveCaption))
+                        e.ChartGraphics.FillRectangle(tint, New System.Drawing.RectangleF(0, 0, Me.Width, Me.Height))
+                    End Using
                 End If
 #If Not debug Then
             Catch exc As Exception
@@ -2175,10 +2185,14 @@ Namespace GUI.OLAPControls
 
                     ' The prompt area is measured from the text offset at (4, 10) plus a 2-pixel
                     ' margin. A click on the axis scroll bar there does not open the editor.
-                    If e.X < 4 + Me.CreateGraphics.MeasureString("Click here to create formula.", Me.Font).Width + 2 And e.Y < 10 + Me.CreateGraphics.MeasureString("Click here to create formula.", Me.Font).Height + 2 Then
+                    Dim promptSize As SizeF
+                    Using g As Graphics = Me.CreateGraphics
+                        promptSize = g.MeasureString("Click here to create formula.", Me.Font)
+                    End Using
+                    If e.X < 4 + promptSize.Width + 2 And e.Y < 10 + promptSize.Height + 2 Then
                         If ht.Object Is Nothing And DrawFormulaText Then
                             Me._formulaEditor.StartEdit()
-                        ElseIf Not ht.Object.GetType Is GetType(Dundas.Charting.WinControl.AxisScrollBar) And DrawFormulaText Then
+                        ElseIf ht.Object IsNot Nothing AndAlso Not ht.Object.GetType Is GetType(Dundas.Charting.WinControl.AxisScrollBar) And DrawFormulaText Then
                             Me._formulaEditor.StartEdit()
                         End If
                     ElseIf ht.PointIndex < 0 Then
