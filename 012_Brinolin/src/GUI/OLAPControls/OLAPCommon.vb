@@ -25,9 +25,9 @@ Public Class OLAPMetaData
 		HTML = 2
 		STATEMENT = 4
 		DATASET = 8
-		ROWSET = 10
-		COMMANDLINE = 20
-		PROPRIETARY = 40
+		ROWSET = &H10
+		COMMANDLINE = &H20
+		PROPRIETARY = &H40
 	End Enum
 	Public Enum ACTION_COORDINATE As Integer
 		CUBE = 1
@@ -100,7 +100,7 @@ Public Class OLAPMetaData
 			objTmp(4) = Nothing
 			rs = conn.OpenSchema(ADODB.SchemaEnum.adSchemaHierarchies, objTmp)
 			' Only the first row's name is returned. An empty string means no hierarchy matched.
-			If (rs.RecordCount > 0) Then
+			If Not rs.EOF Then
 				Return Convert.ToString(rs.Fields("HIERARCHY_NAME").Value)
 			Else
 				Return String.Empty
