@@ -233,8 +233,9 @@ Public Class OLAPFilterSlider
     End Property
     Public Sub SetOptions()
         Try
-            Dim frmOptions As New frmOLAPSlider(Me)
-            frmOptions.ShowDialog()
+            Using frmOptions As New frmOLAPSlider(Me)
+                frmOptions.ShowDialog()
+            End Using
         Catch ex As Exception
             Throw New System.ApplicationException(ex.Message, ex)
         End Try
@@ -283,8 +284,8 @@ Public Class OLAPFilterSlider
         Try
             SetOptions()
         Catch ex As Exception
-            ' An error from the options dialog is not rethrown; listeners get Changed instead.
-            RaiseEvent Changed(Me, New System.EventArgs)
+            ' An error from the options dialog is not rethrown; it is handed to ClientHelper.
+            Brinolin.GUI.Controls.ClientHelper.HandleException(ex)
         End Try
     End Sub
 
