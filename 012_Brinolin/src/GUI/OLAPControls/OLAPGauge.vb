@@ -159,22 +159,22 @@ Partial Public Class OLAPGauge : Inherits GaugeContainer
                     Else
                         ' Each bound moves outward by 110% of itself. A minimum of 10 and a
                         ' maximum of 50 give a scale from -1 to 105.
-                        s.Minimum = GetMinValue() - GetMinValue() * 1.1
-                        s.Maximum = GetMaxValue() + GetMaxValue() * 1.1
+                        s.Minimum = GetMinValue() - Math.Abs(GetMinValue()) * 1.1
+                        s.Maximum = GetMaxValue() + Math.Abs(GetMaxValue()) * 1.1
                     End If
                 ElseIf Not Double.IsNaN(value) Then
                     If GetMaxValue() = Double.MinValue Then
                         ' With no maximum or minimum recorded, the value itself is the base. A
                         ' value of 20 gives a scale from -2 to 42.
-                        s.Maximum = value + value * 1.1
+                        s.Maximum = value + Math.Abs(value) * 1.1
                     Else
-                        s.Maximum = GetMaxValue() + GetMaxValue() * 1.1
+                        s.Maximum = GetMaxValue() + Math.Abs(GetMaxValue()) * 1.1
                     End If
 
                     If GetMinValue() = Double.MaxValue Then
-                        s.Minimum = value - value * 1.1
+                        s.Minimum = value - Math.Abs(value) * 1.1
                     Else
-                        s.Minimum = GetMinValue() - GetMinValue() * 1.1
+                        s.Minimum = GetMinValue() - Math.Abs(GetMinValue()) * 1.1
                     End If
                 Else
                     ' A NaN value falls back to the fixed -100 to 100 scale.
@@ -219,20 +219,20 @@ Partial Public Class OLAPGauge : Inherits GaugeContainer
                         s.Minimum = -100
                         s.Maximum = 100
                     Else
-                        s.Minimum = GetMinValue() - GetMinValue() * 1.1
-                        s.Maximum = GetMaxValue() + GetMaxValue() * 1.1
+                        s.Minimum = GetMinValue() - Math.Abs(GetMinValue()) * 1.1
+                        s.Maximum = GetMaxValue() + Math.Abs(GetMaxValue()) * 1.1
                     End If
                 ElseIf Not Double.IsNaN(value) Then
                     If GetMaxValue() = Double.MinValue Then
-                        s.Maximum = value + value * 1.1
+                        s.Maximum = value + Math.Abs(value) * 1.1
                     Else
-                        s.Maximum = GetMaxValue() + GetMaxValue() * 1.1
+                        s.Maximum = GetMaxValue() + Math.Abs(GetMaxValue()) * 1.1
                     End If
 
                     If GetMinValue() = Double.MaxValue Then
-                        s.Minimum = value - value * 1.1
+                        s.Minimum = value - Math.Abs(value) * 1.1
                     Else
-                        s.Minimum = GetMinValue() - GetMinValue() * 1.1
+                        s.Minimum = GetMinValue() - Math.Abs(GetMinValue()) * 1.1
                     End If
                 Else
                     s.Minimum = -100
@@ -528,6 +528,10 @@ Partial Public Class OLAPGauge : Inherits GaugeContainer
             _bUpdateLinkedReports = True
             _bScaleCustomMinMax = False
             _iGaugeOptionTabpage = CType(0, Byte)
+            If Not _info Is Nothing Then
+                Controls.Remove(_info)
+                _info.Dispose()
+            End If
             _info = New Information("Retrieving Data...")
             Controls.Add(_info)
             _info.Visible = False
@@ -759,7 +763,9 @@ Partial Public Class OLAPGauge : Inherits GaugeContainer
         If _od.DirtyFlag Then
             ' An alpha of 20 out of 255 lays a faint InactiveCaption tint over the whole control
             ' while the data is out of date.
-            e.Graphics.FillRectangle(New SolidBrush(Color.FromArgb(20, SystemColors.InactiveCaption)), New RectangleF(0, 0, Width, Height))
+            Using br As New SolidBrush(Color.FromArgb(20, SystemColors.InactiveCaption))
+                e.Graphics.FillRectangle(br, New RectangleF(0, 0, Width, Height))
+            End Using
         End If
     End Sub
 
@@ -802,7 +808,7 @@ Partial Public Class OLAPGauge : Inherits GaugeContainer
                     If gauge2.Selected = True And Not gauge2 Is gauge1 Then
                         gauge2.Selected = False
                         MyBase.AutoLayout = True
-                        gauge1.ZOrder = 0
+                        gauge2.ZOrder = 0
                     End If
                 Next
                 If Not gauge1.Selected Then
