@@ -20,6 +20,25 @@ Namespace ADODB
         adSchemaSets = 43
     End Enum
 
+    Public Enum ObjectStateEnum
+        adStateClosed = 0
+        adStateOpen = 1
+    End Enum
+
+    Public Enum CursorLocationEnum
+        adUseServer = 2
+        adUseClient = 3
+    End Enum
+
+    Public Enum CursorTypeEnum
+        adOpenForwardOnly = 0
+        adOpenStatic = 3
+    End Enum
+
+    Public Enum LockTypeEnum
+        adLockReadOnly = 1
+    End Enum
+
     Public Class Connection
         Public Property ConnectionString As String = ""
         Public Property ConnectionTimeout As Integer = 15
@@ -170,6 +189,19 @@ Namespace ADODB
         Friend Sub New(ByVal cols As String(), ByVal rows As List(Of Object()))
             Me.Cols = cols
             Me.Rows = rows
+            _open = True
+        End Sub
+
+        Public Property CursorLocation As CursorLocationEnum = CursorLocationEnum.adUseServer
+
+        ''' <summary>Runs a Command (or a statement on the given connection) and takes over its rows.</summary>
+        Public Sub Open(Optional ByVal Source As Object = Nothing, Optional ByVal ActiveConnection As Object = Nothing, Optional ByVal CursorType As CursorTypeEnum = CursorTypeEnum.adOpenForwardOnly, Optional ByVal LockType As LockTypeEnum = LockTypeEnum.adLockReadOnly, Optional ByVal Options As Integer = -1)
+            Dim cmd As Command = TryCast(Source, Command)
+            If cmd Is Nothing Then cmd = New Command With {.CommandText = CStr(Source), .ActiveConnection = ActiveConnection}
+            Dim rs As Recordset = cmd.Execute()
+            Cols = rs.Cols
+            Rows = rs.Rows
+            Pos = 0
             _open = True
         End Sub
 

@@ -540,6 +540,9 @@ Namespace GUI.OLAPControls
                     er = MessageBox.Show("You cannot paste data now since you have not enabled write-back." & ControlChars.CrLf & ControlChars.CrLf & "Do you want to enable write-back?", "Claudia 2005", MessageBoxButtons.YesNo, MessageBoxIcon.Information)
                     If er = DialogResult.Yes Then
                         BeginWriteback()
+                        If Not _bBeginWriteback Then
+                            Exit Sub
+                        End If
                     Else
                         Exit Sub
                     End If
@@ -965,8 +968,9 @@ Namespace GUI.OLAPControls
 
         Public Sub SaveAsImage(ByVal file As String)
             Try
-                Dim image As Image = Me.CreateImage()
-                image.Save(file)
+                Using image As Image = Me.CreateImage()
+                    image.Save(file)
+                End Using
             Catch e As Exception
                 Throw New Exception(e.Message, e)
             End Try
@@ -2394,6 +2398,7 @@ Namespace GUI.OLAPControls
                 _frmFormatting = New frmFormatting(Me)
                 _frmFormatting.ShowDialog()
             Catch e As Exception
+                ClientHelper.HandleException(e)
             End Try
         End Sub
 
@@ -2643,15 +2648,17 @@ Namespace GUI.OLAPControls
 
                             ' A drilled-down member drills up. An undrilled member with children
                             ' drills down. A leaf does nothing.
-                            If oMember.DrilledDown Then
-                                DrillUp(oDimContainer.Dimension, oDimContainer.Hierarchy, oMember.Caption, oMember.UniqueName, oMember.LevelDepth)
-                            ElseIf Not oMember.DrilledDown And Not oMember.ChildCount = 0 Then
-                                DrillDown(oDimContainer.Dimension, oDimContainer.Hierarchy, oMember.Caption, oMember.UniqueName, oMember.LevelDepth, oMember.ChildCount)
-                            End If
-
-                            If _bCtrlPressed Then
-                                _olapData.Expand = bExpand
-                            End If
+                            Try
+                                If oMember.DrilledDown Then
+                                    DrillUp(oDimContainer.Dimension, oDimContainer.Hierarchy, oMember.Caption, oMember.UniqueName, oMember.LevelDepth)
+                                ElseIf Not oMember.DrilledDown And Not oMember.ChildCount = 0 Then
+                                    DrillDown(oDimContainer.Dimension, oDimContainer.Hierarchy, oMember.Caption, oMember.UniqueName, oMember.LevelDepth, oMember.ChildCount)
+                                End If
+                            Finally
+                                If _bCtrlPressed Then
+                                    _olapData.Expand = bExpand
+                                End If
+                            End Try
 
                         End If
                     End If
@@ -2795,7 +2802,7 @@ Namespace GUI.OLAPControls
                     ' replacing it. The Exists test keeps a right click from toggling an already
                     ' selected member off.
                     _bCtrlPressed = True
-                    Dim oMember As Member = GetMember(Me.Row(), Me.Col())
+                    Dim oMember As Member = GetMember(iRow, iCol)
                     If Not oMember Is Nothing Then
                         If Not _selectedMembers.Exists(oMember.UniqueName) Then
                             Me.AddSelectedMember(oDimContainer, iRow, iCol)
@@ -2932,7 +2939,9 @@ Namespace GUI.OLAPControls
             Try
                 If e.KeyCode = Keys.ControlKey Then
                     _bCtrlPressed = True
+                End If
 
+                If e.Control Then
                     If e.KeyCode = Keys.C Then
                         Me.Copy()
                     End If
@@ -3419,7 +3428,8 @@ Namespace GUI.OLAPControls
                 oConnection.Open()
                 oCommand.CommandText = sTuple.ToString
                 oCommand.ActiveConnection = oConnection
-                oRecordSet = oCommand.Execute()
+                oRecordSet.CursorLocation = ADODB.CursorLocationEnum.adUseClient
+                oRecordSet.Open(oCommand, , ADODB.CursorTypeEnum.adOpenStatic, ADODB.LockTypeEnum.adLockReadOnly)
 
                 If oRecordSet.RecordCount > 0 Then
                     ' The form is created once and reused until it is closed, at which point
@@ -3459,6 +3469,12 @@ Namespace GUI.OLAPControls
                 ' Errors are shown to the user, not rethrown.
                 MessageBox.Show(e.Message, "Claudia 2005", MessageBoxButtons.OK, MessageBoxIcon.Information)
             Finally
+                If Not oRecordSet Is Nothing AndAlso oRecordSet.State <> ADODB.ObjectStateEnum.adStateClosed Then
+                    oRecordSet.Close()
+                End If
+                If oConnection.State <> ADODB.ObjectStateEnum.adStateClosed Then
+                    oConnection.Close()
+                End If
                 Me.Cursor = Cursors.Default
             End Try
 
@@ -3854,7 +3870,7 @@ Namespace GUI.OLAPControls
                                 Next
 
                                 If bGoodToGo Then
-                                    _selectedMembers.Add(New SelectedMember(oDimContainer.Dimension, oDimContainer.Hierarchy, oMember.Caption, oMember.UniqueName, oMember.LevelDepth, i, iRow, oMember.ChildCount))
+                                    _selectedMembers.Add(New SelectedMember(oDimContainer.Dimension, oDimContainer.Hierarchy, oMember.Caption, oMember.UniqueName, oMember.LevelDepth, iRow, i, oMember.ChildCount))
                                     oMembers.Add(sValue)
                                     sb.Append(sValue)
                                     sb.Append(",")
@@ -3884,7 +3900,7 @@ Namespace GUI.OLAPControls
                                 Next
 
                                 If bGoodToGo Then
-                                    _selectedMembers.Add(New SelectedMember(oDimContainer.Dimension, oDimContainer.Hierarchy, oMember.Caption, oMember.UniqueName, oMember.LevelDepth, i, iRow, oMember.ChildCount))
+                                    _selectedMembers.Add(New SelectedMember(oDimContainer.Dimension, oDimContainer.Hierarchy, oMember.Caption, oMember.UniqueName, oMember.LevelDepth, iRow, i, oMember.ChildCount))
                                     oMembers.Add(sValue)
                                     sb.Append(sValue)
                                     sb.Append(",")
@@ -3926,7 +3942,7 @@ Namespace GUI.OLAPControls
                                 Next
 
                                 If bGoodToGo Then
-                                    _selectedMembers.Add(New SelectedMember(oDimContainer.Dimension, oDimContainer.Hierarchy, oMember.Caption, oMember.UniqueName, oMember.LevelDepth, iCol, i, oMember.ChildCount))
+                                    _selectedMembers.Add(New SelectedMember(oDimContainer.Dimension, oDimContainer.Hierarchy, oMember.Caption, oMember.UniqueName, oMember.LevelDepth, i, iCol, oMember.ChildCount))
                                     oMembers.Add(sValue)
                                     sb.Append(sValue)
                                     sb.Append(",")
@@ -3955,7 +3971,7 @@ Namespace GUI.OLAPControls
                                     Next
 
                                     If bGoodToGo Then
-                                        _selectedMembers.Add(New SelectedMember(oDimContainer.Dimension, oDimContainer.Hierarchy, oMember.Caption, oMember.UniqueName, oMember.LevelDepth, iCol, i, oMember.ChildCount))
+                                        _selectedMembers.Add(New SelectedMember(oDimContainer.Dimension, oDimContainer.Hierarchy, oMember.Caption, oMember.UniqueName, oMember.LevelDepth, i, iCol, oMember.ChildCount))
                                         oMembers.Add(sValue)
                                         sb.Append(sValue)
                                         sb.Append(",")
