@@ -159,7 +159,9 @@ Namespace GUI.OLAPControls
                 For iY = y To Math.Min(y + lineCount, _iYMaxPos)
                     s = GetValue(iY, x, al, bold)
                     If bold Then
-                        sz = gr.MeasureString(s, New Font(_fnt.Name, _fnt.Size, FontStyle.Bold))
+                        Using fntBold As New Font(_fnt.Name, _fnt.Size, FontStyle.Bold)
+                            sz = gr.MeasureString(s, fntBold)
+                        End Using
                         dblWidth = sz.Width
                     Else
                         sz = gr.MeasureString(s, _fnt)
@@ -217,6 +219,11 @@ Namespace GUI.OLAPControls
         ''' margin.
         ''' </summary>
         Private Sub PrintingDocument_PrintPage(ByVal sender As Object, ByVal e As PrintPageEventArgs) Handles Me.PrintPage
+            Dim brBlack As SolidBrush = Nothing
+            Dim fntHead As Font = Nothing
+            Dim fntHeadLine As Font = Nothing
+            Dim ms As MemoryStream = Nothing
+            Dim img As Image = Nothing
             Try
                 Dim al As Alignment
                 Dim bold As Boolean
@@ -228,14 +235,9 @@ Namespace GUI.OLAPControls
                 Dim yStart As Single = 0
                 Dim yAfterHead As Single
                 Dim lastItem As Integer = 0
-                Dim brBlack As SolidBrush
                 Dim dimension As OLAP.Data.DimensionContainer
-                Dim fntHead As Font
-                Dim fntHeadLine As Font
                 Dim lineCount As Integer = 0
                 Dim hasMorePages As Boolean = False
-                Dim ms As MemoryStream
-                Dim img As Image
                 Dim strSlicerText As String
                 Dim strSlicer As String
                 Dim strData As String
@@ -503,6 +505,12 @@ Namespace GUI.OLAPControls
 
             Catch ex As Exception
                 Throw New Exception(ex.Message, ex)
+            Finally
+                If Not img Is Nothing Then img.Dispose()
+                If Not ms Is Nothing Then ms.Dispose()
+                If Not fntHeadLine Is Nothing Then fntHeadLine.Dispose()
+                If Not fntHead Is Nothing Then fntHead.Dispose()
+                If Not brBlack Is Nothing Then brBlack.Dispose()
             End Try
         End Sub
         ''' <summary>
