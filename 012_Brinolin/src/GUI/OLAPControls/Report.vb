@@ -416,15 +416,15 @@ Namespace GUI.OLAPControls
 				Dim oSize As Integer
 
 				oGraphics.Clear(Color.Gainsboro)
-				oGraphics.DrawLine(New Pen(Color.White), 0, 0, 0, Me.Height)
-				oGraphics.DrawLine(New Pen(Color.White), 0, 0, Me.Width, 0)
+				oGraphics.DrawLine(Pens.White, 0, 0, 0, Me.Height)
+				oGraphics.DrawLine(Pens.White, 0, 0, Me.Width, 0)
 				' The last visible pixel is at size minus 1. White top and left edges with black
 				' right and bottom edges give the raised look. With Width 296 the right line is at
 				' X 295.
 				oSize = Me.Width - 1
-				oGraphics.DrawLine(New Pen(Color.Black), oSize, 0, oSize, Me.Height)
+				oGraphics.DrawLine(Pens.Black, oSize, 0, oSize, Me.Height)
 				oSize = Me.Height - 1
-				oGraphics.DrawLine(New Pen(Color.Black), 0, oSize, Me.Width, oSize)
+				oGraphics.DrawLine(Pens.Black, 0, oSize, Me.Width, oSize)
 
 			Catch ex As Exception
 				Throw New Exception(ex.Message, ex)
@@ -441,20 +441,19 @@ Namespace GUI.OLAPControls
 						_dblHeightInPercent = CDbl(Me.Height) / CDbl(_container.Height)
 						_dblWidthInPercent = CDbl(Me.Width) / CDbl(_container.Width)
 
-						' Pointer coordinates are relative to the top-left corner, so e.Y and e.X
-						' on release give the dragged height and width. The axis that was not
-						' dragged keeps its current size.
+						' The restore size is the size accepted during the drag. The axis that
+						' was not dragged keeps its current size.
 						If Me.Cursor Is Cursors.SizeNS Then
-							_iRestoreHeight = e.Y
+							_iRestoreHeight = Me.Height
 							_iRestoreWidth = Me.Width
 						Else
 							If Me.Cursor Is Cursors.SizeWE Then
 								_iRestoreHeight = Me.Height
-								_iRestoreWidth = e.X
+								_iRestoreWidth = Me.Width
 							Else
 								If Me.Cursor Is Cursors.SizeNWSE Then
-									_iRestoreHeight = e.Y
-									_iRestoreWidth = e.X
+									_iRestoreHeight = Me.Height
+									_iRestoreWidth = Me.Width
 								End If
 							End If
 						End If
@@ -717,18 +716,12 @@ Namespace GUI.OLAPControls
 								If oReport.Bounds.Contains(_container.PointToClient(Control.MousePosition)) Then
 									iNewPosition = _container.Reports.IndexOf(oReport)
 									' Moving forward lands after the target, and moving backward
-									' lands at the target's index, so before it. The +1 makes up
-									' for the shift caused by removing this report first.
-									If iCurentPosition < iNewPosition Then
-										iNewPosition = iNewPosition + 1
-
-									End If
+									' lands at the target's index, so before it. Removing this
+									' report first shifts a later target down by one, so its old
+									' index already lies after it.
 									_container.Reports.Remove(Me)
-									' After Remove the list is one shorter, so an index of Count +
-									' 1 means the target was last and this report goes after it.
-									' Insert would otherwise get an index past the end. Example:
-									' with four reports, dragging index 1 over index 3 gives 4,
-									' the list drops to three, and Add appends.
+									' After Remove the list is one shorter. An index of Count + 1
+									' would be past the end, so Add appends in that case.
 									If iNewPosition = _container.Reports.Count + 1 Then
 										_container.Reports.Add(Me)
 									Else
