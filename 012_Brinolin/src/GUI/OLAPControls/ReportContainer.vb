@@ -429,6 +429,7 @@ Public Class ReportContainer
             If Not dlg Is Nothing Then
                 dlg.Focus()
                 dlg.Refresh()
+                dlg.Dispose()
             End If
         End Try
     End Function
@@ -499,6 +500,8 @@ Public Class ReportContainer
                 rpt.RestoreHeight = _rectReport.Height
                 rpt.RestoreWidth = _rectReport.Width
 
+                _rectReport.Height = 0 'hide rectangle
+
                 'Refresh is not sufficient to cleanup the rectangle (anomalies!)
                 Me.Invalidate(False)
 
@@ -530,7 +533,9 @@ Public Class ReportContainer
 
             Throw New Exception(ex.Message, ex)
         Finally
-            rpt.pnlTitleBar.Refresh()
+            If Not rpt Is Nothing Then
+                rpt.pnlTitleBar.Refresh()
+            End If
         End Try
     End Function
 
@@ -783,6 +788,7 @@ Public Class ReportContainer
                 RaiseEvent ReportBeforeDeleted(rpt, New ReportEventArgs(_reportActive, _reportActive.OlapDataContainer, _reportActive.OlapDataContainer.content.selecteditem))
                 _reports.Remove(rpt)
                 rpt.Visible = False
+                rpt.Selected = False
                 _cachedReports.Add(rpt)
                 _reportActive = Nothing
                 RaiseEvent ReportAfterDeleted(rpt, New ReportEventArgs(rpt, rpt.OlapDataContainer, rpt.OlapDataContainer.Content))
@@ -861,6 +867,7 @@ Public Class ReportContainer
 
             frm.AddReports(_reportActive, colReports, colLinked)
             frm.ShowDialog()
+            frm.Dispose()
 
         Catch ex As Exception
             Throw New Exception(ex.Message, ex)
@@ -1342,7 +1349,9 @@ Public Class ReportContainer
             ' The fill uses alpha 100 of 255, so reports under the rectangle stay visible.
             If _rectReport.Height <> 0 Then
                 'rectangle fill
-                e.Graphics.FillRectangle(New SolidBrush(Color.FromArgb(100, Color.LightSteelBlue)), _rectReport)
+                Using br As New SolidBrush(Color.FromArgb(100, Color.LightSteelBlue))
+                    e.Graphics.FillRectangle(br, _rectReport)
+                End Using
                 'rectangle border 
                 e.Graphics.DrawRectangle(Pens.SteelBlue, New Rectangle(CInt(_rectReport.X), CInt(_rectReport.Y), CInt(_rectReport.Width), CInt(_rectReport.Height)))
                 sf.Alignment = StringAlignment.Center
