@@ -91,6 +91,7 @@ Partial Public Class ReportTitlebar
             s = New StringFormat()
 
             Try
+                s.Dispose()
                 s = New StringFormat
                 s.Trimming = StringTrimming.EllipsisCharacter
                 s.Alignment = StringAlignment.Near
@@ -101,14 +102,20 @@ Partial Public Class ReportTitlebar
                 If Not (_rpt.OlapDataContainer.Content Is Nothing) Then
                     sCaption = _rpt.Text
 
-                    ' Centres vertically using the height measured in the control's Font. For
+                    ' Centres vertically using the height measured in the drawing font. For
                     ' example, a 20 px bar with 14 px text gives y = 3.
-                    y = CType((Me.Height - oGraphics.MeasureString(sCaption, Me.Font).Height) / 2, Int16)
+                    y = CType((Me.Height - oGraphics.MeasureString(sCaption, f).Height) / 2, Int16)
 
-                    oGraphics.DrawString(sCaption, f, New SolidBrush(Color.White), New RectangleF(x, y, Me.Width - 34, Me.Height), s)
+                    Using br As New SolidBrush(Color.White)
+                        oGraphics.DrawString(sCaption, f, br, New RectangleF(x, y, Me.Width - 34, Me.Height), s)
+                    End Using
                 End If
             Catch ex As Exception
                 Throw New Exception(ex.Message, ex)
+            Finally
+                pen.Dispose()
+                f.Dispose()
+                s.Dispose()
             End Try
         Catch ex2 As Exception
             Throw New Exception(ex2.Message, ex2)
@@ -159,7 +166,9 @@ Partial Public Class ReportTitlebar
 
                 oGraphics.FillRectangle(b, 0, 0, Convert.ToInt32(Me.Width), Convert.ToInt32(Me.Height))
                 DrawTitleText(oGraphics)
+                b.Dispose()
             End If
+            g.Dispose()
         Catch ex As Exception
             Throw New Exception(ex.Message, ex)
         Finally
