@@ -173,7 +173,9 @@ Namespace GUI.OLAPControls
 		Protected Overrides Sub OnPaint(ByVal e As PaintEventArgs)
 			Try
 				Dim rect As New RectangleF(0, 0, Me.Width, Me.Height)
-				e.Graphics.FillRectangle(New SolidBrush(_color), rect)
+				Using brush As New SolidBrush(_color)
+					e.Graphics.FillRectangle(brush, rect)
+				End Using
 			Catch ex As Exception
 			End Try
 		End Sub
