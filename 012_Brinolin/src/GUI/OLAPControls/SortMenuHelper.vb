@@ -62,6 +62,7 @@ Public Class SortMenuHelper
             oMenu.MenuItems.Add(oMenuItem)
 
             oMenuItem = New CustomMenuItem("-", True)
+            oMenu.MenuItems.Add(oMenuItem)
 
             oMenuItem = New CustomMenuItem("None", True)
             If _olapdata.GetSortDirection() = OLAPData.SortDirection.NONE Then oMenuItem.Checked = True
