@@ -183,6 +183,7 @@ Namespace GUI.OLAPControls
                 Dim grap As System.Drawing.Graphics = tabpage.CreateGraphics()
                 ' Example: text measuring 40.3 pixels gives CInt(40.3 + 16) = 56.
                 tabpage.Width = CInt(grap.MeasureString(tabpage.Text, Me.Font).Width + SCROLLBARHEIGHT)
+                grap.Dispose()
 
             Catch ex As Exception
                 Throw New Exception(ex.Message, ex)
@@ -199,7 +200,10 @@ Namespace GUI.OLAPControls
                 ' The Integer Length is used as a Boolean, so an empty entry adds nothing. A
                 ' duplicate name shows a message and leaves the method before ArrangeItems.
                 If name.Length Then
-                    If ExistsTabpage(name) Then
+                    If name = "(End)" Then
+                        MessageBox.Show("A sheet cannot be named (End).", "Claudia 2005", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                        Exit Sub
+                    ElseIf ExistsTabpage(name) Then
                         MessageBox.Show("A sheet with this name already exists.", "Claudia 2005", MessageBoxButtons.OK, MessageBoxIcon.Information)
                         Exit Sub
                     Else
