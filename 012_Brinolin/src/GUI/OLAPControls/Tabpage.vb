@@ -75,7 +75,7 @@ Namespace GUI.OLAPControls
             ' Me.Text returns _sText, the string drawn below.
             Dim XVal As Integer = CInt((Me.Width - e.Graphics.MeasureString(Me.Text, Me.Font).Width) / 2)
             Dim YVal As Integer = CInt((Me.Height - e.Graphics.MeasureString(Me.Text, Me.Font).Height) / 2)
-            e.Graphics.DrawString(_sText, Me.Font, New SolidBrush(Color.Black), XVal, YVal)
+            e.Graphics.DrawString(_sText, Me.Font, Brushes.Black, XVal, YVal)
         Catch ex As Exception
 
         Finally
@@ -111,13 +111,15 @@ Namespace GUI.OLAPControls
 
             ' Fills the whole client area, covering the Gainsboro cleared above.
             oGraphics.FillRectangle(pgBrush, 0, 0, Convert.ToInt32(Me.Width), Convert.ToInt32(Me.Height))
+            pgBrush.Dispose()
+            gPath.Dispose()
 
             If Selected Then
                 ' Width - 1 and Height - 1 keep the right and bottom border lines inside the
                 ' client area.
-                oGraphics.DrawRectangle(New Pen(Color.DarkBlue), 0, 0, Me.Width - 1, Me.Height - 1)
+                oGraphics.DrawRectangle(Pens.DarkBlue, 0, 0, Me.Width - 1, Me.Height - 1)
             Else
-                oGraphics.DrawRectangle(New Pen(Color.Gray), 0, 0, Me.Width - 1, Me.Height - 1)
+                oGraphics.DrawRectangle(Pens.Gray, 0, 0, Me.Width - 1, Me.Height - 1)
             End If
         Catch ex As Exception
 
