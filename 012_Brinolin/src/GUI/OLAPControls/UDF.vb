@@ -317,9 +317,9 @@ Public Class UDF
                             InBracket = False
                         End If
                     ElseIf (Not Char.IsLetterOrDigit(chChar) Or i = sFormula.Length - 1) And Not CStr(chFirstChar) = "[" And InBracket Then
-                        ' At the last character the length gets one more, so that character is
-                        ' part of the token.
-                        sVariable = sFormula.Substring(iStart, i - iStart + IIf(i = sFormula.Length - 1, 1, 0))
+                        ' At a last character that is a letter or digit the length gets one more, so
+                        ' that character is part of the token.
+                        sVariable = sFormula.Substring(iStart, i - iStart + IIf(i = sFormula.Length - 1 And Char.IsLetterOrDigit(chChar), 1, 0))
                         If Not ExistsInList(sVariable, GetVariables) Then GetVariables.Add(sVariable)
                         InBracket = False
                     End If
@@ -329,6 +329,10 @@ Public Class UDF
                         InBracket = True
                         iStart = i
                         chFirstChar = chChar
+                        If i = sFormula.Length - 1 And Char.IsLetter(chChar) Then
+                            sVariable = CStr(chChar)
+                            If Not ExistsInList(sVariable, GetVariables) Then GetVariables.Add(sVariable)
+                        End If
                     End If
                 Next
             End If
