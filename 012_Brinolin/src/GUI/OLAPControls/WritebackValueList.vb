@@ -262,6 +262,9 @@ Namespace GUI.OLAPControls
             Finally
                 ' Set The Original regional settings back
                 ResetCulture()
+                If (conn.State And CInt(ObjectStateEnum.adStateOpen)) <> 0 Then
+                    conn.Close()
+                End If
             End Try
         End Sub
 
@@ -379,6 +382,9 @@ Namespace GUI.OLAPControls
             Finally
                 ' Set The Original regional settings back
                 ResetCulture()
+                If (conn.State And CInt(ObjectStateEnum.adStateOpen)) <> 0 Then
+                    conn.Close()
+                End If
             End Try
 
         End Sub
