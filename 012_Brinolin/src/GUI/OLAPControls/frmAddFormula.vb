@@ -677,6 +677,7 @@ Namespace GUI.OLAPControls
          ' dialog.
          _olapGrid = Nothing
          _olapChart = Nothing
+         _perspectiveChart = Nothing
       End Sub
 
       Private Sub chkDisplayFormat_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles chkDisplayFormat.CheckedChanged
