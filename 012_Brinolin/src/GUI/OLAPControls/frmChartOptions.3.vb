@@ -52,6 +52,7 @@ Partial Public Class frmChartOptions
 
             ' The list holds the enum names, so the SelectedItem assignment below only matches
             ' when ToString gives one of those names.
+            Me.cmbChartAppearance.Items.Clear()
             Me.cmbChartAppearance.Items.AddRange(System.Enum.GetNames(GetType(Dundas.Charting.WinControl.BorderSkinStyle)))
             Me.cmbChartAppearance.SelectedItem = _OLAPChart.BorderSkin.SkinStyle.ToString
 
@@ -64,6 +65,7 @@ Partial Public Class frmChartOptions
             Me.cmbChartAreaAppearanceColor1.SelectedItem = _OLAPChart.GetChartArea.BackColor.Name
             Me.cmbChartAreaAppearanceColor2.SelectedItem = _OLAPChart.GetChartArea.BackGradientEndColor.Name
 
+            Me.cmbChartAreaAppearanceGradient.Items.Clear()
             Me.cmbChartAreaAppearanceGradient.Items.AddRange(System.Enum.GetNames(GetType(Dundas.Charting.WinControl.GradientType)))
             Me.cmbChartAreaAppearanceGradient.SelectedItem = _OLAPChart.GetChartArea.BackGradientType.ToString
 
@@ -133,15 +135,15 @@ Partial Public Class frmChartOptions
 
             ' An axis limit of NaN means the chart scales that end itself. Only a NaN minimum
             ' turns on autoscale, and nothing here ever turns it off.
-            If _OLAPChart.GetChartArea.AxisY.Minimum.ToString <> "NaN" Then
+            If Not Double.IsNaN(_OLAPChart.GetChartArea.AxisY.Minimum) Then
                 Me.txtYAxisMin.Text = _OLAPChart.ChartAreas("Default").AxisY.Minimum
             End If
 
-            If _OLAPChart.GetChartArea.AxisY.Maximum.ToString <> "NaN" Then
+            If Not Double.IsNaN(_OLAPChart.GetChartArea.AxisY.Maximum) Then
                 Me.txtYAxisMax.Text = _OLAPChart.ChartAreas("Default").AxisY.Maximum
             End If
 
-            If _OLAPChart.GetChartArea.AxisY.Minimum.ToString = "NaN" Then
+            If Double.IsNaN(_OLAPChart.GetChartArea.AxisY.Minimum) Then
                 Me.chkAutoscale.Checked = True
             End If
 
