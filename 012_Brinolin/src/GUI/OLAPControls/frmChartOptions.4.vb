@@ -168,6 +168,7 @@ Partial Public Class frmChartOptions
                         ' The file is opened only to prove it decodes as an image. The chart
                         ' stores just the path.
                         bmp = Image.FromFile(txtBackgroundImage.Text)
+                        bmp.Dispose()
                         _OLAPChart.BackImage = txtBackgroundImage.Text
                     Catch ex As Exception
                         _OLAPChart.BackImage = String.Empty
@@ -384,8 +385,8 @@ Partial Public Class frmChartOptions
 #Region " cmdOK_Click "
 
     ''' <summary>
-    ''' Save handles its own exceptions and returns normally after showing the combination message,
-    ''' so Close runs in those cases too.
+    ''' Save handles its own exceptions and returns normally, so Close runs in that case too.
+    ''' After the combination message the dialog stays open.
     ''' </summary>
     Private Sub cmdOK_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdOK.Click
 
@@ -393,7 +394,9 @@ Partial Public Class frmChartOptions
 
             Me.Cursor = Cursors.WaitCursor
             Save()
-            Me.Close()
+            If IsChartCombinationAllowed() = True Then
+                Me.Close()
+            End If
 
         Catch ex As Exception
             ClientHelper.HandleException(ex)
