@@ -133,10 +133,12 @@ Namespace GUI.OLAPControls
 						strFilename = saveDialog.FileName
 
 						' FileMode.Create overwrites an existing file the user picked.
-						Dim fs As New FileStream(strFilename, FileMode.Create)
-						Dim f As New StreamWriter(fs)
-						f.Write(text)
-						f.Close()
+						Using fs As New FileStream(strFilename, FileMode.Create)
+							Using f As New StreamWriter(fs)
+								f.Write(text)
+								f.Close()
+							End Using
+						End Using
 
 						MessageBox.Show("File '" & strFilename & "' has been created.", _
 						  "Claudia 2005", MessageBoxButtons.OK, MessageBoxIcon.Information)
