@@ -108,6 +108,8 @@ Namespace GUI.OLAPControls
 					' than raising.
 					MessageBox.Show("There is an error in the query:" & vbCrLf & vbCrLf & ex.GetBaseException().Message, "Claudia 2005", MessageBoxButtons.OK, MessageBoxIcon.Information)
 					Return False
+				Finally
+					If lCs IsNot Nothing AndAlso lCs.State <> 0 Then lCs.Close()
 				End Try
 
 			Catch ex As Exception
