@@ -94,6 +94,8 @@ Public Class frmMemberName
             flxMemberNames.Cols.Fixed = 0
             flxMemberNames.Cols(0).DataType = GetType(Boolean)
             flxMemberNames.AllowDragging = AllowDraggingEnum.None
+            ' Rows stay in list order, since row r maps to list index r - 1.
+            flxMemberNames.AllowSorting = AllowSortingEnum.None
             flxMemberNames.ExtendLastCol = True
 
             'populate column headers
