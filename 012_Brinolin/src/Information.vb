@@ -27,7 +27,10 @@ Class Information
             Dim w, h As Integer
             ' The panel is sized 12 pixels wider and 6 taller than the text. If measuring fails,
             ' the panel keeps its default size.
-            Dim c1 As Drawing.SizeF = Me.CreateGraphics.MeasureString(Me._sText, Me.Font)
+            Dim c1 As Drawing.SizeF
+            Using g As Drawing.Graphics = Me.CreateGraphics
+                c1 = g.MeasureString(Me._sText, Me.Font)
+            End Using
 
             w = c1.Width + 12
             h = c1.Height + 6
@@ -73,6 +76,8 @@ Class Information
             bg.CenterColor = System.Drawing.Color.SteelBlue
             bg.SurroundColors = color
             e.Graphics.FillRectangle(bg, New RectangleF(0, 0, Me.Width, Me.Height))
+            bg.Dispose()
+            iPath.Dispose()
             e.Graphics.DrawString(Me._sText, Me.Font, Drawing.Brushes.White, x, y)
         Catch ex As Exception
 
