@@ -108,9 +108,9 @@ Partial Public Class MDXQueryTree
                 bSelected = False
             End If
 
-            Dim shadingBrush As New LinearGradientBrush(e.Bounds, Color.DarkKhaki, Color.DarkKhaki, LinearGradientMode.Horizontal)
-            Dim highlightBrush As New LinearGradientBrush(e.Bounds, Color.Black, Color.LightGray, LinearGradientMode.Vertical)
-            Dim highlightPen As New Pen(highlightBrush, 2.0F)
+            Using shadingBrush As New LinearGradientBrush(e.Bounds, Color.DarkKhaki, Color.DarkKhaki, LinearGradientMode.Horizontal), _
+                highlightBrush As New LinearGradientBrush(e.Bounds, Color.Black, Color.LightGray, LinearGradientMode.Vertical), _
+                highlightPen As New Pen(highlightBrush, 2.0F)
             Dim x As Integer
             Dim y As Integer
 
@@ -163,6 +163,7 @@ Partial Public Class MDXQueryTree
 
             ' This stops the grid from painting the cell over the custom drawing.
             e.Handled = True
+            End Using
         Catch ex As Exception
         End Try
     End Sub
