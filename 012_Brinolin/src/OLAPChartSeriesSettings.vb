@@ -152,6 +152,7 @@ Public Class OLAPChartSeriesSettings
     Private WithEvents _cmbData As ComboBox
 
     Private _enmColInfoEdit As ColInfo
+    Private _bFillingRows As Boolean
 
     Public Sub New()
 
@@ -163,8 +164,6 @@ Public Class OLAPChartSeriesSettings
         ' Set its BackColor property to a more visible color.
         edit.BackColor = Color.LightYellow
 
-        ' Set the empty row to have the style named "EmptyRow".
-        MyBase.Rows(MyBase.Rows.Count - 2).Style = edit
 
         _cmbColor = New ColorComboBox
         _cmbData = New ComboBox
@@ -183,6 +182,9 @@ Public Class OLAPChartSeriesSettings
         _cmbData.Visible = False
 
         Initialize()
+
+        ' Set the empty row to have the style named "EmptyRow".
+        MyBase.Rows(MyBase.Rows.Count - 2).Style = edit
 
     End Sub
     ''' <summary>
@@ -262,8 +264,10 @@ Public Class OLAPChartSeriesSettings
                 Throw New Exception(ex.Message, ex)
             End Try
         Finally
-            AddEventHandlers()
-            MyBase.RowSel = row
+            If Not _bFillingRows Then
+                AddEventHandlers()
+                MyBase.RowSel = row
+            End If
         End Try
     End Sub
 
@@ -291,11 +295,13 @@ Public Class OLAPChartSeriesSettings
             MyBase.SetData(row, 6, pointWidth.ToString)
             ' The "All Series" row is rewritten with each added series' values, so it shows those
             ' of the last series added.
+            _bFillingRows = True
             AddSeries(MyBase.Rows.Count - 1, chartType, xaxis, yaxis, seriesColor, gradient, pointWidth)
             SetRowHeight()
         Catch ex As Exception
             Throw New Exception(ex.Message, ex)
         Finally
+            _bFillingRows = False
             AddEventHandlers()
             MyBase.RowSel = row
         End Try
@@ -566,7 +572,9 @@ Public Class OLAPChartSeriesSettings
                     ' The swatch is inset 2 pixels on each side: a 100 x 20 cell gives a 96 x 16
                     ' swatch at (X + 2, Y + 2).
                     crect = New Rectangle(crect.X + 2, crect.Y + 2, crect.Width - 4, crect.Height - 4)
-                    e.Graphics.FillRectangle(New SolidBrush(clr), crect)
+                    Using br As New SolidBrush(clr)
+                        e.Graphics.FillRectangle(br, crect)
+                    End Using
                     e.DrawCell(DrawCellFlags.Border)
                 End If
             Else
