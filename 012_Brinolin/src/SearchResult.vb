@@ -86,18 +86,16 @@ Public Class SearchResultList
         Inherits ArrayList
 
         ''' <summary>
-        ''' Total row count: one row per searched result plus the positions of each expanded one.
+        ''' Total row count: one row per result plus the positions of each searched and expanded one.
         ''' For the example above this is 1 + 3 + 1 = 5.
         ''' </summary>
         Public Function GetRows() As Long
             Try
                 Dim lCount As Integer = 0
                 For Each sr As SearchResult In Me
-                If (sr.Searched) Then
-                    lCount = lCount + 1
+                lCount = lCount + 1
 
-                End If
-                    If (sr.Expanded) Then
+                    If (sr.Searched And sr.Expanded) Then
                     lCount = lCount + sr.Cellset.Axes(0).Positions.Count
                 End If
 
