@@ -319,7 +319,9 @@ Public Class UndoRedoGrid
                 e.DrawCell(C1.Win.C1FlexGrid.DrawCellFlags.Background Or C1.Win.C1FlexGrid.DrawCellFlags.Border)
 
                 sz = e.Graphics.MeasureString(sStepText, Me.Font)
-                e.Graphics.DrawString(sStepText, Me.Font, New SolidBrush(clr), e.Bounds.X + 2, e.Bounds.Y + (e.Bounds.Height - sz.Height) / 2)
+                Using br As New SolidBrush(clr)
+                    e.Graphics.DrawString(sStepText, Me.Font, br, e.Bounds.X + 2, e.Bounds.Y + (e.Bounds.Height - sz.Height) / 2)
+                End Using
 
                 e.Handled = True
             Else
