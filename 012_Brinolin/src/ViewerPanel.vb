@@ -25,9 +25,6 @@ Public Class ViewerPanel
 
         MyBase.New()
 
-        'This call is required by the Windows Form Designer.
-        Me.InitializeComponent()
-
         'Set variables
         _sText = text
         _img = image
@@ -137,7 +134,9 @@ Public Class ViewerPanel
                 ' Vertical text takes up sz.Height across the panel, so that value is used for
                 ' centering. For example, width 40 and height 14 give x = 11. The caption starts 2
                 ' px below the image.
-                gr.DrawString(_sText, Me.Font, New SolidBrush(clrFontColor), (Me.Width - sz.Height) / 2 - 2, 4 + _img.Height, New StringFormat(StringFormatFlags.DirectionVertical))
+                Using br As New SolidBrush(clrFontColor), sf As New StringFormat(StringFormatFlags.DirectionVertical)
+                    gr.DrawString(_sText, Me.Font, br, (Me.Width - sz.Height) / 2 - 2, 4 + _img.Height, sf)
+                End Using
             End If
 
         Catch ex As Exception
