@@ -56,7 +56,7 @@ Public Class frmChartSumStyle
             Next
 
             If Me.flxStyles.Rows.Count > 1 Then
-                Me.flxStyles.Select(0, 0)
+                Me.flxStyles.Select(1, 0)
                 Me.EnableStyleControls(True)
             End If
         Catch ex As Exception
@@ -194,7 +194,7 @@ Public Class frmChartSumStyle
             style = Me.GetSelectedStyle
             If style Is Nothing Then Exit Sub
 
-            Dim dlg As New FontDialog
+            Using dlg As New FontDialog
             ' The dialog opens on the style's current font. The font changes only when the user
             ' presses OK.
             dlg.Font = style.Font
@@ -203,6 +203,7 @@ Public Class frmChartSumStyle
             If res = DialogResult.OK Then
                 style.Font = dlg.Font
             End If
+            End Using
         Catch ex As Exception
             GUI.Controls.ClientHelper.HandleException(ex)
         End Try
