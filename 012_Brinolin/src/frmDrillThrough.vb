@@ -6,6 +6,7 @@ Friend Class frmDrillThrough
 
 #Region " Global Variables "
     Private _rs As ADODB.Recordset
+    Private _mnu As ContextMenu
 #End Region
 
 
@@ -26,7 +27,7 @@ Friend Class frmDrillThrough
     Private Sub flex_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles flex.KeyDown
         Try
             ' Copies the selection without headings, unlike the menu commands.
-            If e.KeyCode = Keys.C Then
+            If e.Control AndAlso e.KeyCode = Keys.C Then
                 Clipboard.SetDataObject(flex.Clip)
             End If
         Catch ex As Exception
@@ -38,7 +39,9 @@ Friend Class frmDrillThrough
 
             If e.Button = MouseButtons.Right Then
                 ' A new menu is built on each right click.
+                If _mnu IsNot Nothing Then _mnu.Dispose()
                 Dim mnu As New ContextMenu
+                _mnu = mnu
                 Dim m As GUI.Controls.CustomMenuItem = Nothing
 
                 'Add Copy to the range
