@@ -112,10 +112,10 @@ Public Class frmExportDimensionToTextfile
             'build the mdx
             Dim cs As Cellset
             Try
-                ' Any failure building or running the query is reported as having no members.
+                ' Any failure building or running the query is reported with its own message.
                 cs = OLAP.Data.MDXBuilder.GETOLAPData(od, False)
             Catch ex As Exception
-                MessageBox.Show("There are no members to export for this dimension.", "Claudia 2005", _
+                MessageBox.Show(ex.GetBaseException.Message, "Claudia 2005", _
                  MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Exit Sub
             End Try
@@ -149,9 +149,14 @@ Public Class frmExportDimensionToTextfile
             Try
                 ' FileMode.Create overwrites an existing file with the same name.
                 Dim fs As New FileStream(file, FileMode.Create)
-                Dim sw As New StreamWriter(fs)
-                sw.Write(sb)
-                sw.Close()
+                Dim sw As StreamWriter = Nothing
+                Try
+                    sw = New StreamWriter(fs)
+                    sw.Write(sb)
+                Finally
+                    If Not sw Is Nothing Then sw.Close()
+                    fs.Close()
+                End Try
             Catch ex As IO.IOException
                 MessageBox.Show("Data cannot be exported to file '" & file & "' because it is probably locked by another application.", _
                  "Claudia 2005", MessageBoxButtons.OK, MessageBoxIcon.Information)
