@@ -222,12 +222,16 @@ Public Class FileNameComparer : Implements IComparer
             If xSet = False Or ySet = False Then
                 If Convert.ToString(x) < Convert.ToString(y) Then
                     Return -1
+                ElseIf Convert.ToString(x) = Convert.ToString(y) Then
+                    Return 0
                 Else
                     Return 1
                 End If
             End If
             If xVersion < yVersion Then
                 Return -1
+            ElseIf xVersion = yVersion Then
+                Return 0
             Else
                 Return 1
             End If
