@@ -18,6 +18,7 @@ Public Class frmReportNote
         _rpt = rpt
         txtNotes.Text = rpt.Note
         txtNotes.Font = rpt.FontNotes
+        _bIsDirty = False
         ' Handles closes that don't go through the Close menu, such as the title bar button, so
         ' they also get the save prompt.
         AddHandler Me.Closing, AddressOf frmReportNote_Closing
