@@ -350,7 +350,7 @@ Partial Public Class frmMain
 
             mnuDirty = New OLAPMenuitem("&Perspective Chart", False)
             mnuDirty.Enabled = False
-            mnuDirty.Shortcut = Shortcut.CtrlP
+            mnuDirty.Shortcut = Shortcut.None
             mnuDirty.ShowShortcut = True
             _mnuPerspectiveChart = mnuDirty
             mnuMain.MenuItems.Add(mnuDirty)
