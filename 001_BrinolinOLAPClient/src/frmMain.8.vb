@@ -367,6 +367,7 @@ Partial Public Class frmMain
         Try
             Dim olapObj As OLAP.Data.OLAPData = _frmProject.reportContainer.SelectedReport.OlapDataContainer.Content.olapdata
             ' Only the dimension and hierarchy of the active explorer are affected.
+            If _frmProject._DimensionManager.ActiveExplorer Is Nothing Then Exit Sub
             Dim dimension As String = _frmProject._DimensionManager.ActiveExplorer.Dimension
             Dim hierarchy As String = _frmProject._DimensionManager.ActiveExplorer.Hierarchy
             ' The count is taken before removal so the message can report how many members
