@@ -357,6 +357,7 @@ Partial Public Class frmMain
 
             Dim presentation As frmPresentationImage = New frmPresentationImage(_frmProject._presentationImage)
             presentation.ShowDialog()
+            presentation.Dispose()
 
         Catch ex As Exception
             ClientHelper.HandleException(ex)
