@@ -494,13 +494,13 @@ Partial Public Class PerspectiveChart
             If dialogResult <> DialogResult.Cancel Then
                 sref = dlgSaveImage.FileName
                 strFile = sref
-                ' Only names whose last three characters are GIF, JPG, BMP, EMF or PNG, in any
-                ' case, are written; any other name saves nothing.
-                extension = strFile.Substring(strFile.Length - 3).ToUpper
+                ' Only names whose extension is GIF, JPG, JPEG, BMP, EMF or PNG, in any case, are
+                ' written; any other name saves nothing.
+                extension = IO.Path.GetExtension(strFile).TrimStart("."c).ToUpper
                 Select Case extension
                     Case "GIF"
                         Me.SaveAsImage(strFile, ChartImageFormat.Gif)
-                    Case "JPG"
+                    Case "JPG", "JPEG"
                         Me.SaveAsImage(strFile, ChartImageFormat.Jpeg)
                     Case "BMP"
                         Me.SaveAsImage(strFile, ChartImageFormat.Bmp)
