@@ -432,7 +432,7 @@ Partial Public Class PerspectiveChart
             validInput = True
 
             ' A NaN in the slope, intercept or coefficient means no line is drawn.
-            If _corr.b.ToString = "NaN" Or _corr.a.ToString = "NaN" Or _corr.CorrCoefficient.ToString = "NaN" Then
+            If Double.IsNaN(_corr.b) Or Double.IsNaN(_corr.a) Or Double.IsNaN(_corr.CorrCoefficient) Then
                 validInput = False
             End If
 
