@@ -214,7 +214,7 @@ Partial Public Class frmGaugeOptions
 
                 ' A NaN label interval means no custom interval. The checkbox is cleared and the
                 ' interval and offset boxes are disabled, keeping their previous values.
-                If dblScaleInterval.ToString = "NaN" Then
+                If Double.IsNaN(dblScaleInterval) Then
                     chkScaleLabelCustomInterval.Checked = False
                     numScaleLabelInterval.Enabled = False
                     numScaleLabelOffset.Enabled = False
@@ -251,7 +251,7 @@ Partial Public Class frmGaugeOptions
                 ' Same NaN rule as for labels, here applied to the scale tick interval and offset.
                 dblScaleInterval = _og.CircularGauges.Item(0).Scales.Item(0).Interval
 
-                If dblScaleInterval.ToString = "NaN" Then
+                If Double.IsNaN(dblScaleInterval) Then
                     chkScaleCustomInterval.Checked = False
                     numInterval.Enabled = False
                     numIntervalOffset.Enabled = False
@@ -309,7 +309,7 @@ Partial Public Class frmGaugeOptions
                 dblScaleInterval = linearStyle.Interval
 
 
-                If dblScaleInterval.ToString = "NaN" Then
+                If Double.IsNaN(dblScaleInterval) Then
                     chkScaleLabelCustomInterval.Checked = False
                     numScaleLabelInterval.Enabled = False
                     numScaleLabelOffset.Enabled = False
@@ -331,7 +331,7 @@ Partial Public Class frmGaugeOptions
 
                 dblScaleInterval = _og.LinearGauges.Item(0).Scales.Item(0).Interval
 
-                If dblScaleInterval.ToString = "NaN" Then
+                If Double.IsNaN(dblScaleInterval) Then
                     chkScaleCustomInterval.Checked = False
                     numInterval.Enabled = False
                     numIntervalOffset.Enabled = False
