@@ -56,9 +56,8 @@ Public Class frmIntelliMath
 
     Private Sub flex_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles flxIntelliMath.KeyDown
         Try
-            ' Modifier keys aren't checked, so C alone and Ctrl+C both copy the selected
-            ' cells.
-            If e.KeyCode = Keys.C Then
+            ' Ctrl+C copies the selected cells.
+            If e.Control AndAlso e.KeyCode = Keys.C Then
                 Clipboard.SetDataObject(flxIntelliMath.Clip)
             End If
         Catch ex As Exception
