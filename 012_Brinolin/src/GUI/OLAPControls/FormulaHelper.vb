@@ -38,10 +38,10 @@ Namespace GUI.OLAPControls
                             lstSequences.Add(c.ToString)
                         ElseIf (Not Char.IsLetterOrDigit(c) And c <> "(") Or pos = formula.Length - 1 Then
                             If bGetVariable Then
-                                ' At the last position the current character is included because
-                                ' no delimiter follows it. In "a+bc" the run starting at 2 ends at
-                                ' 3, giving length 2 and "bc".
-                                iVarLength = pos - iVarStart + IIf(pos = formula.Length - 1, 1, 0)
+                                ' At the last position a letter or digit is included because no
+                                ' delimiter follows it. In "a+bc" the run starting at 2 ends at 3,
+                                ' giving length 2 and "bc"; in "(a+b)" the ")" is left out.
+                                iVarLength = pos - iVarStart + IIf(pos = formula.Length - 1 And Char.IsLetterOrDigit(c), 1, 0)
                                 Dim strVar As String
                                 strVar = formula.Substring(iVarStart, iVarLength)
                                 lstSequences.Add(strVar)
