@@ -234,7 +234,7 @@ Namespace GUI.OLAPControls
                     If Not Char.IsLetterOrDigit(c) Or i = 0 Then
 
 
-                        If i = 0 Then
+                        If i = 0 And Char.IsLetterOrDigit(c) Then
                             ' Assigning a String to a Char keeps only its first character.
                             c1 = formula.Substring(i)
                         Else
@@ -311,7 +311,7 @@ Namespace GUI.OLAPControls
                     ' A pair starting with "[" skips every character check, so the first character
                     ' inside brackets is checked only as c1 of the next pair.
                     If Not bBraceOpened Then
-                        If isValid Then
+                        If isValid And c1 <> " " Then
                             isValid = CheckValidityOfChar(temp, c1, iBracketCountLoop)
                             If Not isValid Then
                                 errMessage = "Character " + c1 + " is not valid."
@@ -320,7 +320,7 @@ Namespace GUI.OLAPControls
                         End If
 
 
-                        If isValid Then
+                        If isValid And c2 <> " " Then
                             isValid = CheckValidityOfChar(temp, c2, iBracketCountLoop + 1)
                             If Not isValid Then
                                 errMessage = "Character " + c2 + " is not valid."
