@@ -55,7 +55,7 @@ Public Class CalculationJobsTests
         Next
     End Sub
 
-    ' Issue 28: "Add" dragged from the Functions frame and let go over the spreadsheet opens the function editor,
+    ' "Add" dragged from the Functions frame and let go over the spreadsheet opens the function editor,
     ' whose OK adds the function to the report: DrinkPlusFood holds Drink + Food.
     <Fact>
     Public Sub FunctionDroppedOnTheReportIsAdded()
@@ -95,7 +95,7 @@ Public Class CalculationJobsTests
                    End Sub)
     End Sub
 
-    ' Issue 24: Add Member Name To All Reports gives every spreadsheet the alias, shown after Retrieve Data.
+    ' Add Member Name To All Reports gives every spreadsheet the alias, shown after Retrieve Data.
     <Fact>
     Public Sub MemberNameAliasGoesToAllReports()
         Dim sheets As OLAPGrid() = {NewSheet(), NewSheet()}
@@ -108,7 +108,7 @@ Public Class CalculationJobsTests
         Client.AssertNoErrors()
     End Sub
 
-    ' Issue 24: in Report > Member Names, Enter in an edited name cell ends the edit and keeps the text; the
+    ' In Report > Member Names, Enter in an edited name cell ends the edit and keeps the text; the
     ' dialog stays open until its own button is pressed.
     <Fact>
     Public Sub EnterInMemberNamesCellEndsOnlyTheEdit()

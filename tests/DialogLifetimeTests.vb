@@ -1,7 +1,7 @@
 ' Dialogs the program is done with, as a user opens and closes them from the main menu.
 Public Class DialogLifetimeTests
 
-    ' Issue 19: Mono makes a modal dialog the owner of the message boxes and dialogs shown over it. Left
+    ' Mono makes a modal dialog the owner of the message boxes and dialogs shown over it. Left
     ' undisposed, the dialog reaches the finalizer with them, and an owned form's finalizer lays the dialog
     ' out with fonts already released, ending the program. The first three dialogs show a message box; each
     ' is disposed once its command returns, and collecting leaves the client running.

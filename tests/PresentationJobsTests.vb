@@ -41,7 +41,7 @@ Public Class PresentationJobsTests
         Return Client.Main._frmProject.reportContainer.SelectedReport
     End Function
 
-    ' Issue 9: each dialog opens under Mono as the program opens it, without a missing-resource error.
+    ' Each dialog opens under Mono as the program opens it, without a missing-resource error.
     <Fact>
     Public Sub DialogsOpenAsTheProgramOpensThem()
         Dim opened As New List(Of String)
@@ -131,7 +131,7 @@ Public Class PresentationJobsTests
     End Sub
 
     ' Gauge Options with a custom minimum and maximum of 0 and 2000 and a pointer width of 12 puts the gauges on that
-    ' scale, their pointers at the cube's figures; issue 28: every gauge keeps the options through Retrieve Data, and
+    ' scale, their pointers at the cube's figures; every gauge keeps the options through Retrieve Data, and
     ' the options show them again when opened anew.
     <Fact>
     Public Sub GaugeOptionsAreAppliedAndShownAgain()
@@ -189,7 +189,7 @@ Public Class PresentationJobsTests
         Client.Click("Gauge", "Gauge Options")
         Assert.True(Client.Run(Function() gauge.LinearGauges.Count) > 0)
         Assert.Equal(0, Client.Run(Function() gauge.CircularGauges.Count))
-        ' Issue 24: the linear pointers are drawn, at the cube's figures.
+        ' The linear pointers are drawn, at the cube's figures.
         Assert.True(Client.Run(Function() gauge.LinearGauges(0).Pointers(0).Width) > 0, "The linear pointer has no width")
         Assert.Equal(1073, Client.Run(Function() gauge.LinearGauges(0).Pointers(0).Value), 6)
         Client.AssertNoErrors()
@@ -211,7 +211,7 @@ Public Class PresentationJobsTests
         Client.AssertNoErrors()
     End Sub
 
-    ' Issue 17: Tools > View Presentation shows the sheet's reports over the screen, with the keys going to
+    ' Tools > View Presentation shows the sheet's reports over the screen, with the keys going to
     ' them; choosing it again gives the normal view back, with the main window's menu, toolbar and size.
     <Fact>
     Public Sub PresentationModeShowsTheReportsFullScreen()

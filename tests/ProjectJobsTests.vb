@@ -67,7 +67,7 @@ Public Class ProjectJobsTests
                           End Function)
     End Function
 
-    ' Issue 12: File > Save Project As... writes the .cla and lists it under Recent Projects; File >
+    ' File > Save Project As... writes the .cla and lists it under Recent Projects; File >
     ' Close Project and File > Open Project... bring the report back with the same rows and figures.
     <Fact>
     Public Sub SavedProjectOpensWithItsReport()
@@ -91,7 +91,7 @@ Public Class ProjectJobsTests
         Client.AssertNoErrors()
     End Sub
 
-    ' Issue 12: after File > Save Project the project counts as unchanged, so closing it asks nothing;
+    ' After File > Save Project the project counts as unchanged, so closing it asks nothing;
     ' the autosave timer then writes the file again.
     <Fact>
     Public Sub SavedProjectIsUnchangedAndAutosaved()
@@ -138,7 +138,7 @@ Public Class ProjectJobsTests
         Client.AssertNoErrors()
     End Sub
 
-    ' Issue 18: a project given as the program's one argument opens unchanged. Main.main makes the main window,
+    ' A project given as the program's one argument opens unchanged. Main.main makes the main window,
     ' opens the project into it and only then shows it (Application.Run); the first window is put back after.
     ' A second main window loads the isolated store's cache again, so the cache is emptied first.
     <Fact>
@@ -192,7 +192,7 @@ Public Class ProjectJobsTests
         Client.Click("File", "Connect To Olap Server")
     End Sub
 
-    ' Issue 9: File > Connect To Olap Server... lists the sample server's databases and their cubes;
+    ' File > Connect To Olap Server... lists the sample server's databases and their cubes;
     ' an unknown server ends in the failed-connection node with a message, File > Refresh Olap Servers
     ' keeps both, and File > Disconnect Olap Server... removes the one picked.
     <Fact>

@@ -36,7 +36,7 @@ Public Class QueryJobsTests
         Return Grid(rpt)
     End Function
 
-    ' Issue 12: a new spreadsheet with Product on rows and Measures on columns shows the cube's 1997
+    ' A new spreadsheet with Product on rows and Measures on columns shows the cube's 1997
     ' figures (the layout manager's Rows are the query's second axis, drawn across the top).
     <Fact>
     Public Sub NewSpreadsheetRetrievesDemoCubeData()
@@ -53,7 +53,7 @@ Public Class QueryJobsTests
 
     ' J 6.1: Product pressed in the database explorer follows the pointer on the drag panel and, let go over
     ' the layout manager's Rows, joins the query. Mono still hands the hidden panel the move queued before
-    ' the release; the panel stays hidden. Issue 28: the project window, which took the mouse on the press,
+    ' the release; the panel stays hidden. The project window, which took the mouse on the press,
     ' gives it back, and a click whose release reaches that window starts no drag.
     <Fact>
     Public Sub ExplorerDimensionDroppedOnRowsJoinsQuery()
@@ -80,7 +80,7 @@ Public Class QueryJobsTests
         Assert.Equal(New String() {"All Products", "Drink", "Food", "Non-Consumable"}, Client.TopHeaders(Grid(rpt)))
     End Sub
 
-    ' Issue 9: with two dimensions on one axis the grid gets one header row per dimension, each
+    ' With two dimensions on one axis the grid gets one header row per dimension, each
     ' holding that dimension's member of the position, as DisplayData lays them out.
     <Fact>
     Public Sub RetrievedGridFillsHeadersPerDimension()

@@ -17,7 +17,7 @@ Public Class ToolWindowJobsTests
                    End Sub)
     End Sub
 
-    ' Issue 17: the title bar's release button floats the layout manager on screen; dragged by its title
+    ' The title bar's release button floats the layout manager on screen; dragged by its title
     ' bar it moves, and dropped on its dock area it is back in its panel.
     <Fact>
     Public Sub ReleasedLayoutManagerFloatsAndDocksBack()
@@ -43,7 +43,7 @@ Public Class ToolWindowJobsTests
         Client.AssertNoErrors()
     End Sub
 
-    ' Issue 24: the database explorer released and docked back stands above the layout manager, which keeps
+    ' The database explorer released and docked back stands above the layout manager, which keeps
     ' the place and height it had before the release.
     <Fact>
     Public Sub DockedBackDatabaseExplorerLeavesLayoutManagerInPlace()
