@@ -95,6 +95,33 @@ Public Class AnalysisJobsTests
         Client.AssertNoErrors()
     End Sub
 
+    ' Ctrl+C in the grid puts the selected cells on the clipboard; Ctrl+V there, with write-back off,
+    ' offers to enable write-back.
+    <Fact>
+    Public Sub CtrlCAndCtrlVInTheGridCopyAndPaste()
+        Dim grid As OLAPGrid = Client.NewSpreadsheet("Product", "Measures")
+        ' The keys as the keyboard gives them to the focused grid: Ctrl, the letter with Ctrl held, Ctrl released.
+        Dim press = Sub(key As Keys)
+                        Client.Run(Sub()
+                                       Dim send = Sub(name As String, code As Keys) GetType(Control).GetMethod(name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(grid, {New KeyEventArgs(code)})
+                                       send("OnKeyDown", Keys.ControlKey Or Keys.Control)
+                                       send("OnKeyDown", key Or Keys.Control)
+                                       send("OnKeyUp", Keys.ControlKey)
+                                   End Sub)
+                    End Sub
+        Client.Run(Sub()
+                       Clipboard.SetText("-")
+                       grid.Select(2, 2, 2, 3)
+                   End Sub)
+        press(Keys.C)
+        Assert.Equal("1073" & vbTab & "1637", Client.Run(Function() Clipboard.GetText()))
+        Client.TakeMessages()
+        Client.AnswerMessageBox(DialogResult.No)
+        press(Keys.V)
+        Assert.Contains(Client.TakeMessages(), Function(m) m.Contains("enable write-back"))
+        Client.AssertNoErrors()
+    End Sub
+
     ' Calculation > New/Edit/Delete Function (Category): each change of the function library reaches its
     ' store in isolated storage (seeded from Settings/UDF.xml with the predefined functions).
     <Fact>
@@ -105,13 +132,7 @@ Public Class AnalysisJobsTests
         Client.Click("Calculation", "New Function Category...")
         Assert.NotNull(StoredUDF().SelectSingleNode("XML/Category[@Name='Margins']"))
 
-        Client.Answer(Of frmFormulaEditor)(Sub(f)
-                                               f.txtFormulaName.Text = "Margin"
-                                               f.cmbFormulaCategory.SelectedItem = "Margins"
-                                               Dim ed As MDXEditor = f.GetType().GetField("_mdxEditor", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(f)
-                                               ed.MDX = "Sales-Cost"
-                                               f.cmdOK.PerformClick()
-                                           End Sub)
+        Client.Answer(Of frmFormulaEditor)(Sub(f) Client.FillFunction(f, "Margin", "Margins", "Sales-Cost"))
         Client.Click("Calculation", "New Function...")
         Assert.Equal("Sales-Cost", StoredUDF().SelectSingleNode("XML/Category[@Name='Margins']/UDF[@Name='Margin']/@Formula").Value)
 

@@ -22,30 +22,14 @@ Public Class CalculationJobsTests
                           End Function)
     End Function
 
-    ' Waits while a modeless dialog of this type is open (its answer runs from the client's dialog timer).
-    Private Shared Sub WaitClosed(Of TForm As Form)()
-        For i As Integer = 1 To 100
-            If Not Client.Run(Function() Application.OpenForms.OfType(Of TForm)().Any()) Then Return
-            Threading.Thread.Sleep(100)
-        Next
-        Assert.True(False, GetType(TForm).Name & " stayed open")
-    End Sub
-
-    ' J11: Calculation > Subtract..., the two members picked and a name given: the report gets the
+    ' Calculation > Subtract..., the two members picked and a name given: the report gets the
     ' calculated member as a new header, with Store Sales - Store Cost of each product family.
     <Fact>
     Public Sub SubtractAddsCalculatedMemberToTheReport()
         Dim g As OLAPGrid = NewSheet()
-        Client.Answer(Of frmAddFormula)(Sub(f)
-                                            f.cmbDimensions.SelectedItem = f.cmbDimensions.Items.Cast(Of DimensionGroup)().First(Function(d) d.Dimension = "Measures")
-                                            f.txtFomulaName.Text = "Margin"
-                                            f.flxVariables.Select(1, 1)
-                                            f.SetText("[Measures].[Store Sales]")
-                                            f.SetText("[Measures].[Store Cost]")
-                                            f.cmdOK.PerformClick()
-                                        End Sub)
+        Client.Answer(Of frmAddFormula)(Sub(f) Client.FillFormula(f, "Margin", "Measures", "[Measures].[Store Sales]", "[Measures].[Store Cost]"))
         Client.Click("Calculation", "Subtract")
-        WaitClosed(Of frmAddFormula)()
+        Client.WaitClosed(Of frmAddFormula)()
         Client.AssertNoErrors()
         Assert.Empty(Client.TakeMessages())
         Dim sales = Row(g, "Store Sales"), cost = Row(g, "Store Cost"), margin = Row(g, "Margin")
@@ -68,20 +52,42 @@ Public Class CalculationJobsTests
                        Client.RaiseMouse(tree, "OnMouseDown", tree.GetCellRect(row, 0).Location)
                        Cursor.Position = g.PointToScreen(New Point(g.Width \ 2, g.Height \ 2))
                    End Sub)
-        Client.Answer(Of frmAddFormula)(Sub(f)
-                                            f.txtFomulaName.Text = "DrinkPlusFood"
-                                            f.cmbDimensions.SelectedItem = f.cmbDimensions.Items.Cast(Of DimensionGroup)().First(Function(d) d.Dimension = "Product")
-                                            f.flxVariables.Select(1, 1)
-                                            f.SetText("[Product].[All Products].[Drink]")
-                                            f.SetText("[Product].[All Products].[Food]")
-                                            f.cmdOK.PerformClick()
-                                        End Sub)
+        Client.Answer(Of frmAddFormula)(Sub(f) Client.FillFormula(f, "DrinkPlusFood", "Product", "[Product].[All Products].[Drink]", "[Product].[All Products].[Food]"))
         Client.Run(Sub() Client.RaiseMouse(project._dragPanel, "OnMouseUp", Point.Empty))
-        WaitClosed(Of frmAddFormula)()
+        Client.WaitClosed(Of frmAddFormula)()
         Client.AssertNoErrors()
         Dim column As Integer = Array.IndexOf(Client.TopHeaders(g), "DrinkPlusFood")
         Assert.True(column >= 0, "The function is not in the report")
         Assert.Equal("2,710.00", Client.Run(Function() g.GetCellText(g.Rows.Fixed, g.Cols.Fixed + column)))
+    End Sub
+
+    ' A function of the user's that ends in a bracket, "(Member1-Member2)", made through Calculation > New Function...
+    ' and added through Calculation > Add Function To Report...: the function editor asks for Member1 and Member2,
+    ' and the report gets Drink - Food.
+    <Fact>
+    Public Sub FunctionEndingInABracketIsAddedToTheReport()
+        Dim g As OLAPGrid = NewSheet()
+        Client.AnswerInput("Differences")
+        Client.Click("Calculation", "New Function Category...")
+        Client.Answer(Of frmFormulaEditor)(Sub(f) Client.FillFunction(f, "Difference", "Differences", "(Member1-Member2)"))
+        Client.Click("Calculation", "New Function...")
+        Client.Answer(Of Brinolin.GUI.Controls.frmItemCollection)(Sub(f)
+                                                                     f.cmbItems.SelectedItem = "Difference"
+                                                                     f.cmdOK.PerformClick()
+                                                                 End Sub)
+        Dim variables() As String = Nothing
+        Client.Answer(Of frmAddFormula)(Sub(f)
+                                            variables = Enumerable.Range(1, f.flxVariables.Rows.Count - 1).Select(Function(r) CStr(f.flxVariables.GetData(r, 0))).ToArray()
+                                            If variables.Length <> 2 OrElse variables(1) <> "Member2" Then f.Close() : Return
+                                            Client.FillFormula(f, "DrinkLessFood", "Product", "[Product].[All Products].[Drink]", "[Product].[All Products].[Food]")
+                                        End Sub)
+        Client.Click("Calculation", "Add Function To Report...")
+        Client.WaitClosed(Of frmAddFormula)()
+        Client.AssertNoErrors()
+        Assert.Equal({"Member1", "Member2"}, variables)
+        Dim column As Integer = Array.IndexOf(Client.TopHeaders(g), "DrinkLessFood")
+        Assert.True(column >= 0, "The function is not in the report")
+        Assert.Equal("-564.00", Client.Run(Function() g.GetCellText(g.Rows.Fixed, g.Cols.Fixed + column)))
     End Sub
 
     ' The alias given in the Member Names frame of the Tools pane for this member, then its context menu item.
@@ -131,7 +137,7 @@ Public Class CalculationJobsTests
         Client.AssertNoErrors()
     End Sub
 
-    ' J10: Report > Slider Options... sets the scale 0..10000; the colour selectors' blue and red colour
+    ' Report > Slider Options... sets the scale 0..10000; the colour selectors' blue and red colour
     ' the cells as the grid's owner-draw reads them (ends of the scale, a value between); Report > Reset
     ' Slider Colors ends the colouring.
     <Fact>
@@ -162,7 +168,7 @@ Public Class CalculationJobsTests
         Client.AssertNoErrors()
     End Sub
 
-    ' J13: a member dragged to the Member Names frame and renamed "Drinks", added through its context
+    ' A member dragged to the Member Names frame and renamed "Drinks", added through its context
     ' menu to the selected report, replaces Drink in the grid header; Report > Member Properties... with a
     ' property ticked shows it in the report.
     <Fact>

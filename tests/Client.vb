@@ -94,6 +94,34 @@ Public NotInheritable Class Client
         Return Run(Function() (From c In Enumerable.Range(g.Cols.Fixed, g.Cols.Count - g.Cols.Fixed) Select CStr(g.GetData(row, c)).Trim()).ToArray())
     End Function
 
+    ' Waits while a modeless dialog of this type is open (its answer runs from the client's dialog timer).
+    Public Shared Sub WaitClosed(Of TForm As Form)()
+        For i As Integer = 1 To 100
+            If Not Client.Run(Function() Application.OpenForms.OfType(Of TForm)().Any()) Then Return
+            Threading.Thread.Sleep(100)
+        Next
+        Assert.True(False, GetType(TForm).Name & " stayed open")
+    End Sub
+
+    ''' <summary>Fills the open formula editor of a new function: its name, its category and its formula, then OK.</summary>
+    Public Shared Sub FillFunction(ByVal f As Brinolin.frmFormulaEditor, ByVal name As String, ByVal category As String, ByVal formula As String)
+        f.txtFormulaName.Text = name
+        f.cmbFormulaCategory.SelectedItem = category
+        Dim ed As Brinolin.GUI.OLAPControls.MDXEditor = f.GetType().GetField("_mdxEditor", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(f)
+        ed.MDX = formula
+        f.cmdOK.PerformClick()
+    End Sub
+
+    ''' <summary>Fills the open function editor: the dimension, the name, the two members in the variable rows, then OK.</summary>
+    Public Shared Sub FillFormula(ByVal f As Brinolin.GUI.OLAPControls.frmAddFormula, ByVal name As String, ByVal dimension As String, ByVal first As String, ByVal second As String)
+        f.cmbDimensions.SelectedItem = f.cmbDimensions.Items.Cast(Of Brinolin.GUI.OLAPControls.DimensionGroup)().First(Function(d) d.Dimension = dimension)
+        f.txtFomulaName.Text = name
+        f.flxVariables.Select(1, 1)
+        f.SetText(first)
+        f.SetText(second)
+        f.cmdOK.PerformClick()
+    End Sub
+
     ''' <summary>Header captions down the side (header column 0).</summary>
     Public Shared Function SideHeaders(ByVal g As Brinolin.GUI.OLAPControls.OLAPGrid) As String()
         Return Run(Function() (From r In Enumerable.Range(g.Rows.Fixed, g.Rows.Count - g.Rows.Fixed) Select CStr(g.GetData(r, 0)).Trim()).ToArray())

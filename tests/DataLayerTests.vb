@@ -166,6 +166,45 @@ Public Class DataLayerTests
         Assert.Equal({"Cola", "Lemonade", "Mineral Water"}, Captions(MDXBuilder.GETOLAPData(od, False), 0))
     End Sub
 
+    ' Add Series runs the text of GetMDX: a server set is only named there, and the quotes of a client set are doubled.
+    <Fact>
+    Public Sub AddSeriesQueryShowsTheNamedSetsMembers()
+        Dim od As OLAPData = ProductByMeasures()
+        od.NamedSetList.Add(New NamedSet("Top Sellers", NamedSet.NamedSetLocation.Server, "Product", "", ""))
+        Assert.Equal({"Cola", "Lemonade", "Mineral Water"}, Captions(MDXBuilder.GetCellSet(od, MDXBuilder.GetMDX(od, False)), 0))
+        od.NamedSetList.Clear()
+        od.NamedSetList.Add(New NamedSet("Meadow", NamedSet.NamedSetLocation.Client, "Product", "", "Filter([Product].[Food].[Dairy].Children, [Product].CurrentMember.Properties('Brand') = 'Meadow Farm')"))
+        Assert.Equal({"Milk", "Cheese"}, Captions(MDXBuilder.GetCellSet(od, MDXBuilder.GetMDX(od, False)), 0))
+    End Sub
+
+    ' A named set chosen for the Measures slicer picks the measure, also when another slicer follows it.
+    <Fact>
+    Public Sub MeasureNamedSetInTheSlicerPicksTheMeasure()
+        Dim od As OLAPData = NewReport()
+        od.DimensionList.Add("Product", "", DimensionContainer.DimensionType.Col)
+        od.DimensionList.Add("Measures", "", DimensionContainer.DimensionType.Slicer)
+        od.DimensionList.Add("Time", "", DimensionContainer.DimensionType.Slicer)
+        SelectMember(od, "Time", "[Time].[1997]")
+        od.NamedSetList.Add(New NamedSet("Sales", NamedSet.NamedSetLocation.Client, "Measures", "", "{[Measures].[Store Sales]}"))
+        Dim cs As ADOMD.Cellset = MDXBuilder.GETOLAPData(od, False)
+        Dim drink = Facts().Where(Function(f) f.Time(0) = "1997" AndAlso f.Product(0) = "Drink")
+        Assert.Equal(drink.Sum(Function(f) f.Sales), Convert.ToDouble(cs(Array.IndexOf(Captions(cs, 0), "Drink")).Value), 6)
+    End Sub
+
+    ' The layout panel's remove and the member browser's clear: the views re-query once per change.
+    <Fact>
+    Public Sub RemovingADimensionAnnouncesTheChangeOnce()
+        Dim od As OLAPData = ProductByMeasures()
+        od.DimensionList.Add("Store", "", DimensionContainer.DimensionType.Slicer)
+        Dim before, after As Integer
+        AddHandler od.BeforeOLAPDataChanged, Sub(s, e) before += 1
+        AddHandler od.OLAPDataChanged, Sub(s, e) after += 1
+        od.DimensionList.Remove("Product", "", False)
+        Assert.Equal({1, 1}, {before, after})
+        od.DimensionList.RemoveSlicer("Store", "")
+        Assert.Equal({2, 2}, {before, after})
+    End Sub
+
     ' The Product departments of 1997 by unit sales, largest first.
     Private Shared Function DepartmentsBySales() As String()
         Return (From f In Facts() Where f.Time(0) = "1997" Group By d = f.Product(1) Into u = Sum(f.Units) Order By u Descending Select d).ToArray()

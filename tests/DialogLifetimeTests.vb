@@ -40,4 +40,15 @@ Public Class DialogLifetimeTests
         Client.AssertNoErrors()
     End Sub
 
+    ' Tools > Options OK with autosave off, as shipped, keeps the stored autosave interval of 10 minutes for when
+    ' autosave is turned on again.
+    <Fact>
+    Public Sub OptionsOkWithAutosaveOffKeepsTheAutosaveInterval()
+        Assert.False(Client.Run(Function() Brinolin.OLAP.Client.AppSettings.Autosave))
+        Client.Answer(Of Brinolin.OLAP.Client.frmOptions)(Sub(f) f.cmdOK.PerformClick())
+        Client.Click("Tools", "Options")
+        Client.AssertNoErrors()
+        Assert.Equal(10, Client.Run(Function() Brinolin.OLAP.Client.AppSettings.AutosaveMin))
+    End Sub
+
 End Class

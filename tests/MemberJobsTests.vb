@@ -27,7 +27,7 @@ Public Class MemberJobsTests
                    End Sub)
     End Sub
 
-    ' J6: a member clicked in the explorer, then Select Children, gives its children; a member picked after
+    ' A member clicked in the explorer, then Select Children, gives its children; a member picked after
     ' drilling the explorer, then Retrieve Data, is the only header.
     <Fact>
     Public Sub PickedMembersBecomeTheReportHeaders()
@@ -43,7 +43,7 @@ Public Class MemberJobsTests
         Client.AssertNoErrors()
     End Sub
 
-    ' J7: New Named Selection (its expression made from the picked member, then typed) lists the set in the
+    ' New Named Selection (its expression made from the picked member, then typed) lists the set in the
     ' explorer; picked and retrieved it gives its members; Edit Named Selection with a new expression reaches
     ' the report at the next Retrieve Data; Delete Named Selection takes it away.
     <Fact>

@@ -21,7 +21,7 @@ Public Class NavigationJobsTests
         ClickCell(g, g.Rows.Fixed + Array.IndexOf(Client.SideHeaders(g), caption), 0)
     End Sub
 
-    ' J8: drill down on a selected member, drill up, expand, eliminate and restore, isolate.
+    ' Drill down on a selected member, drill up, expand, eliminate and restore, isolate.
     <Fact>
     Public Sub NavigateDrillsExpandsEliminatesAndIsolates()
         Dim g As OLAPGrid = Client.NewSpreadsheet("Measures", "Product")
@@ -49,7 +49,7 @@ Public Class NavigationJobsTests
         Assert.Equal(New String() {"Drink"}, Client.SideHeaders(g))
     End Sub
 
-    ' J9: Tools > Filter keeps the products above 1000 units; Tools > Sort orders them by units,
+    ' Tools > Filter keeps the products above 1000 units; Tools > Sort orders them by units,
     ' descending across the hierarchy. Each dialog is answered with the Unit Sales tuple, then the
     ' report is retrieved.
     <Fact>
@@ -78,7 +78,7 @@ Public Class NavigationJobsTests
         Assert.Equal("1,637.00", Client.Run(Function() g.GetCellText(g.Rows.Fixed + 1, g.Cols.Fixed)))
     End Sub
 
-    ' J23: Edit > Undo puts back the layout before a drill down; Edit > Redo drills again.
+    ' Edit > Undo puts back the layout before a drill down; Edit > Redo drills again.
     <Fact>
     Public Sub UndoAndRedoADrillDown()
         Dim g As OLAPGrid = Client.NewSpreadsheet("Measures", "Product")

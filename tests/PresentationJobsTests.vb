@@ -71,7 +71,7 @@ Public Class PresentationJobsTests
         Assert.Equal({"frmCellProperties", "frmMDX", "frmPresentationImage", "frmAddServer", "frmChartOptions", "frmGaugeOptions"}, opened.ToArray())
     End Sub
 
-    ' J17: Report > Set Heading renames the report; Spreadsheet > Show Bar Chart draws bars in the cells.
+    ' Report > Set Heading renames the report; Spreadsheet > Show Bar Chart draws bars in the cells.
     <Fact>
     Public Sub SetHeadingAndShowBarChartChangeTheSpreadsheet()
         Dim rpt As Report = NewReport("New Spreadsheet", "[Measures].[Unit Sales]")
@@ -88,7 +88,7 @@ Public Class PresentationJobsTests
         Client.AssertNoErrors()
     End Sub
 
-    ' J18: Chart > Chart Type > Bar Chart turns the series into bars; Chart Options OK keeps them.
+    ' Chart > Chart Type > Bar Chart turns the series into bars; Chart Options OK keeps them.
     <Fact>
     Public Sub ChartTypeMenuSetsTheSeriesType()
         Dim chart As OLAPChart = NewReport("New Chart", "[Measures].[Unit Sales]").OlapDataContainer.Content
@@ -101,7 +101,7 @@ Public Class PresentationJobsTests
         Client.AssertNoErrors()
     End Sub
 
-    ' J19: Perspective Chart > Add Correlation Line adds the line, Remove Correlation Line takes it away,
+    ' Perspective Chart > Add Correlation Line adds the line, Remove Correlation Line takes it away,
     ' Transpose Chart swaps X and Y.
     <Fact>
     Public Sub PerspectiveCorrelationAndTranspose()
@@ -161,6 +161,30 @@ Public Class PresentationJobsTests
         Client.AssertNoErrors()
     End Sub
 
+    ' A gauge report given a calculated member below zero, Calculation > Subtract of Store Sales from Store Cost: every
+    ' gauge, circular and then linear, gets a scale from below its figure to above it, its pointer on the scale.
+    <Fact>
+    Public Sub GaugeScalesTakeInFiguresBelowZero()
+        Dim gauge As OLAPGauge = NewReport("New Gauge", "[Measures].[Store Cost]").OlapDataContainer.Content
+        Client.Answer(Of frmAddFormula)(Sub(f) Client.FillFormula(f, "Loss", "Measures", "[Measures].[Store Cost]", "[Measures].[Store Sales]"))
+        Client.Click("Calculation", "Subtract")
+        Client.WaitClosed(Of frmAddFormula)()
+        Client.AssertNoErrors()
+        Dim onScale As Action(Of Double()()) = Sub(scales)
+                                                   Assert.Equal(6, scales.Length) ' Store Cost and Loss of Drink, Food and Non-Consumable
+                                                   Assert.Contains(scales, Function(s) s(1) < 0)
+                                                   Assert.All(scales, Sub(s) Assert.True(s(0) < s(1) And s(1) < s(2), String.Join(" ", s)))
+                                               End Sub
+        onScale(Client.Run(Function() gauge.CircularGauges.Cast(Of Dundas.Gauges.WinControl.CircularGauge)().Select(Function(g) {g.Scales(0).Minimum, g.Pointers(0).Value, g.Scales(0).Maximum}).ToArray()))
+        Client.Answer(Of Brinolin.frmGaugeOptions)(Sub(f)
+                                                       f.cmbGaugeType.SelectedItem = "Linear"
+                                                       f.cmdOK.PerformClick()
+                                                   End Sub)
+        Client.Click("Gauge", "Gauge Options")
+        onScale(Client.Run(Function() gauge.LinearGauges.Cast(Of Dundas.Gauges.WinControl.LinearGauge)().Select(Function(g) {g.Scales(0).Minimum, g.Pointers(0).Value, g.Scales(0).Maximum}).ToArray()))
+        Client.AssertNoErrors()
+    End Sub
+
     ' A new gauge report has no gauges until Retrieve Data: opening the Gauge menu leaves Gauge Options disabled
     ' until then, as Chart Options is, instead of letting the options read a first gauge that is not there (index out of range).
     <Fact>
@@ -176,7 +200,7 @@ Public Class PresentationJobsTests
         Client.AssertNoErrors()
     End Sub
 
-    ' J20: Gauge > Gauge Options, type Linear: the report shows linear gauges, with their pointers, instead of
+    ' Gauge > Gauge Options, type Linear: the report shows linear gauges, with their pointers, instead of
     ' circular ones.
     <Fact>
     Public Sub GaugeOptionsSwitchToLinearGauges()
@@ -195,7 +219,7 @@ Public Class PresentationJobsTests
         Client.AssertNoErrors()
     End Sub
 
-    ' J25: View > Dashboard View tiles the reports; Tools > View Presentation enters and leaves presentation mode.
+    ' View > Dashboard View tiles the reports; Tools > View Presentation enters and leaves presentation mode.
     <Fact>
     Public Sub DashboardAndPresentationModeToggle()
         NewReport("New Spreadsheet", "[Measures].[Unit Sales]")
@@ -240,7 +264,7 @@ Public Class PresentationJobsTests
         Client.AssertNoErrors()
     End Sub
 
-    ' J26: Edit > Copy Report as comma-separated text puts member captions and values on the clipboard.
+    ' Edit > Copy Report as comma-separated text puts member captions and values on the clipboard.
     <Fact>
     Public Sub CopyReportPutsCsvOnTheClipboard()
         Dim grid As OLAPGrid = NewReport("New Spreadsheet", "[Measures].[Unit Sales]").OlapDataContainer.Content
@@ -257,7 +281,7 @@ Public Class PresentationJobsTests
         Client.AssertNoErrors()
     End Sub
 
-    ' J27: File > Print Preview shows the report's pages.
+    ' File > Print Preview shows the report's pages.
     <Fact>
     Public Sub PrintPreviewShowsPages()
         NewReport("New Spreadsheet", "[Measures].[Unit Sales]")

@@ -19,6 +19,12 @@ Public Class ProjectJobsTests
 
     ' Under Mono a FileDialog shows an internal form (CommonDialog+DialogForm) that Client.Answer
     ' cannot name, so a timer on the UI thread types the file name into it and presses Open/Save.
+    ' File > Save Project As..., the file dialog answered with this file.
+    Private Shared Sub SaveProjectAs(ByVal file As String)
+        AnswerFileDialog(file)
+        Client.Click("File", "Save Project As")
+    End Sub
+
     Private Shared Sub AnswerFileDialog(ByVal file As String)
         Client.Run(Sub()
                        Dim t As New Timer With {.Interval = 50}
@@ -75,8 +81,7 @@ Public Class ProjectJobsTests
         Dim before As List(Of String) = GridTexts(grid)
         Assert.Contains(before, Function(t) t.Length > 0)
         Dim file As String = Path.Combine(_dir, "saved.cla")
-        AnswerFileDialog(file)
-        Client.Click("File", "Save Project As")
+        SaveProjectAs(file)
         Assert.True(IO.File.Exists(file))
         Assert.Contains(file, Client.Run(Function() Client.Main._mnuRecentProjects.MenuItems.Cast(Of MenuItem).Select(Function(m) m.Text).ToList()))
         Client.Click("File", "Close Project")
@@ -122,8 +127,7 @@ Public Class ProjectJobsTests
     Public Sub RecentProjectClosesThroughItsWindow()
         NewProjectWithReport()
         Dim file As String = Path.Combine(_dir, "recent.cla")
-        AnswerFileDialog(file)
-        Client.Click("File", "Save Project As")
+        SaveProjectAs(file)
         Dim saved As Brinolin.OLAP.Client.frmProject = Client.Run(Function() Client.Main._frmProject)
         Client.Click("File", "Recent Projects", file)
         Assert.Empty(Client.TakeMessages())
@@ -145,8 +149,7 @@ Public Class ProjectJobsTests
     Public Sub ProjectGivenAsArgumentOpensUnchanged()
         NewProjectWithReport()
         Dim file As String = Path.Combine(_dir, "argument.cla")
-        AnswerFileDialog(file)
-        Client.Click("File", "Save Project As")
+        SaveProjectAs(file)
         Dim first As Brinolin.OLAP.Client.frmMain = Client.Main
         Dim started As Brinolin.OLAP.Client.frmMain = Client.Run(Function()
                                                                      CType(GetType(IsolatedStorageHelper).GetField("_cacheList", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).GetValue(Nothing), SortedList).Clear()
@@ -165,6 +168,69 @@ Public Class ProjectJobsTests
                        End Sub)
         End Try
         Client.AssertNoErrors()
+    End Sub
+
+    Private Shared Function RecentProjects() As List(Of String)
+        Return Client.Run(Function() Client.Main._mnuRecentProjects.MenuItems.Cast(Of MenuItem).Select(Function(m) m.Text).ToList())
+    End Function
+
+    ' File > Save Project As... under a name already in File > Recent Projects keeps the other recent
+    ' projects, and a file name with an apostrophe is listed as well.
+    <Fact>
+    Public Sub SaveAsAgainKeepsOtherRecentProjects()
+        NewProjectWithReport()
+        Client.Run(Sub()
+                       For Each p As String In Brinolin.OLAP.Client.AppSettings.GetProjectList
+                           Brinolin.OLAP.Client.AppSettings.RemoveProject(p)
+                       Next
+                   End Sub)
+        Dim a As String = Path.Combine(_dir, "a.cla"), b As String = Path.Combine(_dir, "b.cla"), c As String = Path.Combine(_dir, "bob's.cla")
+        For Each file As String In {a, b, b, c}
+            If IO.File.Exists(file) Then Client.AnswerMessageBox(DialogResult.Yes)
+            SaveProjectAs(file)
+        Next
+        Assert.Equal({a, b, c}, RecentProjects())
+        Client.AssertNoErrors()
+    End Sub
+
+    ' A saved report linked to a report the file no longer holds: File > Open Project opens it and
+    ' File > Save Project saves it again.
+    <Fact>
+    Public Sub ProjectLinkingToMissingReportOpensAndSavesAgain()
+        NewProjectWithReport()
+        Dim file As String = Path.Combine(_dir, "linked.cla")
+        SaveProjectAs(file)
+        Dim doc As New System.Xml.XmlDocument
+        doc.Load(file)
+        Dim link As System.Xml.XmlElement = doc.CreateElement("LinkedReport")
+        link.SetAttribute("Report", "Gone")
+        doc.SelectSingleNode("//Report/LinkedReports").AppendChild(link)
+        doc.Save(file)
+        Client.Click("File", "Close Project")
+        AnswerFileDialog(file)
+        Client.Click("File", "Open Project")
+        Assert.Equal(1, Client.Run(Function() Client.Main._frmProject.reportContainer.GetReports().Count))
+        Client.Click("File", "Save Project")
+        Client.AssertNoErrors()
+    End Sub
+
+    ' When saving from the save prompt fails (its folder is gone), File > New Project shows the error
+    ' and keeps the changed project open.
+    <Fact>
+    Public Sub FailedSaveAtPromptKeepsProject()
+        NewProjectWithReport()
+        Dim folder As String = Path.Combine(_dir, "gone")
+        Directory.CreateDirectory(folder)
+        SaveProjectAs(Path.Combine(folder, "kept.cla"))
+        Directory.Delete(folder, True)
+        Client.Click("Report", "Retrieve Data")
+        Dim project As Brinolin.OLAP.Client.frmProject = Client.Run(Function() Client.Main._frmProject)
+        Client.AnswerMessageBox(DialogResult.Yes)
+        Client.Click("File", "New Project")
+        Assert.Contains("Do you want to save the current project?", Client.TakeMessages())
+        Assert.Contains("kept.cla", Assert.ThrowsAny(Of Exception)(Sub() Client.AssertNoErrors()).Message)
+        Assert.Same(project, Client.Run(Function() Client.Main._frmProject))
+        Assert.Equal(1, Client.Run(Function() Client.Main._frmProject.reportContainer.GetReports().Count))
     End Sub
 
     ' File > Exit on a changed project asks to save; Cancel keeps the program and the project open.

@@ -101,7 +101,7 @@ Public Class QueryJobsTests
         Assert.Equal((From p As ADOMD.Position In cs.Axes(0).Positions Select p.Members(0).Caption).ToArray(), Client.SideHeaders(g))
     End Sub
 
-    ' J5: Navigation > Switch Dimensions swaps the axes of the query.
+    ' Navigation > Switch Dimensions swaps the axes of the query.
     <Fact>
     Public Sub SwitchDimensionsSwapsAxes()
         Dim g As OLAPGrid = ProductByMeasures()

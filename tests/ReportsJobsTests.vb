@@ -1,3 +1,4 @@
+Imports System.Reflection
 Imports Brinolin.GUI.OLAPControls
 
 ' Quick statistics on a grid selection, and work with several reports, as a user runs them from the
@@ -18,7 +19,32 @@ Public Class ReportsJobsTests
         Return Client.Run(Function() (From m As MenuItem In window.MenuItems Select m.Text).ToArray())
     End Function
 
-    ' J21: Tools > IntelliMath over the Unit Sales of the three product families shows their sum,
+    ' A click with this button in the middle of the side header cell showing this caption, as the mouse
+    ' gives it. The context menu a right click opens is closed again once it shows, as a click elsewhere does.
+    Private Shared Sub ClickSide(ByVal g As OLAPGrid, ByVal caption As String, ByVal button As MouseButtons)
+        Dim row As Integer = g.Rows.Fixed + Array.IndexOf(Client.SideHeaders(g), caption)
+        Client.Run(Sub()
+                       Dim tries As Integer = 0
+                       Dim close As MethodInvoker = Nothing
+                       close = Sub()
+                                   Dim menu As Menu = CType(GetType(OLAPGrid).GetField("_ctxMenu", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(g), Menu)
+                                   If menu IsNot Nothing AndAlso GetType(Menu).GetField("Wnd", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(menu) IsNot Nothing Then
+                                       GetType(ContextMenu).GetMethod("Hide", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(menu, Nothing)
+                                   ElseIf tries < 100 Then
+                                       tries += 1
+                                       g.BeginInvoke(close)
+                                   End If
+                               End Sub
+                       If button = MouseButtons.Right Then g.BeginInvoke(close)
+                       Dim r As Rectangle = Rectangle.Intersect(g.GetCellRect(row, 0), g.ClientRectangle)
+                       Dim e As New MouseEventArgs(button, 1, r.X + r.Width \ 2, r.Y + r.Height \ 2, 0)
+                       For Each name As String In {"OnMouseDown", "OnMouseUp"}
+                           GetType(Control).GetMethod(name, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(g, New Object() {e})
+                       Next
+                   End Sub)
+    End Sub
+
+    ' Tools > IntelliMath over the Unit Sales of the three product families shows their sum,
     ' count and average as the cube gives them (1073 + 1637 + 649), and follows a new selection.
     <Fact>
     Public Sub IntelliMathShowsStatisticsOfTheSelection()
@@ -36,7 +62,7 @@ Public Class ReportsJobsTests
         Client.AssertNoErrors()
     End Sub
 
-    ' J22: Report > Add Selection To New Report > Spreadsheet makes a second report holding the selected
+    ' Report > Add Selection To New Report > Spreadsheet makes a second report holding the selected
     ' members, listed in the Window menu; Window > <first report> switches back, Report > Add Selection
     ' To Report > <second report> replaces its members, and Report > Delete Report (answered Yes) removes it.
     <Fact>
@@ -70,6 +96,32 @@ Public Class ReportsJobsTests
         If Client.Run(Function() Client.Main._frmProject.IsDirty) Then Client.AnswerMessageBox(DialogResult.No)
         Client.Click("File", "New Project")
         Client.TakeMessages()
+    End Sub
+
+    ' A right click on a side header member adds it to the selected members before the context menu
+    ' opens, and one on a member already selected keeps it; Navigation > Eliminate then removes both.
+    <Fact>
+    Public Sub RightClickOnHeaderMembersAddsThemToTheSelection()
+        Dim g As OLAPGrid = Client.NewSpreadsheet("Measures", "Product")
+        ClickSide(g, "Drink", MouseButtons.Left)
+        ClickSide(g, "Food", MouseButtons.Right)
+        ClickSide(g, "Drink", MouseButtons.Right)
+        Client.Click("Navigation", "Eliminate")
+        Client.AssertNoErrors()
+        Assert.Equal(New String() {"All Products", "Non-Consumable"}, Client.SideHeaders(g))
+    End Sub
+
+    ' Edit > Undo and Edit > Redo on a report with nothing to undo or redo leave its linked-report
+    ' updates on.
+    <Fact>
+    Public Sub UndoAndRedoWithNothingToUndoKeepLinkedReportUpdatesOn()
+        Dim g As OLAPGrid = Client.NewSpreadsheet("Product", "Measures")
+        Assert.False(Client.Run(Function() Selected().CanUndo OrElse Selected().CanRedo))
+        Client.Click("Edit", "Undo")
+        Assert.True(Client.Run(Function() g.UpdateLinkedReports), "Undo switched linked-report updates off")
+        Client.Click("Edit", "Redo")
+        Assert.True(Client.Run(Function() g.UpdateLinkedReports), "Redo switched linked-report updates off")
+        Client.AssertNoErrors()
     End Sub
 
 End Class
