@@ -18,7 +18,7 @@ Namespace ADODB
             Return New System.Runtime.InteropServices.COMException(message, &H80004005)
         End Function
 
-        Friend Function Br(ByVal name As String) As String
+        Friend Function Bracket(ByVal name As String) As String
             Return "[" & name.Replace("]", "]]") & "]"
         End Function
 
@@ -53,7 +53,7 @@ Namespace ADODB
 
     ''' <summary>A writeback cell: one leaf ordinal per dimension (index 0, Measures, unused) and a value added to a measure column.</summary>
     Friend Class Delta
-        Public Cube As OlapCube, Leaf As Integer(), Col As Integer, V As Double
+        Public Cube As OlapCube, Leaf As Integer(), Col As Integer, Value As Double
     End Class
 
     Friend Class OlapCatalog
@@ -66,7 +66,7 @@ Namespace ADODB
         Public Props As New List(Of String())   ' name, type
         Public ReadOnly Property UName As String
             Get
-                Return Dm.UName & "." & Br(Name)
+                Return Dm.UName & "." & Bracket(Name)
             End Get
         End Property
         Public Function Members() As List(Of Mbr)
@@ -147,7 +147,7 @@ Namespace ADODB
         Public Shared Function NewCalc(ByVal d As OlapDim, ByVal parent As Mbr, ByVal name As String, ByVal expr As MdxNode, ByVal solve As Integer, ByVal fmt As String, ByVal n As Integer) As Mbr
             Dim m As New Mbr With {.Dm = d, .Parent = parent, .Name = name, .Caption = name, .Key = name, .IsCalc = True, .Expr = expr, .Solve = solve, .Fmt = fmt}
             m.Level = If(parent Is Nothing, 0, parent.Level + 1)
-            m.UName = If(parent Is Nothing, d.UName, parent.UName) & "." & Br(name)
+            m.UName = If(parent Is Nothing, d.UName, parent.UName) & "." & Bracket(name)
             m.Path = If(parent Is Nothing, New Integer() {}, parent.Path).Concat({100000 + n}).ToArray()
             Return m
         End Function
@@ -182,7 +182,7 @@ Namespace ADODB
             For Each mx As XmlElement In x.SelectNodes("Measures/Measure")
                 Dim m As New Mbr With {.Dm = ms, .Name = mx.GetAttribute("name"), .Agg = If(mx.GetAttribute("aggregator"), "sum").ToLowerInvariant(), .Fmt = mx.GetAttribute("formatString")}
                 If m.Agg = "" Then m.Agg = "sum"
-                m.Caption = m.Name : m.Key = m.Name : m.UName = "[Measures]." & Br(m.Name)
+                m.Caption = m.Name : m.Key = m.Name : m.UName = "[Measures]." & Bracket(m.Name)
                 m.Col = Array.IndexOf(cols, mx.GetAttribute("column"))
                 If m.Col < 0 AndAlso m.Agg <> "count" Then Throw OlapError("The measure '" & m.Name & "' names no fact column.")
                 m.Path = {ms.Roots.Count}
@@ -208,7 +208,7 @@ Namespace ADODB
 
         Private Function LoadDim(ByVal x As XmlElement) As OlapDim
             Dim d As New OlapDim With {.Name = x.GetAttribute("name"), .Kind = x.GetAttribute("type"), .Index = Dims.Count}
-            d.UName = Br(d.Name)
+            d.UName = Bracket(d.Name)
             Dim allName As String = x.GetAttribute("allMember")
             d.HasAll = allName <> ""
             If d.HasAll Then d.Levels.Add(New OlapLevel With {.Dm = d, .Name = "(All)"})
@@ -221,7 +221,7 @@ Namespace ADODB
             Next
             Dim top As Mbr = Nothing
             If d.HasAll Then
-                top = New Mbr With {.Dm = d, .Name = allName, .Caption = allName, .Key = allName, .UName = d.UName & "." & Br(allName)}
+                top = New Mbr With {.Dm = d, .Name = allName, .Caption = allName, .Key = allName, .UName = d.UName & "." & Bracket(allName)}
                 d.Roots.Add(top)
             End If
             For Each mx As XmlElement In x.SelectNodes("M")
@@ -242,7 +242,7 @@ Namespace ADODB
             Dim m As New Mbr With {.Dm = d, .Parent = parent, .Name = x.GetAttribute("name"), .Level = If(parent Is Nothing, 0, parent.Level + 1)}
             m.Caption = If(x.HasAttribute("caption"), x.GetAttribute("caption"), m.Name)
             m.Key = If(x.HasAttribute("key"), x.GetAttribute("key"), m.Name)
-            m.UName = If(parent Is Nothing, d.UName, parent.UName) & "." & Br(m.Name)
+            m.UName = If(parent Is Nothing, d.UName, parent.UName) & "." & Bracket(m.Name)
             If m.Level >= d.Levels.Count Then Throw OlapError("The member '" & m.UName & "' is deeper than the levels of its dimension.")
             For Each p As String() In d.Levels(m.Level).Props
                 Dim v As String = x.GetAttribute(p(0).Replace(" ", "_"))
@@ -455,7 +455,7 @@ Namespace ADODB
                                 list = TreeOp(m, op)
                             End If
                             For Each m As Mbr In list
-                                rows.Add({c.Catalog, Nothing, c.Name, d.UName, d.UName, m.Lvl.UName, m.Level, m.Path.Last(), m.Name, m.UName, m.MemberType, Nothing, m.Caption, m.Children.Count, If(m.Parent Is Nothing, Nothing, CType(m.Parent.Level, Object)), If(m.Parent Is Nothing, Nothing, m.Parent.UName), If(m.Parent Is Nothing, 0, 1), Nothing, If(m.IsCalc, m.Expr.Text, Nothing)})
+                                rows.Add({c.Catalog, Nothing, c.Name, d.UName, d.UName, m.Lvl.UName, m.Level, m.Path.Last(), m.Name, m.UName, m.MemberType, Nothing, m.Caption, m.Children.Count, If(m.Parent Is Nothing, Nothing, CType(m.Parent.Level, Object)), If(m.Parent Is Nothing, Nothing, m.Parent.UName), If(m.Parent Is Nothing, 0, 1), Nothing, If(m.IsCalc, m.Expr.Source, Nothing)})
                             Next
                         Next
                     Next

@@ -56,7 +56,7 @@ Namespace ADODB
             _calcs.RemoveAll(Function(x) x.UName = m.UName)
             _calcs.Add(m)
             _calcKeys(Key(NameParts(m.UName))) = m
-            If written IsNot Nothing Then _calcKeys(Key(written.A.Select(Function(s) s.S))) = m
+            If written IsNot Nothing Then _calcKeys(Key(written.Args.Select(Function(s) s.Text))) = m
         End Sub
 
         Private Function Defaults() As Mbr()
@@ -75,20 +75,20 @@ Namespace ADODB
 #Region "Statements"
         Private Sub Define(ByVal st As MdxStatement)
             For Each d As MdxNode In st.Defs
-                Dim segs As List(Of MdxNode) = d.A(0).A
-                If d.K = "SET" Then
-                    _setDefs(segs.Last().S) = d.A(1)
-                    _sets.Remove(segs.Last().S)
+                Dim segs As List(Of MdxNode) = d.Args(0).Args
+                If d.Kind = "SET" Then
+                    _setDefs(segs.Last().Text) = d.Args(1)
+                    _sets.Remove(segs.Last().Text)
                     Continue For
                 End If
-                Dim dm As OlapDim = Cube.FindDim(segs(0).S)
-                If dm Is Nothing OrElse segs.Count < 2 Then Throw OlapError("The calculated member " & Text(d.A(0)) & " must name a dimension of cube [" & Cube.Name & "].")
+                Dim dm As OlapDim = Cube.FindDim(segs(0).Text)
+                If dm Is Nothing OrElse segs.Count < 2 Then Throw OlapError("The calculated member " & Text(d.Args(0)) & " must name a dimension of cube [" & Cube.Name & "].")
                 Dim parent As Mbr = Nothing
                 If segs.Count > 2 Then
-                    Dim pn As New MdxNode With {.K = "PATH", .A = segs.Take(segs.Count - 1).ToList()}
+                    Dim pn As New MdxNode With {.Kind = "PATH", .Args = segs.Take(segs.Count - 1).ToList()}
                     parent = ToMbr(Ev(pn, Defaults()))
                 End If
-                AddCalc(Mbr.NewCalc(dm, parent, segs.Last().S, d.A(1), CInt(d.V), d.S, _calcs.Count), d.A(0))
+                AddCalc(Mbr.NewCalc(dm, parent, segs.Last().Text, d.Args(1), CInt(d.Value), d.Text, _calcs.Count), d.Args(0))
             Next
         End Sub
 
@@ -106,11 +106,11 @@ Namespace ADODB
             Define(st)
             Dim res As New CellResult
             Dim c As Mbr() = Slicer(st, res.Slicer)
-            Dim axes As List(Of MdxNode) = st.Axes.OrderBy(Function(a) CInt(a.V)).ToList()
+            Dim axes As List(Of MdxNode) = st.Axes.OrderBy(Function(a) CInt(a.Value)).ToList()
             For i As Integer = 0 To axes.Count - 1
-                If CInt(axes(i).V) <> i Then Throw OlapError("Axis numbers must run from 0 without gaps.")
+                If CInt(axes(i).Value) <> i Then Throw OlapError("Axis numbers must run from 0 without gaps.")
             Next
-            Dim sets As List(Of MSet) = axes.Select(Function(a) ToSet(Ev(a.A(0), c))).ToList()
+            Dim sets As List(Of MSet) = axes.Select(Function(a) ToSet(Ev(a.Args(0), c))).ToList()
             Dim used As New List(Of OlapDim)(res.Slicer.Select(Function(m) m.Dm))
             For Each m As Mbr In sets.Where(Function(s) s.Count > 0).SelectMany(Function(s) s(0))
                 If used.Contains(m.Dm) Then Throw OlapError("The " & m.Dm.Name & " dimension is used by more than one axis or by an axis and the WHERE clause.")
@@ -118,7 +118,7 @@ Namespace ADODB
             Next
             Dim full As List(Of MSet) = sets.ToList()
             For k As Integer = 0 To axes.Count - 1
-                If Not axes(k).Q Then Continue For
+                If Not axes(k).Flag Then Continue For
                 Dim kk As Integer = k
                 sets(k) = New MSet(full(k).Where(Function(t) Combos(full, kk).Any(Function(o) Not IsNothing(SafeCell(WithT(WithT(c, t), o))))))
             Next
@@ -158,7 +158,7 @@ Namespace ADODB
             If c.Any(Function(m) m.IsCalc) Then Throw OlapError("Drillthrough is not allowed on a calculated cell.")
             Dim dims As List(Of OlapDim) = Cube.Dims.Skip(1).ToList()
             Dim measures As List(Of Mbr) = Cube.Dims(0).Roots.FindAll(Function(m) m.Col >= 0)
-            Dim cols As String() = dims.Select(Function(d) d.UName & "." & Br(d.Levels.Last().Name)).Concat(measures.Select(Function(m) m.UName)).ToArray()
+            Dim cols As String() = dims.Select(Function(d) d.UName & "." & Bracket(d.Levels.Last().Name)).Concat(measures.Select(Function(m) m.UName)).ToArray()
             Dim leaves As List(Of Dictionary(Of Integer, Mbr)) = dims.Select(Function(d) d.All.Where(Function(m) m.Children.Count = 0).ToDictionary(Function(m) m.Lo)).ToList()
             Dim rows As New List(Of Object())
             For r As Integer = 0 To Cube.NFacts - 1
@@ -175,13 +175,13 @@ Namespace ADODB
             If Not Cube.Write Then Throw OlapError("The cube [" & Cube.Name & "] is not write-enabled.")
             Dim all As New List(Of Delta)
             For Each u As MdxNode In st.Updates
-                Dim s As MSet = ToSet(Ev(u.A(0), Defaults()))
+                Dim s As MSet = ToSet(Ev(u.Args(0), Defaults()))
                 If s.Count <> 1 Then Throw OlapError("UPDATE CUBE needs a single tuple.")
                 Dim c As Mbr() = WithT(Defaults(), s(0))
                 If c.Any(Function(m) m.IsCalc OrElse m.VTItems IsNot Nothing) Then Throw OlapError("Cannot write to a calculated member.")
                 Dim ms As Mbr = c(0)
                 If ms.Col < 0 OrElse ms.Agg <> "sum" Then Throw OlapError("The measure " & ms.UName & " cannot be written to.")
-                Dim v As Double = Num(Val(u.A(1), c))
+                Dim v As Double = Num(Val(u.Args(1), c))
                 Dim sizes As Integer() = c.Select(Function(m) If(m.Dm.IsMeasures, 1, m.Hi - m.Lo + 1)).ToArray()
                 Dim n As Long = sizes.Aggregate(1L, Function(a, b) a * b)
                 If n > 2000000 Then Throw OlapError("The tuple covers too many leaf cells to allocate.")
@@ -203,20 +203,20 @@ Namespace ADODB
                 Next
                 For Each dl As Delta In Deltas().Concat(all)
                     If dl.Col = ms.Col AndAlso Matches(c, dl.Leaf) Then
-                        cur(index(Function(d) dl.Leaf(d))) += dl.V
-                        total += dl.V
+                        cur(index(Function(d) dl.Leaf(d))) += dl.Value
+                        total += dl.Value
                     End If
                 Next
-                If u.S <> "USE_EQUAL_ALLOCATION" AndAlso u.S <> "USE_EQUAL_INCREMENT" Then Throw OlapError(u.S & " is not supported.")
+                If u.Text <> "USE_EQUAL_ALLOCATION" AndAlso u.Text <> "USE_EQUAL_INCREMENT" Then Throw OlapError(u.Text & " is not supported.")
                 For x As Integer = 0 To CInt(n) - 1
-                    Dim dv As Double = If(u.S = "USE_EQUAL_INCREMENT", (v - total) / n, v / n - cur(x))
+                    Dim dv As Double = If(u.Text = "USE_EQUAL_INCREMENT", (v - total) / n, v / n - cur(x))
                     If dv = 0 Then Continue For
                     Dim leaf As Integer() = New Integer(c.Length - 1) {}, rest As Integer = x
                     For d As Integer = 1 To c.Length - 1
                         leaf(d) = c(d).Lo + rest Mod sizes(d)
                         rest \= sizes(d)
                     Next
-                    all.Add(New Delta With {.Cube = Cube, .Leaf = leaf, .Col = ms.Col, .V = dv})
+                    all.Add(New Delta With {.Cube = Cube, .Leaf = leaf, .Col = ms.Col, .Value = dv})
                 Next
             Next
             Return all
@@ -296,7 +296,7 @@ Namespace ADODB
             If ms.Agg = "sum" Then
                 For Each dl As Delta In Deltas()
                     If dl.Col = ms.Col AndAlso Matches(c, dl.Leaf) Then
-                        sum += CDec(dl.V)
+                        sum += CDec(dl.Value)
                         n += 1
                     End If
                 Next
@@ -427,40 +427,40 @@ Namespace ADODB
         End Function
 
         Private Shared Function Text(ByVal path As MdxNode) As String
-            Return String.Join(".", path.A.Select(Function(s) If(s.Q, If(CStr(s.V) = "&", "&", "") & Br(s.S), s.S)))
+            Return String.Join(".", path.Args.Select(Function(s) If(s.Flag, If(CStr(s.Value) = "&", "&", "") & Bracket(s.Text), s.Text)))
         End Function
 #End Region
 
 #Region "Expressions"
         Private Function Ev(ByVal n As MdxNode, ByVal c As Mbr()) As Object
-            Select Case n.K
-                Case "NUM" : Return n.V
-                Case "STR" : Return n.S
+            Select Case n.Kind
+                Case "NUM" : Return n.Value
+                Case "STR" : Return n.Text
                 Case "NULL", "EMPTY" : Return Nothing
                 Case "PATH" : Return Path(n, c)
                 Case "SET"
                     Dim r As New MSet
-                    For Each a As MdxNode In n.A
+                    For Each a As MdxNode In n.Args
                         AddTo(r, Ev(a, c))
                     Next
                     Return r
                 Case "TUPLE"
                     Dim t As New List(Of Mbr)
-                    For Each a As MdxNode In n.A
+                    For Each a As MdxNode In n.Args
                         Dim x As Object = Ev(a, c)
                         If TypeOf x Is Mbr() Then t.AddRange(CType(x, Mbr())) Else t.Add(ToMbr(x))
                     Next
                     Return t.ToArray()
                 Case "RANGE"
-                    Dim a As Mbr = ToMbr(Ev(n.A(0), c)), b As Mbr = ToMbr(Ev(n.A(1), c))
+                    Dim a As Mbr = ToMbr(Ev(n.Args(0), c)), b As Mbr = ToMbr(Ev(n.Args(1), c))
                     If a Is Nothing OrElse b Is Nothing Then Return New MSet
                     Dim lm As List(Of Mbr) = a.Lvl.Members()
                     Dim i As Integer = lm.IndexOf(a), j As Integer = lm.IndexOf(b)
                     If i < 0 OrElse j < 0 OrElse a.Level <> b.Level Then Throw OlapError("A range needs two stored members of one level.")
                     Return New MSet(lm.Skip(Math.Min(i, j)).Take(Math.Abs(j - i) + 1).Select(Function(m) New Mbr() {m}))
                 Case "UN"
-                    If n.S = "NOT" Then Return Not Bool(Val(n.A(0), c))
-                    Dim v As Object = Val(n.A(0), c)
+                    If n.Text = "NOT" Then Return Not Bool(Val(n.Args(0), c))
+                    Dim v As Object = Val(n.Args(0), c)
                     Return If(v Is Nothing, Nothing, CObj(-Num(v)))
                 Case "BIN" : Return Binary(n, c)
                 Case "CALL" : Return [Call](n, c)
@@ -470,18 +470,18 @@ Namespace ADODB
         End Function
 
         Private Function Binary(ByVal n As MdxNode, ByVal c As Mbr()) As Object
-            If n.S = "IS" Then
-                Dim a As Object = Ev(n.A(0), c), b As Object = Ev(n.A(1), c)
+            If n.Text = "IS" Then
+                Dim a As Object = Ev(n.Args(0), c), b As Object = Ev(n.Args(1), c)
                 If TypeOf a Is Mbr AndAlso TypeOf b Is Mbr Then Return CType(a, Mbr).Base() Is CType(b, Mbr).Base()
                 Return a Is b
             End If
-            Dim l As Object = Val(n.A(0), c)
-            Select Case n.S
-                Case "AND" : Return Bool(l) AndAlso Bool(Val(n.A(1), c))
-                Case "OR" : Return Bool(l) OrElse Bool(Val(n.A(1), c))
+            Dim l As Object = Val(n.Args(0), c)
+            Select Case n.Text
+                Case "AND" : Return Bool(l) AndAlso Bool(Val(n.Args(1), c))
+                Case "OR" : Return Bool(l) OrElse Bool(Val(n.Args(1), c))
             End Select
-            Dim r As Object = Val(n.A(1), c)
-            Select Case n.S
+            Dim r As Object = Val(n.Args(1), c)
+            Select Case n.Text
                 Case "XOR" : Return Bool(l) Xor Bool(r)
                 Case "=" : Return Compare(l, r) = 0
                 Case "<>" : Return Compare(l, r) <> 0
@@ -492,9 +492,9 @@ Namespace ADODB
                 Case "&" : Return Str(l) & Str(r)
             End Select
             If l Is Nothing AndAlso r Is Nothing Then Return Nothing
-            If n.S = "+" AndAlso (TypeOf l Is String OrElse TypeOf r Is String) Then Return Str(l) & Str(r)
+            If n.Text = "+" AndAlso (TypeOf l Is String OrElse TypeOf r Is String) Then Return Str(l) & Str(r)
             Dim x As Double = Num(l), y As Double = Num(r)
-            Select Case n.S
+            Select Case n.Text
                 Case "+" : Return x + y
                 Case "-" : Return x - y
                 Case "*" : Return x * y
@@ -508,26 +508,26 @@ Namespace ADODB
         ''' path may leave out the All member or start anywhere in the hierarchy ([Product].[Drink]); &amp;[key] names a key.
         ''' </summary>
         Private Function Path(ByVal n As MdxNode, ByVal c As Mbr()) As Object
-            Dim segs As List(Of MdxNode) = n.A
+            Dim segs As List(Of MdxNode) = n.Args
             Dim m As Mbr = Nothing
-            If _calcKeys.TryGetValue(Key(segs.Select(Function(s) s.S)), m) Then Return m
-            If segs.Count = 1 AndAlso _setDefs.ContainsKey(segs(0).S) Then Return NamedSet(segs(0).S, c)
-            Dim d As OlapDim = Cube.FindDim(segs(0).S)
+            If _calcKeys.TryGetValue(Key(segs.Select(Function(s) s.Text)), m) Then Return m
+            If segs.Count = 1 AndAlso _setDefs.ContainsKey(segs(0).Text) Then Return NamedSet(segs(0).Text, c)
+            Dim d As OlapDim = Cube.FindDim(segs(0).Text)
             If d Is Nothing Then Throw OlapError("Formula error - cannot find the name " & Text(n) & " in cube [" & Cube.Name & "].")
             If segs.Count = 1 Then Return d
-            If segs.Count = 2 AndAlso CStr(segs(1).V) <> "&" AndAlso d.Level(segs(1).S) IsNot Nothing Then Return d.Level(segs(1).S)
+            If segs.Count = 2 AndAlso CStr(segs(1).Value) <> "&" AndAlso d.Level(segs(1).Text) IsNot Nothing Then Return d.Level(segs(1).Text)
             Dim lv As OlapLevel = Nothing, first As Integer = 1     ' [Dim].[Level].[Member] names a member of that level
-            If CStr(segs(1).V) <> "&" AndAlso d.Level(segs(1).S) IsNot Nothing Then lv = d.Level(segs(1).S) : first = 2
+            If CStr(segs(1).Value) <> "&" AndAlso d.Level(segs(1).Text) IsNot Nothing Then lv = d.Level(segs(1).Text) : first = 2
             For i As Integer = first To segs.Count - 1
                 Dim s As MdxNode = segs(i), p As Mbr = m
-                If CStr(s.V) = "&" Then
+                If CStr(s.Value) = "&" Then
                     m = Nothing
-                    If d.ByKey.TryGetValue(s.S, m) AndAlso ((i > first AndAlso m.Parent IsNot p) OrElse (lv IsNot Nothing AndAlso m.Level <> lv.Number)) Then m = Nothing
+                    If d.ByKey.TryGetValue(s.Text, m) AndAlso ((i > first AndAlso m.Parent IsNot p) OrElse (lv IsNot Nothing AndAlso m.Level <> lv.Number)) Then m = Nothing
                 ElseIf i = first Then
-                    m = d.Named(s.S).FirstOrDefault(Function(x) lv Is Nothing OrElse x.Level = lv.Number)
-                    If m Is Nothing Then m = _calcs.Find(Function(x) x.Dm Is d AndAlso x.Parent Is Nothing AndAlso Same(x.Name, s.S))
+                    m = d.Named(s.Text).FirstOrDefault(Function(x) lv Is Nothing OrElse x.Level = lv.Number)
+                    If m Is Nothing Then m = _calcs.Find(Function(x) x.Dm Is d AndAlso x.Parent Is Nothing AndAlso Same(x.Name, s.Text))
                 Else
-                    m = If(p.Children.Find(Function(x) Same(x.Name, s.S)), _calcs.Find(Function(x) x.Parent Is p AndAlso Same(x.Name, s.S)))
+                    m = If(p.Children.Find(Function(x) Same(x.Name, s.Text)), _calcs.Find(Function(x) x.Parent Is p AndAlso Same(x.Name, s.Text)))
                 End If
                 If m Is Nothing Then Throw OlapError("Formula error - cannot find the dimension member " & Text(n) & " in cube [" & Cube.Name & "].")
             Next
@@ -547,23 +547,23 @@ Namespace ADODB
         End Function
 
         Private Shared Function Flag(ByVal n As MdxNode) As String
-            If n.K = "PATH" AndAlso n.A.Count = 1 AndAlso Not n.A(0).Q Then Return n.A(0).S.ToUpperInvariant()
-            If n.K = "STR" Then Return n.S.ToUpperInvariant()
+            If n.Kind = "PATH" AndAlso n.Args.Count = 1 AndAlso Not n.Args(0).Flag Then Return n.Args(0).Text.ToUpperInvariant()
+            If n.Kind = "STR" Then Return n.Text.ToUpperInvariant()
             Return ""
         End Function
 
         Private Function Arg(ByVal n As MdxNode, ByVal i As Integer) As MdxNode
-            If i >= n.A.Count OrElse n.A(i).K = "EMPTY" Then Return Nothing
-            Return n.A(i)
+            If i >= n.Args.Count OrElse n.Args(i).Kind = "EMPTY" Then Return Nothing
+            Return n.Args(i)
         End Function
 
         Private Sub Need(ByVal n As MdxNode, ByVal min As Integer, ByVal max As Integer)
-            If n.A.Count < min OrElse n.A.Count > max Then Throw OlapError("The function " & n.S & " takes " & If(min = max, CStr(min), min & " to " & max) & " arguments.")
+            If n.Args.Count < min OrElse n.Args.Count > max Then Throw OlapError("The function " & n.Text & " takes " & If(min = max, CStr(min), min & " to " & max) & " arguments.")
         End Sub
 
         Private Function [Call](ByVal n As MdxNode, ByVal c As Mbr()) As Object
-            Dim a As List(Of MdxNode) = n.A
-            Select Case n.S
+            Dim a As List(Of MdxNode) = n.Args
+            Select Case n.Text
                 Case "CROSSJOIN"
                     Need(n, 2, 10)
                     Dim r As MSet = ToSet(Ev(a(0), c))
@@ -589,12 +589,12 @@ Namespace ADODB
                 Case "EXCEPT", "INTERSECT", "UNION"
                     Need(n, 2, 3)
                     Dim x As MSet = ToSet(Ev(a(0), c)), y As MSet = ToSet(Ev(a(1), c))
-                    If x.Count > 0 AndAlso y.Count > 0 AndAlso x(0).Length <> y(0).Length Then Throw OlapError("The sets of " & n.S & " must have the same dimensionality.")
+                    If x.Count > 0 AndAlso y.Count > 0 AndAlso x(0).Length <> y(0).Length Then Throw OlapError("The sets of " & n.Text & " must have the same dimensionality.")
                     Dim keepAll As Boolean = a.Count > 2 AndAlso Flag(a(2)) = "ALL"
-                    If n.S = "UNION" Then x = New MSet(x.Concat(y))
+                    If n.Text = "UNION" Then x = New MSet(x.Concat(y))
                     Dim ys As New HashSet(Of String)(y.Select(Function(t) TKey(t)))
                     Dim seen As New HashSet(Of String)
-                    Return New MSet(x.Where(Function(t) (n.S = "UNION" OrElse ys.Contains(TKey(t)) = (n.S = "INTERSECT")) AndAlso (seen.Add(TKey(t)) OrElse keepAll)))
+                    Return New MSet(x.Where(Function(t) (n.Text = "UNION" OrElse ys.Contains(TKey(t)) = (n.Text = "INTERSECT")) AndAlso (seen.Add(TKey(t)) OrElse keepAll)))
                 Case "FILTER"
                     Need(n, 2, 2)
                     Return New MSet(ToSet(Ev(a(0), c)).Where(Function(t) Bool(Val(a(1), WithT(c, t)))))
@@ -610,12 +610,12 @@ Namespace ADODB
                     Need(n, 2, 3)
                     Dim s As MSet = ToSet(Ev(a(0), c))
                     Dim lim As Double = Num(Val(a(1), c))
-                    Dim top As Boolean = n.S.StartsWith("TOP")
-                    If n.S.EndsWith("COUNT") Then Return New MSet(If(a.Count > 2, Sorted(s, a(2), c, top), s).Take(CInt(Math.Max(0, lim))))
-                    If a.Count < 3 Then Throw OlapError("The function " & n.S & " needs a numeric expression.")
+                    Dim top As Boolean = n.Text.StartsWith("TOP")
+                    If n.Text.EndsWith("COUNT") Then Return New MSet(If(a.Count > 2, Sorted(s, a(2), c, top), s).Take(CInt(Math.Max(0, lim))))
+                    If a.Count < 3 Then Throw OlapError("The function " & n.Text & " needs a numeric expression.")
                     Dim vals As List(Of Double) = s.Select(Function(t) Num(Val(a(2), WithT(c, t)))).ToList()
                     Dim order As List(Of Integer) = Enumerable.Range(0, s.Count).OrderBy(Function(i) If(top, -vals(i), vals(i))).ToList()
-                    Dim target As Double = If(n.S.EndsWith("PERCENT"), vals.Sum() * lim / 100, lim)
+                    Dim target As Double = If(n.Text.EndsWith("PERCENT"), vals.Sum() * lim / 100, lim)
                     Dim r As New MSet, cum As Double = 0
                     For Each i As Integer In order
                         If r.Count > 0 AndAlso cum >= target Then Exit For
@@ -633,7 +633,7 @@ Namespace ADODB
                     Need(n, 1, 2)
                     Dim s As MSet = ToSet(Ev(a(0), c))
                     Dim k As Integer = If(a.Count > 1, CInt(Num(Val(a(1), c))), 1)
-                    Return New MSet(If(n.S = "HEAD", s.Take(k), s.Skip(Math.Max(0, s.Count - k))))
+                    Return New MSet(If(n.Text = "HEAD", s.Take(k), s.Skip(Math.Max(0, s.Count - k))))
                 Case "SUBSET"
                     Need(n, 2, 3)
                     Dim s As MSet = ToSet(Ev(a(0), c))
@@ -676,7 +676,7 @@ Namespace ADODB
                     Return m
                 Case "AGGREGATE", "SUM", "AVG", "MIN", "MAX"
                     Need(n, 1, 2)
-                    Return Fold(ToSet(Ev(a(0), c)), c, Arg(n, 1), If(n.S = "AGGREGATE", Nothing, n.S))
+                    Return Fold(ToSet(Ev(a(0), c)), c, Arg(n, 1), If(n.Text = "AGGREGATE", Nothing, n.Text))
                 Case "COUNT"
                     Need(n, 1, 2)
                     Dim s As MSet = ToSet(Ev(a(0), c))
@@ -698,7 +698,7 @@ Namespace ADODB
                     Need(n, 2, 2)
                     Dim s As String = Str(Val(a(0), c))
                     Dim k As Integer = Math.Max(0, Math.Min(s.Length, CInt(Num(Val(a(1), c)))))
-                    Return If(n.S = "LEFT", s.Substring(0, k), s.Substring(s.Length - k))
+                    Return If(n.Text = "LEFT", s.Substring(0, k), s.Substring(s.Length - k))
                 Case "LEN"
                     Need(n, 1, 1)
                     Return CDbl(Str(Val(a(0), c)).Length)
@@ -716,19 +716,19 @@ Namespace ADODB
                 Case "UCASE" : Return Str(Val(a(0), c)).ToUpperInvariant()
                 Case "LCASE" : Return Str(Val(a(0), c)).ToLowerInvariant()
             End Select
-            Throw OlapError("The function " & n.S & " is not supported.")
+            Throw OlapError("The function " & n.Text & " is not supported.")
         End Function
 
         Private Function Method(ByVal n As MdxNode, ByVal c As Mbr()) As Object
-            Dim t As Object = Ev(n.A(0), c)
+            Dim t As Object = Ev(n.Args(0), c)
             Dim m As Mbr = If(TypeOf t Is Mbr OrElse TypeOf t Is Mbr(), ToMbr(t), Nothing)
             If m IsNot Nothing Then m = m.Base()
-            Dim arg As Func(Of Integer, Object) = Function(i) If(n.A.Count > i, Val(n.A(i), c), Nothing)
-            Select Case n.S
+            Dim arg As Func(Of Integer, Object) = Function(i) If(n.Args.Count > i, Val(n.Args(i), c), Nothing)
+            Select Case n.Text
                 Case "CHILDREN"
                     Return New MSet(If(m Is Nothing, New List(Of Mbr), m.Children).Select(Function(x) New Mbr() {x}))
                 Case "MEMBERS", "ALLMEMBERS"
-                    Dim calcs As Boolean = n.S = "ALLMEMBERS"
+                    Dim calcs As Boolean = n.Text = "ALLMEMBERS"
                     If TypeOf t Is OlapLevel Then
                         Dim lv As OlapLevel = CType(t, OlapLevel)
                         Return New MSet(lv.Members().Concat(If(calcs, _calcs.Where(Function(x) x.Lvl Is lv), {})).Select(Function(x) New Mbr() {x}))
@@ -745,10 +745,10 @@ Namespace ADODB
                     If lv Is Nothing Then Throw OlapError("The dimension " & d.UName & " has no level " & Str(x) & ".")
                     Return lv
                 Case "NAME", "UNIQUENAME", "CAPTION"
-                    If TypeOf t Is OlapLevel Then Return If(n.S = "UNIQUENAME", CType(t, OlapLevel).UName, CType(t, OlapLevel).Name)
-                    If TypeOf t Is OlapDim Then Return If(n.S = "UNIQUENAME", CType(t, OlapDim).UName, CType(t, OlapDim).Name)
+                    If TypeOf t Is OlapLevel Then Return If(n.Text = "UNIQUENAME", CType(t, OlapLevel).UName, CType(t, OlapLevel).Name)
+                    If TypeOf t Is OlapDim Then Return If(n.Text = "UNIQUENAME", CType(t, OlapDim).UName, CType(t, OlapDim).Name)
                     If m Is Nothing Then Return Nothing
-                    Return If(n.S = "NAME", m.Name, If(n.S = "UNIQUENAME", m.UName, m.Caption))
+                    Return If(n.Text = "NAME", m.Name, If(n.Text = "UNIQUENAME", m.UName, m.Caption))
                 Case "ORDINAL" : Return CDbl(CType(t, OlapLevel).Number)
                 Case "COUNT"
                     If TypeOf t Is OlapLevel Then Return CDbl(CType(t, OlapLevel).Members().Count)
@@ -762,12 +762,12 @@ Namespace ADODB
             End Select
             If m Is Nothing Then
                 If TypeOf t Is Mbr OrElse t Is Nothing Then Return Nothing
-                Throw OlapError("The function " & n.S & " needs a member.")
+                Throw OlapError("The function " & n.Text & " needs a member.")
             End If
             Dim sibs As List(Of Mbr) = If(m.Parent Is Nothing, m.Dm.Roots, m.Parent.Children)
             Dim lm As List(Of Mbr) = m.Lvl.Members()
             Dim shift As Func(Of Integer, Mbr) = Function(k) If(lm.IndexOf(m) + k >= 0 AndAlso lm.IndexOf(m) >= 0, lm.ElementAtOrDefault(lm.IndexOf(m) + k), Nothing)
-            Select Case n.S
+            Select Case n.Text
                 Case "PARENT" : Return m.Parent
                 Case "LEVEL" : Return m.Lvl
                 Case "PROPERTIES"
@@ -791,7 +791,7 @@ Namespace ADODB
                 Case "LAG" : Return shift(-CInt(Num(arg(1))))
                 Case "LEAD" : Return shift(CInt(Num(arg(1))))
             End Select
-            Throw OlapError("The function " & n.S & " is not supported.")
+            Throw OlapError("The function " & n.Text & " is not supported.")
         End Function
 #End Region
 
@@ -861,9 +861,9 @@ Namespace ADODB
         Private Function Descendants(ByVal n As MdxNode, ByVal c As Mbr()) As MSet
             Dim r As New MSet
             Dim depthArg As MdxNode = Arg(n, 1)
-            Dim f As String = If(Arg(n, 2) Is Nothing, If(depthArg Is Nothing, "SELF_BEFORE_AFTER", "SELF"), Flag(n.A(2)))
+            Dim f As String = If(Arg(n, 2) Is Nothing, If(depthArg Is Nothing, "SELF_BEFORE_AFTER", "SELF"), Flag(n.Args(2)))
             Dim x As Object = If(depthArg Is Nothing, Nothing, Ev(depthArg, c))
-            For Each t As Mbr() In ToSet(Ev(n.A(0), c))
+            For Each t As Mbr() In ToSet(Ev(n.Args(0), c))
                 Dim m As Mbr = t(0).Base()
                 Dim target As Integer = If(x Is Nothing, If(f = "LEAVES", Integer.MaxValue, m.Level), If(TypeOf x Is OlapLevel, CType(x, OlapLevel).Number, m.Level + CInt(Num(ToVal(x, c)))))
                 For Each d As Mbr In m.Dm.All.Where(Function(y) y Is m OrElse m.IsAncestorOf(y))
