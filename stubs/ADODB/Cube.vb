@@ -62,24 +62,24 @@ Namespace ADODB
     End Class
 
     Friend Class OlapLevel
-        Public Dm As OlapDim, Name As String, Number As Integer
+        Public Dimension As OlapDim, Name As String, Number As Integer
         Public Props As New List(Of String())   ' name, type
-        Public ReadOnly Property UName As String
+        Public ReadOnly Property UniqueName As String
             Get
-                Return Dm.UName & "." & Bracket(Name)
+                Return Dimension.UniqueName & "." & Bracket(Name)
             End Get
         End Property
-        Public Function Members() As List(Of Mbr)
-            Return Dm.All.FindAll(Function(m) m.Level = Number)
+        Public Function Members() As List(Of OlapMember)
+            Return Dimension.All.FindAll(Function(m) m.Level = Number)
         End Function
     End Class
 
     Friend Class OlapDim
-        Public Name, UName, Kind As String, Index As Integer, HasAll As Boolean
+        Public Name, UniqueName, Kind As String, Index As Integer, HasAll As Boolean
         Public Levels As New List(Of OlapLevel)
-        Public Roots As New List(Of Mbr), All As New List(Of Mbr)     ' All: every stored member in hierarchy order
-        Public ByKey As New Dictionary(Of String, Mbr)(StringComparer.OrdinalIgnoreCase)
-        Public DefaultMember As Mbr, NLeaves As Integer
+        Public Roots As New List(Of OlapMember), All As New List(Of OlapMember)     ' All: every stored member in hierarchy order
+        Public ByKey As New Dictionary(Of String, OlapMember)(StringComparer.OrdinalIgnoreCase)
+        Public DefaultMember As OlapMember, NLeaves As Integer
         Public ReadOnly Property IsMeasures As Boolean
             Get
                 Return Index = 0
@@ -89,46 +89,46 @@ Namespace ADODB
             Return Levels.Find(Function(l) Same(l.Name, name))
         End Function
         ''' <summary>Members by name, upper levels first.</summary>
-        Public Function Named(ByVal name As String) As IEnumerable(Of Mbr)
+        Public Function Named(ByVal name As String) As IEnumerable(Of OlapMember)
             Return All.Where(Function(m) Same(m.Name, name)).OrderBy(Function(m) m.Level)
         End Function
     End Class
 
-    Friend Class Mbr
+    Friend Class OlapMember
         Private Shared _ids As Integer
         Public Id As Integer = NewId()
-        Public Dm As OlapDim, Parent As Mbr, Children As New List(Of Mbr)
-        Public Name, Caption, Key, UName As String
+        Public Dimension As OlapDim, Parent As OlapMember, Children As New List(Of OlapMember)
+        Public Name, Caption, Key, UniqueName As String
         Public Level, Lo, Hi As Integer, Col As Integer = -1
         Public Path As Integer()                              ' sibling positions from the top: the hierarchy order
         Public Props As New Dictionary(Of String, Object)(StringComparer.OrdinalIgnoreCase)
         Public Agg, Fmt As String                             ' measures, and the format of calculated members
         Public IsCalc As Boolean, Expr As MdxNode, Solve As Integer
-        Public VTItems As List(Of Mbr), VTOf As Mbr           ' a VisualTotals member and the member it shows
+        Public VTItems As List(Of OlapMember), VTOf As OlapMember           ' a VisualTotals member and the member it shows
 
         Public Shared Function NewId() As Integer
             Return Threading.Interlocked.Increment(_ids)
         End Function
-        Public Function Base() As Mbr
+        Public Function Base() As OlapMember
             Return If(VTOf, Me)
         End Function
-        Public Function Copy() As Mbr
-            Return CType(MemberwiseClone(), Mbr)
+        Public Function Copy() As OlapMember
+            Return CType(MemberwiseClone(), OlapMember)
         End Function
         Public ReadOnly Property MemberType As Integer
             Get
                 If IsCalc Then Return 4
-                If Dm.IsMeasures Then Return 3
-                Return If(Dm.HasAll AndAlso Level = 0, 2, 1)
+                If Dimension.IsMeasures Then Return 3
+                Return If(Dimension.HasAll AndAlso Level = 0, 2, 1)
             End Get
         End Property
-        Public ReadOnly Property Lvl As OlapLevel
+        Public ReadOnly Property LevelInfo As OlapLevel
             Get
-                Return Dm.Levels(Math.Min(Level, Dm.Levels.Count - 1))
+                Return Dimension.Levels(Math.Min(Level, Dimension.Levels.Count - 1))
             End Get
         End Property
-        Public Function IsAncestorOf(ByVal m As Mbr) As Boolean
-            Dim p As Mbr = m.Base().Parent
+        Public Function IsAncestorOf(ByVal m As OlapMember) As Boolean
+            Dim p As OlapMember = m.Base().Parent
             While p IsNot Nothing
                 If p Is Base() Then Return True
                 p = p.Parent
@@ -136,18 +136,18 @@ Namespace ADODB
             Return False
         End Function
         ''' <summary>The member and its ancestors, top first.</summary>
-        Public Function Chain() As List(Of Mbr)
-            Dim r As New List(Of Mbr), p As Mbr = Base()
+        Public Function Chain() As List(Of OlapMember)
+            Dim r As New List(Of OlapMember), p As OlapMember = Base()
             While p IsNot Nothing
                 r.Insert(0, p) : p = p.Parent
             End While
             Return r
         End Function
 
-        Public Shared Function NewCalc(ByVal d As OlapDim, ByVal parent As Mbr, ByVal name As String, ByVal expr As MdxNode, ByVal solve As Integer, ByVal fmt As String, ByVal n As Integer) As Mbr
-            Dim m As New Mbr With {.Dm = d, .Parent = parent, .Name = name, .Caption = name, .Key = name, .IsCalc = True, .Expr = expr, .Solve = solve, .Fmt = fmt}
+        Public Shared Function NewCalc(ByVal d As OlapDim, ByVal parent As OlapMember, ByVal name As String, ByVal expr As MdxNode, ByVal solve As Integer, ByVal fmt As String, ByVal n As Integer) As OlapMember
+            Dim m As New OlapMember With {.Dimension = d, .Parent = parent, .Name = name, .Caption = name, .Key = name, .IsCalc = True, .Expr = expr, .Solve = solve, .Fmt = fmt}
             m.Level = If(parent Is Nothing, 0, parent.Level + 1)
-            m.UName = If(parent Is Nothing, d.UName, parent.UName) & "." & Bracket(name)
+            m.UniqueName = If(parent Is Nothing, d.UniqueName, parent.UniqueName) & "." & Bracket(name)
             m.Path = If(parent Is Nothing, New Integer() {}, parent.Path).Concat({100000 + n}).ToArray()
             Return m
         End Function
@@ -156,7 +156,7 @@ Namespace ADODB
     Friend Class OlapCube
         Public Name, Catalog As String, Drill, Write As Boolean
         Public Dims As New List(Of OlapDim)                   ' Dims(0) is Measures
-        Public Calcs As New List(Of Mbr)
+        Public Calcs As New List(Of OlapMember)
         Public Sets As New List(Of String())                  ' name, dimension, expression
         Public Actions As New List(Of String())               ' name, type, coordinate, coordinate type, caption, content
         Public Leaf As Integer()(), Vals As Double()(), NFacts As Integer
@@ -171,8 +171,8 @@ Namespace ADODB
             Me.Catalog = catalog
             Drill = x.GetAttribute("drillthrough") <> "false"
             Write = x.GetAttribute("writeback") = "true"
-            Dim ms As New OlapDim With {.Name = "Measures", .UName = "[Measures]", .Kind = "measure"}
-            ms.Levels.Add(New OlapLevel With {.Dm = ms, .Name = "MeasuresLevel"})
+            Dim ms As New OlapDim With {.Name = "Measures", .UniqueName = "[Measures]", .Kind = "measure"}
+            ms.Levels.Add(New OlapLevel With {.Dimension = ms, .Name = "MeasuresLevel"})
             Dims.Add(ms)
             For Each dx As XmlElement In x.SelectNodes("Dimension")
                 Dims.Add(LoadDim(dx))
@@ -180,9 +180,9 @@ Namespace ADODB
             Dim fx As XmlElement = CType(x.SelectSingleNode("Facts"), XmlElement)
             Dim cols As String() = If(fx Is Nothing, New String() {}, fx.GetAttribute("measures").Split(","c).Select(Function(s) s.Trim()).ToArray())
             For Each mx As XmlElement In x.SelectNodes("Measures/Measure")
-                Dim m As New Mbr With {.Dm = ms, .Name = mx.GetAttribute("name"), .Agg = If(mx.GetAttribute("aggregator"), "sum").ToLowerInvariant(), .Fmt = mx.GetAttribute("formatString")}
+                Dim m As New OlapMember With {.Dimension = ms, .Name = mx.GetAttribute("name"), .Agg = If(mx.GetAttribute("aggregator"), "sum").ToLowerInvariant(), .Fmt = mx.GetAttribute("formatString")}
                 If m.Agg = "" Then m.Agg = "sum"
-                m.Caption = m.Name : m.Key = m.Name : m.UName = "[Measures]." & Bracket(m.Name)
+                m.Caption = m.Name : m.Key = m.Name : m.UniqueName = "[Measures]." & Bracket(m.Name)
                 m.Col = Array.IndexOf(cols, mx.GetAttribute("column"))
                 If m.Col < 0 AndAlso m.Agg <> "count" Then Throw OlapError("The measure '" & m.Name & "' names no fact column.")
                 m.Path = {ms.Roots.Count}
@@ -192,10 +192,10 @@ Namespace ADODB
             ms.DefaultMember = If(ms.Roots.Find(Function(m) Same(m.Name, x.GetAttribute("defaultMeasure"))), ms.Roots(0))
             For Each cx As XmlElement In x.SelectNodes("CalculatedMember")
                 Dim d As OlapDim = FindDim(cx.GetAttribute("dimension"))
-                Dim parent As Mbr = If(cx.GetAttribute("parent") = "", Nothing, d.All.Find(Function(m) Same(m.UName, cx.GetAttribute("parent"))))
+                Dim parent As OlapMember = If(cx.GetAttribute("parent") = "", Nothing, d.All.Find(Function(m) Same(m.UniqueName, cx.GetAttribute("parent"))))
                 Dim so As Integer = 0
                 Integer.TryParse(cx.GetAttribute("solveOrder"), so)
-                Calcs.Add(Mbr.NewCalc(d, parent, cx.GetAttribute("name"), MdxParser.ParseExpression(cx.GetAttribute("expression")), so, cx.GetAttribute("formatString"), Calcs.Count))
+                Calcs.Add(OlapMember.NewCalc(d, parent, cx.GetAttribute("name"), MdxParser.ParseExpression(cx.GetAttribute("expression")), so, cx.GetAttribute("formatString"), Calcs.Count))
             Next
             For Each sx As XmlElement In x.SelectNodes("NamedSet")
                 Sets.Add({sx.GetAttribute("name"), sx.GetAttribute("dimension"), sx.GetAttribute("expression")})
@@ -208,24 +208,24 @@ Namespace ADODB
 
         Private Function LoadDim(ByVal x As XmlElement) As OlapDim
             Dim d As New OlapDim With {.Name = x.GetAttribute("name"), .Kind = x.GetAttribute("type"), .Index = Dims.Count}
-            d.UName = Bracket(d.Name)
+            d.UniqueName = Bracket(d.Name)
             Dim allName As String = x.GetAttribute("allMember")
             d.HasAll = allName <> ""
-            If d.HasAll Then d.Levels.Add(New OlapLevel With {.Dm = d, .Name = "(All)"})
+            If d.HasAll Then d.Levels.Add(New OlapLevel With {.Dimension = d, .Name = "(All)"})
             For Each lx As XmlElement In x.SelectNodes("Level")
-                Dim l As New OlapLevel With {.Dm = d, .Name = lx.GetAttribute("name"), .Number = d.Levels.Count}
+                Dim l As New OlapLevel With {.Dimension = d, .Name = lx.GetAttribute("name"), .Number = d.Levels.Count}
                 For Each px As XmlElement In lx.SelectNodes("Property")
                     l.Props.Add({px.GetAttribute("name"), px.GetAttribute("type")})
                 Next
                 d.Levels.Add(l)
             Next
-            Dim top As Mbr = Nothing
+            Dim top As OlapMember = Nothing
             If d.HasAll Then
-                top = New Mbr With {.Dm = d, .Name = allName, .Caption = allName, .Key = allName, .UName = d.UName & "." & Bracket(allName)}
+                top = New OlapMember With {.Dimension = d, .Name = allName, .Caption = allName, .Key = allName, .UniqueName = d.UniqueName & "." & Bracket(allName)}
                 d.Roots.Add(top)
             End If
             For Each mx As XmlElement In x.SelectNodes("M")
-                Dim m As Mbr = LoadMember(d, mx, top)
+                Dim m As OlapMember = LoadMember(d, mx, top)
                 If top Is Nothing Then d.Roots.Add(m) Else top.Children.Add(m)
             Next
             Dim leaf As Integer = 0
@@ -238,12 +238,12 @@ Namespace ADODB
             Return d
         End Function
 
-        Private Function LoadMember(ByVal d As OlapDim, ByVal x As XmlElement, ByVal parent As Mbr) As Mbr
-            Dim m As New Mbr With {.Dm = d, .Parent = parent, .Name = x.GetAttribute("name"), .Level = If(parent Is Nothing, 0, parent.Level + 1)}
+        Private Function LoadMember(ByVal d As OlapDim, ByVal x As XmlElement, ByVal parent As OlapMember) As OlapMember
+            Dim m As New OlapMember With {.Dimension = d, .Parent = parent, .Name = x.GetAttribute("name"), .Level = If(parent Is Nothing, 0, parent.Level + 1)}
             m.Caption = If(x.HasAttribute("caption"), x.GetAttribute("caption"), m.Name)
             m.Key = If(x.HasAttribute("key"), x.GetAttribute("key"), m.Name)
-            m.UName = If(parent Is Nothing, d.UName, parent.UName) & "." & Bracket(m.Name)
-            If m.Level >= d.Levels.Count Then Throw OlapError("The member '" & m.UName & "' is deeper than the levels of its dimension.")
+            m.UniqueName = If(parent Is Nothing, d.UniqueName, parent.UniqueName) & "." & Bracket(m.Name)
+            If m.Level >= d.Levels.Count Then Throw OlapError("The member '" & m.UniqueName & "' is deeper than the levels of its dimension.")
             For Each p As String() In d.Levels(m.Level).Props
                 Dim v As String = x.GetAttribute(p(0).Replace(" ", "_"))
                 Dim px As XmlElement = CType(x.SelectSingleNode("P[@name=""" & p(0) & """]"), XmlElement)
@@ -261,7 +261,7 @@ Namespace ADODB
         End Function
 
         ''' <summary>Hierarchy order, paths and leaf ranges: every member covers the leaf ordinals Lo..Hi.</summary>
-        Private Sub Number(ByVal d As OlapDim, ByVal m As Mbr, ByVal path As Integer(), ByRef leaf As Integer)
+        Private Sub Number(ByVal d As OlapDim, ByVal m As OlapMember, ByVal path As Integer(), ByRef leaf As Integer)
             m.Path = path
             d.All.Add(m)
             If Not d.ByKey.ContainsKey(m.Key) Then d.ByKey(m.Key) = m
@@ -301,7 +301,7 @@ Namespace ADODB
             For r As Integer = 0 To NFacts - 1
                 If rows(r).Length <> dimOrder.Count + cols.Length Then Throw OlapError("Fact row " & (r + 1) & " has " & rows(r).Length & " fields.")
                 For i As Integer = 0 To dimOrder.Count - 1
-                    Dim m As Mbr = Nothing
+                    Dim m As OlapMember = Nothing
                     If Not dimOrder(i).ByKey.TryGetValue(rows(r)(i).Trim(), m) OrElse m.Children.Count > 0 Then Throw OlapError("Fact row " & (r + 1) & ": '" & rows(r)(i) & "' is no leaf of " & dimOrder(i).Name & ".")
                     Leaf(dimOrder(i).Index)(r) = m.Lo
                 Next
@@ -418,7 +418,7 @@ Namespace ADODB
                     restr = {"CATALOG_NAME", "SCHEMA_NAME", "CUBE_NAME", "DIMENSION_NAME", "DIMENSION_UNIQUE_NAME"}
                     For Each c As OlapCube In cubes
                         For Each d As OlapDim In c.Dims
-                            rows.Add({c.Catalog, Nothing, c.Name, d.Name, d.UName, Nothing, d.Name, d.Index + 1, DimType(d), d.All.Count, d.UName, Nothing, False, c.Write AndAlso Not d.IsMeasures, 1, Nothing, True})
+                            rows.Add({c.Catalog, Nothing, c.Name, d.Name, d.UniqueName, Nothing, d.Name, d.Index + 1, DimType(d), d.All.Count, d.UniqueName, Nothing, False, c.Write AndAlso Not d.IsMeasures, 1, Nothing, True})
                         Next
                     Next
                 Case SchemaEnum.adSchemaHierarchies
@@ -426,7 +426,7 @@ Namespace ADODB
                     restr = {"CATALOG_NAME", "SCHEMA_NAME", "CUBE_NAME", "DIMENSION_UNIQUE_NAME", "HIERARCHY_NAME", "HIERARCHY_UNIQUE_NAME"}
                     For Each c As OlapCube In cubes
                         For Each d As OlapDim In c.Dims
-                            rows.Add({c.Catalog, Nothing, c.Name, d.UName, Nothing, d.UName, Nothing, d.Name, DimType(d), d.All.Count, d.DefaultMember.UName, If(d.HasAll, d.Roots(0).UName, Nothing), Nothing, 0, False, c.Write AndAlso Not d.IsMeasures, 1, True, 1, True})
+                            rows.Add({c.Catalog, Nothing, c.Name, d.UniqueName, Nothing, d.UniqueName, Nothing, d.Name, DimType(d), d.All.Count, d.DefaultMember.UniqueName, If(d.HasAll, d.Roots(0).UniqueName, Nothing), Nothing, 0, False, c.Write AndAlso Not d.IsMeasures, 1, True, 1, True})
                         Next
                     Next
                 Case SchemaEnum.adSchemaLevels
@@ -435,7 +435,7 @@ Namespace ADODB
                     For Each c As OlapCube In cubes
                         For Each d As OlapDim In c.Dims
                             For Each l As OlapLevel In d.Levels
-                                rows.Add({c.Catalog, Nothing, c.Name, d.UName, d.UName, l.Name, l.UName, Nothing, l.Name, l.Number, l.Members().Count, If(d.HasAll AndAlso l.Number = 0, 1, 0), Nothing, 0, 0, True})
+                                rows.Add({c.Catalog, Nothing, c.Name, d.UniqueName, d.UniqueName, l.Name, l.UniqueName, Nothing, l.Name, l.Number, l.Members().Count, If(d.HasAll AndAlso l.Number = 0, 1, 0), Nothing, 0, 0, True})
                             Next
                         Next
                     Next
@@ -447,15 +447,15 @@ Namespace ADODB
                     For Each c As OlapCube In cubes
                         If Not Passes(r, 0, c.Catalog) OrElse Not Passes(r, 2, c.Name) Then Continue For
                         For Each d As OlapDim In c.Dims
-                            If Not Passes(r, 3, d.UName) Then Continue For
-                            Dim list As IEnumerable(Of Mbr) = d.All.Concat(c.Calcs.Where(Function(m) m.Dm Is d))
+                            If Not Passes(r, 3, d.UniqueName) Then Continue For
+                            Dim list As IEnumerable(Of OlapMember) = d.All.Concat(c.Calcs.Where(Function(m) m.Dimension Is d))
                             If uname IsNot Nothing Then
-                                Dim m As Mbr = TryCast(New MdxQuery(c, Nothing).Resolve(uname), Mbr)
-                                If m Is Nothing OrElse m.Dm IsNot d Then Continue For
+                                Dim m As OlapMember = TryCast(New MdxQuery(c, Nothing).Resolve(uname), OlapMember)
+                                If m Is Nothing OrElse m.Dimension IsNot d Then Continue For
                                 list = TreeOp(m, op)
                             End If
-                            For Each m As Mbr In list
-                                rows.Add({c.Catalog, Nothing, c.Name, d.UName, d.UName, m.Lvl.UName, m.Level, m.Path.Last(), m.Name, m.UName, m.MemberType, Nothing, m.Caption, m.Children.Count, If(m.Parent Is Nothing, Nothing, CType(m.Parent.Level, Object)), If(m.Parent Is Nothing, Nothing, m.Parent.UName), If(m.Parent Is Nothing, 0, 1), Nothing, If(m.IsCalc, m.Expr.Source, Nothing)})
+                            For Each m As OlapMember In list
+                                rows.Add({c.Catalog, Nothing, c.Name, d.UniqueName, d.UniqueName, m.LevelInfo.UniqueName, m.Level, m.Path.Last(), m.Name, m.UniqueName, m.MemberType, Nothing, m.Caption, m.Children.Count, If(m.Parent Is Nothing, Nothing, CType(m.Parent.Level, Object)), If(m.Parent Is Nothing, Nothing, m.Parent.UniqueName), If(m.Parent Is Nothing, 0, 1), Nothing, If(m.IsCalc, m.Expr.Source, Nothing)})
                             Next
                         Next
                     Next
@@ -468,7 +468,7 @@ Namespace ADODB
                             For Each l As OlapLevel In d.Levels
                                 For Each p As String() In l.Props
                                     Dim num As Boolean = p(1) = "int" OrElse p(1) = "double" OrElse p(1) = "number"
-                                    rows.Add({c.Catalog, Nothing, c.Name, d.UName, d.UName, l.UName, Nothing, 1, p(0), p(0), If(num, 5, 130), If(num, Nothing, CType(255, Object)), Nothing, Nothing, Nothing, Nothing})
+                                    rows.Add({c.Catalog, Nothing, c.Name, d.UniqueName, d.UniqueName, l.UniqueName, Nothing, 1, p(0), p(0), If(num, 5, 130), If(num, Nothing, CType(255, Object)), Nothing, Nothing, Nothing, Nothing})
                                 Next
                             Next
                         Next
@@ -510,14 +510,14 @@ Namespace ADODB
         End Function
 
         ''' <summary>MDTREEOP bits: 1 children, 2 siblings, 4 parent, 8 self, 16 descendants, 32 ancestors.</summary>
-        Private Function TreeOp(ByVal m As Mbr, ByVal op As Integer) As List(Of Mbr)
-            Dim r As New List(Of Mbr)
+        Private Function TreeOp(ByVal m As OlapMember, ByVal op As Integer) As List(Of OlapMember)
+            Dim r As New List(Of OlapMember)
             If (op And 32) <> 0 Then r.AddRange(m.Chain().Take(m.Chain().Count - 1))
             If (op And 4) <> 0 AndAlso m.Parent IsNot Nothing Then r.Add(m.Parent)
-            If (op And 2) <> 0 Then r.AddRange(If(m.Parent Is Nothing, m.Dm.Roots, m.Parent.Children).Where(Function(s) s IsNot m))
+            If (op And 2) <> 0 Then r.AddRange(If(m.Parent Is Nothing, m.Dimension.Roots, m.Parent.Children).Where(Function(s) s IsNot m))
             If (op And 8) <> 0 Then r.Add(m)
             If (op And 1) <> 0 Then r.AddRange(m.Children)
-            If (op And 16) <> 0 Then r.AddRange(m.Dm.All.Where(Function(x) m.IsAncestorOf(x)))
+            If (op And 16) <> 0 Then r.AddRange(m.Dimension.All.Where(Function(x) m.IsAncestorOf(x)))
             Return r.Distinct().ToList()
         End Function
     End Module

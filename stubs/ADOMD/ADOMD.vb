@@ -57,7 +57,7 @@ Namespace ADOMD
         ''' <summary>The WHERE tuple as one position.</summary>
         Public ReadOnly Property FilterAxis As Axis
             Get
-                Return New Axis(New ADODB.MSet From {Result().Slicer})
+                Return New Axis(New ADODB.MemberSet From {Result().Slicer})
             End Get
         End Property
 
@@ -118,10 +118,10 @@ Namespace ADOMD
     End Class
 
     Public Class Axis
-        Private ReadOnly _set As ADODB.MSet
+        Private ReadOnly _set As ADODB.MemberSet
         Private _positions As Positions
 
-        Friend Sub New(ByVal s As ADODB.MSet)
+        Friend Sub New(ByVal s As ADODB.MemberSet)
             _set = s
         End Sub
 
@@ -150,7 +150,7 @@ Namespace ADOMD
         Private ReadOnly _members As Members
         Public ReadOnly Property Ordinal As Integer
 
-        Friend Sub New(ByVal s As ADODB.MSet, ByVal i As Integer)
+        Friend Sub New(ByVal s As ADODB.MemberSet, ByVal i As Integer)
             Ordinal = i
             _members = New Members(Enumerable.Range(0, s(i).Length).Select(Function(k) CType(New __ComObject(s, i, k), Member)).ToList())
         End Sub
@@ -171,19 +171,19 @@ Namespace ADOMD
 
     ''' <summary>A member of a position. Its runtime class is __ComObject, the name the program tests for.</summary>
     Public MustInherit Class Member
-        Friend M As ADODB.Mbr
+        Friend M As ADODB.OlapMember
         Private ReadOnly _drilled, _sameParent As Boolean
 
-        Friend Sub New(ByVal s As ADODB.MSet, ByVal i As Integer, ByVal k As Integer)
+        Friend Sub New(ByVal s As ADODB.MemberSet, ByVal i As Integer, ByVal k As Integer)
             M = s(i)(k)
-            Dim same As Func(Of ADODB.Mbr(), Boolean) = Function(t) Enumerable.Range(0, k).All(Function(j) t(j).Base() Is s(i)(j).Base())
+            Dim same As Func(Of ADODB.OlapMember(), Boolean) = Function(t) Enumerable.Range(0, k).All(Function(j) t(j).Base() Is s(i)(j).Base())
             _drilled = i + 1 < s.Count AndAlso same(s(i + 1)) AndAlso M.IsAncestorOf(s(i + 1)(k))
             _sameParent = i > 0 AndAlso s(i - 1)(k).Base().Parent Is M.Base().Parent
         End Sub
 
         Public ReadOnly Property UniqueName As String
             Get
-                Return M.UName
+                Return M.UniqueName
             End Get
         End Property
         Public ReadOnly Property Name As String
@@ -205,7 +205,7 @@ Namespace ADOMD
         ''' <summary>The level's unique name, e.g. [Product].[Product Family].</summary>
         Public ReadOnly Property LevelName As String
             Get
-                Return M.Lvl.UName
+                Return M.LevelInfo.UniqueName
             End Get
         End Property
         Public ReadOnly Property LevelDepth As Integer
@@ -238,7 +238,7 @@ Namespace ADOMD
 
     Public NotInheritable Class __ComObject
         Inherits Member
-        Friend Sub New(ByVal s As ADODB.MSet, ByVal i As Integer, ByVal k As Integer)
+        Friend Sub New(ByVal s As ADODB.MemberSet, ByVal i As Integer, ByVal k As Integer)
             MyBase.New(s, i, k)
         End Sub
     End Class
