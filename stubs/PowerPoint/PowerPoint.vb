@@ -43,7 +43,6 @@ Public Class _Application
 
     Public Sub Quit()
         _presentations.Items.Clear()
-        _presentations.Active = Nothing
     End Sub
 End Class
 
@@ -56,8 +55,14 @@ Public Class ApplicationClass
 End Class
 
 Public Class Presentations
-    Friend Active As _Presentation
     Friend ReadOnly Items As New List(Of _Presentation)
+
+    ' The presentation opened or added last and not yet closed.
+    Friend ReadOnly Property Active As _Presentation
+        Get
+            Return Items.LastOrDefault()
+        End Get
+    End Property
 
     Public ReadOnly Property Count As Integer
         Get
@@ -67,7 +72,6 @@ Public Class Presentations
 
     Public Function Add(Optional WithWindow As MsoTriState = MsoTriState.msoTrue) As Presentation
         Dim presentation As New Presentation(Me)
-        Active = presentation
         Items.Add(presentation)
         Return presentation
     End Function
@@ -89,7 +93,6 @@ Public Class Presentations
                 Throw New InvalidDataException(FileName & " is not a presentation in the stand-in's text form.")
             End If
         Next
-        Active = presentation
         Items.Add(presentation)
         Return presentation
     End Function
@@ -106,7 +109,6 @@ Public Class _Presentation
 
     Public Sub Close()
         _owner.Items.Remove(Me)
-        If _owner.Active Is Me Then _owner.Active = _owner.Items.LastOrDefault()
     End Sub
 
     Public Sub SaveAs(FileName As String, Optional FileFormat As PpSaveAsFileType = PpSaveAsFileType.ppSaveAsPresentation, Optional EmbedTrueTypeFonts As MsoTriState = MsoTriState.msoFalse)
@@ -136,7 +138,7 @@ Public Class _Presentation
             Using image As Bitmap = Slides.Item(i).Render()
                 If format Is ImageFormat.Emf Then
                     ' GDI+ has no metafile encoder: the slide is drawn into a recorded metafile.
-                    Using rg As Graphics = Graphics.FromImage(image)
+                    Using reference As New Bitmap(1, 1), rg As Graphics = Graphics.FromImage(reference)
                         Dim hdc As IntPtr = rg.GetHdc()
                         Try
                             Using mf As New Metafile(Path.Combine(folder, "Slide" & i & extension), hdc, New Rectangle(Point.Empty, image.Size), MetafileFrameUnit.Pixel, EmfType.EmfPlusDual), g As Graphics = Graphics.FromImage(mf)
