@@ -403,6 +403,8 @@ Partial Public Class MDXBuilder
     ''' </summary>
     Private Shared Function GetSlicerMDX(ByVal olapData As OLAPData) As String
         Dim namedSetCount As Int32
+        ' Kept from the first loop for the measure taken into the slicer after it.
+        Dim measuresNamedSetCount As Int32
         Try
 
             Dim sb As New System.Text.StringBuilder
@@ -420,6 +422,7 @@ Partial Public Class MDXBuilder
                 ' Each matching client named set runs its own query here, so building the slicer
                 ' costs one round trip per set.
                 namedSetCount = GetNamedSetMemberCount(olapData, [dim].Dimension, [dim].Hierarchy, NamedSet.NamedSetLocation.Client)
+                If [dim].Dimension = "Measures" Then measuresNamedSetCount = namedSetCount
                 addDefaultMember = False
                 If [dim].MDXList.Count <> 0 Or namedSetCount <> 0 Then
                     exists = True
@@ -483,7 +486,7 @@ Partial Public Class MDXBuilder
                             mdxSet = [dim].MDXList.Item(0)
                             sb.Append(mdxSet.MDX & ",")
                             Exit For
-                        ElseIf GetNamedSetMemberCount(olapData, [dim].Dimension, [dim].Hierarchy, NamedSet.NamedSetLocation.Client) <> 0 Then
+                        ElseIf measuresNamedSetCount <> 0 Then
                             Dim ns As String = GetNamedSetSetFirstMember(olapData, [dim].Dimension, [dim].Hierarchy)
                             sb.Append(ns & ",")
                         End If
