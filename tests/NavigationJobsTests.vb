@@ -1,24 +1,13 @@
-Imports System.Reflection
 Imports Brinolin.GUI.OLAPControls
 
 ' Navigating, filtering, sorting and undoing on a spreadsheet of the demo cube, as a user runs them:
 ' a click on a grid header selects a member, then a menu item acts on it.
 Public Class NavigationJobsTests
 
-    ' A left click in the middle of a grid cell, as the mouse gives it.
-    Private Shared Sub ClickCell(ByVal g As OLAPGrid, ByVal row As Integer, ByVal col As Integer)
-        Client.Run(Sub()
-                       Dim r As Rectangle = Rectangle.Intersect(g.GetCellRect(row, col), g.ClientRectangle)
-                       Dim e As New MouseEventArgs(MouseButtons.Left, 1, r.X + r.Width \ 2, r.Y + r.Height \ 2, 0)
-                       For Each name As String In {"OnMouseDown", "OnMouseUp"}
-                           GetType(Control).GetMethod(name, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(g, New Object() {e})
-                       Next
-                   End Sub)
-    End Sub
-
-    ' The side header cell showing this caption.
+    ' A left click on the side header cell showing this caption.
     Private Shared Sub ClickSide(ByVal g As OLAPGrid, ByVal caption As String)
-        ClickCell(g, g.Rows.Fixed + Array.IndexOf(Client.SideHeaders(g), caption), 0)
+        Dim row As Integer = g.Rows.Fixed + Array.IndexOf(Client.SideHeaders(g), caption)
+        Client.Run(Sub() Client.ClickCell(g, row, 0))
     End Sub
 
     ' Drill down on a selected member, drill up, expand, eliminate and restore, isolate.

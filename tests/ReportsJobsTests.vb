@@ -19,8 +19,7 @@ Public Class ReportsJobsTests
         Return Client.Run(Function() (From m As MenuItem In window.MenuItems Select m.Text).ToArray())
     End Function
 
-    ' A click with this button in the middle of the side header cell showing this caption, as the mouse
-    ' gives it. The context menu a right click opens is closed again once it shows, as a click elsewhere does.
+    ' A click with this button on the side header cell showing this caption. The context menu a right click opens is closed again once it shows, as a click elsewhere does.
     Private Shared Sub ClickSide(ByVal g As OLAPGrid, ByVal caption As String, ByVal button As MouseButtons)
         Dim row As Integer = g.Rows.Fixed + Array.IndexOf(Client.SideHeaders(g), caption)
         Client.Run(Sub()
@@ -36,11 +35,7 @@ Public Class ReportsJobsTests
                                    End If
                                End Sub
                        If button = MouseButtons.Right Then g.BeginInvoke(close)
-                       Dim r As Rectangle = Rectangle.Intersect(g.GetCellRect(row, 0), g.ClientRectangle)
-                       Dim e As New MouseEventArgs(button, 1, r.X + r.Width \ 2, r.Y + r.Height \ 2, 0)
-                       For Each name As String In {"OnMouseDown", "OnMouseUp"}
-                           GetType(Control).GetMethod(name, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(g, New Object() {e})
-                       Next
+                       Client.ClickCell(g, row, 0, button)
                    End Sub)
     End Sub
 
