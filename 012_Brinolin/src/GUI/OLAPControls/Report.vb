@@ -720,13 +720,9 @@ Namespace GUI.OLAPControls
 									' report first shifts a later target down by one, so its old
 									' index already lies after it.
 									_container.Reports.Remove(Me)
-									' After Remove the list is one shorter. An index of Count + 1
-									' would be past the end, so Add appends in that case.
-									If iNewPosition = _container.Reports.Count + 1 Then
-										_container.Reports.Add(Me)
-									Else
-										_container.Reports.Insert(iNewPosition, Me)
-									End If
+									' After Remove the list is one shorter, so the old index of the
+									' last report equals Count, where Insert appends.
+									_container.Reports.Insert(iNewPosition, Me)
 
 									_container.PositionReports()
 									' Only one reorder happens per mouse move, and PositionReports
