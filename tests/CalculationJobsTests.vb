@@ -192,4 +192,42 @@ Public Class CalculationJobsTests
         Assert.NotNull(Row(g, "Brand"))
     End Sub
 
+    ' Calculation > Remove Function From Report... with the function picked and the question answered.
+    Private Shared Sub RemoveFunction(ByVal name As String, ByVal answer As DialogResult)
+        Client.Answer(Of Brinolin.GUI.Controls.frmItemCollection)(Sub(f)
+                                                                     f.cmbItems.SelectedItem = name
+                                                                     f.cmdOK.PerformClick()
+                                                                 End Sub)
+        Client.AnswerMessageBox(answer)
+        Client.Click("Calculation", "Remove Function From Report...")
+    End Sub
+
+    ' Remove Function From Report... on a function that another one uses: No leaves the report as it was,
+    ' its sort on the function included; Yes removes both, and a sort on an unrelated function stays.
+    <Fact>
+    Public Sub RemovedFunctionTakesItsDependentsAndOnlyTheirSort()
+        Dim g As OLAPGrid = NewSheet()
+        For Each f As String() In {New String() {"Margin", "[Measures].[Store Sales]", "[Measures].[Store Cost]"},
+                                   New String() {"Net", "[Measures].[Margin]", "[Measures].[Store Cost]"},
+                                   New String() {"Spread", "[Measures].[Store Sales]", "[Measures].[Unit Sales]"}}
+            Client.Answer(Of frmAddFormula)(Sub(a) Client.FillFormula(a, f(0), "Measures", f(1), f(2)))
+            Client.Click("Calculation", "Subtract")
+            Client.WaitClosed(Of frmAddFormula)()
+        Next
+        Dim od As Brinolin.OLAP.Data.OLAPData = Client.Run(Function() g.OLAPData)
+        Dim names As Func(Of String()) = Function() Client.Run(Function() od.FormulaList.Cast(Of Brinolin.OLAP.Data.Formula).Select(Function(f) f.FormulaName).ToArray())
+        Client.Run(Sub()
+                       od.SortTuple = "[Measures].[Margin]"
+                       od.SortDir = Brinolin.OLAP.Data.OLAPData.SortDirection.DESC
+                   End Sub)
+        RemoveFunction("Margin", DialogResult.No)
+        Assert.Equal({"Margin", "Net", "Spread"}, names())
+        Assert.Equal(Brinolin.OLAP.Data.OLAPData.SortDirection.DESC, Client.Run(Function() od.SortDir))
+        Client.Run(Sub() od.SortTuple = "[Measures].[Spread]")
+        RemoveFunction("Margin", DialogResult.Yes)
+        Assert.Equal({"Spread"}, names())
+        Assert.Equal(Brinolin.OLAP.Data.OLAPData.SortDirection.DESC, Client.Run(Function() od.SortDir))
+        Client.AssertNoErrors()
+    End Sub
+
 End Class

@@ -431,4 +431,42 @@ Public Class DataLayerTests
         Assert.Equal(Units(Function(f) f.Product(0) = "Food"), Cell(cs, "Food", "Unit Sales"), 6)
     End Sub
 
+    ' A member picked after one of its children is added to the selection too, and shows in the report.
+    <Fact>
+    Public Sub ParentPickedAfterItsChildIsAddedToo()
+        Dim od As OLAPData = ProductByMeasures()
+        SelectMember(od, "Product", "[Product].[Drink].[Beverages]")
+        SelectMember(od, "Product", "[Product].[Drink]")
+        Assert.Equal(2, od.DimensionList.GetDimension("Product", "").MDXList.Count)
+        Assert.Contains("Drink", Captions(MDXBuilder.GETOLAPData(od, False), 0))
+    End Sub
+
+    ' The intersect of IntelliSelect drops every formula but those of its own dimension and hierarchy.
+    <Fact>
+    Public Sub FormulasOutsideADimensionAreRemoved()
+        Dim list As New FormulaList
+        For Each f As String() In {New String() {"A", "Time", ""}, New String() {"B", "Time", "Fiscal"}, New String() {"C", "Product", ""}, New String() {"D", "Product", "Fiscal"}}
+            list.Add(New Formula With {.FormulaName = f(0), .Dimension = f(1), .Hierarchy = f(2)})
+        Next
+        list.Remove("Time", "", False)
+        Assert.Equal({"A"}, list.Cast(Of Formula).Select(Function(f) f.FormulaName).ToArray())
+    End Sub
+
+    ' The dimension and named set lists keep their items through a binary copy.
+    <Fact>
+    Public Sub DimensionAndNamedSetListsSurviveABinaryCopy()
+        Dim od As OLAPData = ProductByMeasures()
+        od.NamedSetList.Add(New NamedSet("Best", NamedSet.NamedSetLocation.Client, "Product", "", "{[Product].[Drink]}"))
+        od.NamedSetList.Add(New NamedSet("Top Sellers", NamedSet.NamedSetLocation.Server, "Product", "", ""))
+        Dim bf As New System.Runtime.Serialization.Formatters.Binary.BinaryFormatter
+        Dim ms As New MemoryStream
+        bf.Serialize(ms, od.DimensionList)
+        bf.Serialize(ms, od.NamedSetList)
+        ms.Position = 0
+        Dim dims As DimensionList = CType(bf.Deserialize(ms), DimensionList)
+        Dim sets As NamedSetList = CType(bf.Deserialize(ms), NamedSetList)
+        Assert.Equal({"Product", "Measures"}, dims.Cast(Of DimensionContainer).Select(Function(d) d.Dimension).ToArray())
+        Assert.Equal({"Best", "Top Sellers"}, sets.Cast(Of NamedSet).Select(Function(n) n.Name).ToArray())
+    End Sub
+
 End Class

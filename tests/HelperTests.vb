@@ -53,7 +53,7 @@ Public Class HelperTests
         Assert.StartsWith("Name is too short!", first)
     End Sub
 
-    ' The request document: a method with its parameters under the Methods root.
+    ' The request document: a method with its parameters under the Methods root; a tuple document has its Tuples root.
     <Fact>
     Public Sub XmlHelperBuildsRequestDocument()
         Dim doc As New XmlDocument
@@ -63,6 +63,9 @@ Public Class HelperTests
         Helper.AppendParameterNode(params, "Server", "a<b")
         Assert.Equal("Cube list", Helper.GetDescription(params))
         Assert.Equal("a<b", doc.SelectSingleNode("XML/Methods/Method[@UniqueName='GetCubes']/Params/Parameter[@name='Server']").InnerText)
+        Dim tuples As New XmlDocument
+        tuples.LoadXml(Helper.DefaultDom(Helper.DomType.Tuple))
+        Assert.NotNull(tuples.SelectSingleNode("XML/Tuples"))
     End Sub
 
 End Class

@@ -87,4 +87,66 @@ Public Class MemberJobsTests
         Client.AssertNoErrors()
     End Sub
 
+    ' A Shift click on a named set after a click on another one selects both sets and those between.
+    <Fact>
+    Public Sub ShiftClickSelectsTheNamedSetsBetween()
+        Client.NewSpreadsheet("Product", "Measures")
+        Dim product As DimensionMemberContainer = ProductExplorer()
+        ClickRow(product, "All Products", 2)
+        ClickRow(product, "Drink")
+        For Each name As String In {"Pair A", "Pair B"}
+            Client.Answer(Of frmCreateMemberSet)(Sub(f)
+                                                     f.txtNamedSet.Text = name
+                                                     f.MdxEditor.MDX = If(name = "Pair A", "{[Product].[Drink]}", "{[Product].[Food]}")
+                                                     f.cmdOK.PerformClick()
+                                                 End Sub)
+            Client.Click("Dimension Manager", "New Named Selection")
+        Next
+        ClickRow(product, "Named Set (Pair A)")
+        Dim key As Action(Of String) = Sub(handler) Client.Run(Sub() GetType(Control).GetMethod(handler, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(product.MemberGrid, {New KeyEventArgs(Keys.ShiftKey Or Keys.Shift)}))
+        key("OnKeyDown")
+        ClickRow(product, "Named Set (Pair B)")
+        key("OnKeyUp")
+        Assert.Equal({"Pair A", "Pair B"}, Client.Run(Function() product.NamedSetsSelected.Cast(Of NamedSet).Select(Function(n) n.Name).OrderBy(Function(n) n).ToArray()))
+        Client.AssertNoErrors()
+    End Sub
+
+    ' An explorer moved forward in the dimension manager lands at the index asked for.
+    <Fact>
+    Public Sub ExplorerMovedForwardLandsAtItsIndex()
+        Client.NewSpreadsheet("Product", "Measures")
+        Assert.Equal(1, Client.Run(Function()
+                                       Dim dm As DimensionManager = Client.Main._frmProject._DimensionManager
+                                       Dim first As DimensionMemberContainer = CType(dm.GetDimensions()(0), DimensionMemberContainer)
+                                       dm.MoveDimension(first.Dimension, first.Hierarchy, 1)
+                                       Return dm.GetExplorerIndex(first.Dimension, first.Hierarchy)
+                                   End Function))
+    End Sub
+
+    ' A spreadsheet linked to another through Report > Linked Reports...: after one dimension gets a pick and a later
+    ' one is cleared in the explorers, Retrieve Data leaves the cleared dimension of the linked report empty.
+    <Fact>
+    Public Sub ClearedDimensionStaysEmptyInTheLinkedReport()
+        Client.NewSpreadsheet("Product", "Measures")
+        Dim linked As Report = Client.Run(Function() Client.Main._frmProject.reportContainer.SelectedReport)
+        Client.NewSpreadsheet("Product", "Measures")
+        Client.Answer(Of frmReportsLinked)(Sub(f)
+                                               For Each n As TreeNode In f.treevwReports.Nodes
+                                                   n.Checked = True
+                                               Next
+                                               f.cmdOK.PerformClick()
+                                           End Sub)
+        Client.Click("Report", "Linked Reports")
+        ProductExplorer()
+        Dim explorers() As DimensionMemberContainer = Client.Run(Function() Client.Main._frmProject._DimensionManager.GetDimensions().Cast(Of DimensionMemberContainer).Where(Function(d) d.Dimension = "Product" OrElse d.Dimension = "Store").ToArray())
+        Dim top As Func(Of DimensionMemberContainer, String) = Function(d) Client.Run(Function() CType(d.GetValue(0), ADOMD.Member).Caption)
+        ClickRow(explorers(0), top(explorers(0)))
+        ClickRow(explorers(1), top(explorers(1)))
+        ClickRow(explorers(1), top(explorers(1)))
+        Client.Click("Report", "Retrieve Data")
+        Dim cleared As Brinolin.OLAP.Data.DimensionContainer = Client.Run(Function() CType(linked.OlapDataContainer.Content.OLAPData, Brinolin.OLAP.Data.OLAPData).DimensionList.GetDimension(explorers(1).Dimension, ""))
+        Assert.Equal(0, Client.Run(Function() cleared.MDXList.Count))
+        Client.AssertNoErrors()
+    End Sub
+
 End Class

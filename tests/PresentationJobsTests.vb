@@ -295,4 +295,60 @@ Public Class PresentationJobsTests
         Client.AssertNoErrors()
     End Sub
 
+    ' The colour lists of Chart Sum Styles, Chart Options and IntelliSelect name each colour once.
+    <Fact>
+    Public Sub ColourListsNameEachColourOnce()
+        NewReport("New Chart", "[Measures].[Unit Sales]")
+        Dim lists As New List(Of ComboBox)
+        Dim counts As Func(Of Integer()) = Function() lists.SelectMany(Function(c) {c.Items.Count, c.Items.Cast(Of Object).Distinct().Count()}).ToArray()
+        Dim seen As New List(Of Integer())
+        Client.Answer(Of Brinolin.frmChartSumStyle)(Sub(f)
+                                                        lists.AddRange({f.cmbBorderColor, f.cmbBackColor})
+                                                        seen.Add(counts())
+                                                        f.Close()
+                                                    End Sub)
+        Client.Click("Chart", "Chart Sum Styles")
+        Client.Answer(Of frmChartOptions)(Sub(f)
+                                              lists.Clear()
+                                              lists.AddRange({f.cmbChartAppearanceColor1, f.cmbChartAreaAppearanceColor1, f.cmbChartAreaAppearanceColor2})
+                                              seen.Add(counts())
+                                              f.Close()
+                                          End Sub)
+        Client.Click("Chart", "Chart Options")
+        Client.Answer(Of Brinolin.frmIntelliSelect)(Sub(f)
+                                                        lists.Clear()
+                                                        lists.Add(f.cmbColor)
+                                                        seen.Add(counts())
+                                                        f.Close()
+                                                    End Sub)
+        Client.Click("Dimension Manager", "IntelliSelect")
+        Assert.Equal(3, seen.Count)
+        For Each c As Integer() In seen
+            For i As Integer = 0 To c.Length - 1 Step 2
+                Assert.Equal(c(i + 1), c(i))
+            Next
+        Next
+        Client.AssertNoErrors()
+    End Sub
+
+    ' Chart Options on a chart with a secondary Y axis shows that axis's format in the Y box and keeps
+    ' the X format in the X box.
+    <Fact>
+    Public Sub ChartOptionsShowTheSecondaryYFormatUnderY()
+        Dim chart As OLAPChart = NewReport("New Chart", "[Measures].[Unit Sales]").OlapDataContainer.Content
+        Client.Run(Sub()
+                       chart.GetChartArea.AxisX.LabelStyle.Format = "N0"
+                       chart.GetChartArea.AxisY2.Enabled = Dundas.Charting.WinControl.AxisEnabled.True
+                       chart.GetChartArea.AxisY2.LabelStyle.Format = "P"
+                   End Sub)
+        Dim shown() As String = Nothing
+        Client.Answer(Of frmChartOptions)(Sub(f)
+                                              shown = {f.cmbXAxisFormat.Text, f.cmbYAxisFormat.Text}
+                                              f.Close()
+                                          End Sub)
+        Client.Click("Chart", "Chart Options")
+        Assert.Equal({"N0", "P"}, shown)
+        Client.AssertNoErrors()
+    End Sub
+
 End Class

@@ -112,4 +112,13 @@ Public Class QueryJobsTests
         Assert.Equal("Unit Sales", Client.TopHeaders(g)(0))
     End Sub
 
+    ' A dimension on the layout manager's Rows is found under its own hierarchy only, so another
+    ' hierarchy of it is not taken for it.
+    <Fact>
+    Public Sub DimensionOnRowsIsFoundUnderItsOwnHierarchyOnly()
+        ProductByMeasures()
+        Assert.NotNull(Client.Run(Function() Client.Main._frmProject._layoutManager.FindDimension("Product", String.Empty)))
+        Assert.Null(Client.Run(Function() Client.Main._frmProject._layoutManager.FindDimension("Product", "Brands")))
+    End Sub
+
 End Class

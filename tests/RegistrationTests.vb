@@ -59,7 +59,8 @@ Public Class RegistrationTests
         Assert.False(New TrialAndRegistration().IsRegistered)
     End Sub
 
-    ' A file whose manifest version is higher than the local assembly's is fetched; an equal one is left.
+    ' A file whose manifest version is higher than the local assembly's is fetched; an equal one is left; a file
+    ' that cannot be replaced is not counted as fetched.
     <Fact>
     Public Sub CheckVersionFetchesNewerFileAndLeavesEqual()
         Dim exe As String = GetType(VersionControl).Assembly.Location
@@ -67,21 +68,25 @@ Public Class RegistrationTests
         Dim v As Version = GetType(VersionControl).Assembly.GetName().Version
         Dim server As String = Path.Combine(Path.GetTempPath(), "update-" & Guid.NewGuid().ToString("N"))
         Dim newer As String = Path.Combine(dest, "RegTestNewer.dll"), equal As String = Path.Combine(dest, "RegTestEqual.dll")
+        Dim locked As String = Path.Combine(dest, "RegTestLocked.dll")
         Try
             Directory.CreateDirectory(Path.Combine(server, "UpdateServer", "Files"))
             File.WriteAllText(Path.Combine(server, "UpdateServer", "VersionControl.aspx"),
                 "<XML><files><file name=""RegTestNewer.dll"" version=""" & New Version(v.Major, v.Minor, v.Build, v.Revision + 1).ToString() & """/>" &
-                "<file name=""RegTestEqual.dll"" version=""" & v.ToString() & """/></files><updatemessage message=""""/></XML>")
+                "<file name=""RegTestEqual.dll"" version=""" & v.ToString() & """/>" &
+                "<file name=""RegTestLocked.dll"" version=""1.0.0.0""/></files><updatemessage message=""""/></XML>")
             File.WriteAllText(Path.Combine(server, "UpdateServer", "Files", "RegTestNewer.dll"), "new")
             File.WriteAllText(Path.Combine(server, "UpdateServer", "Files", "RegTestEqual.dll"), "new")
+            File.WriteAllText(Path.Combine(server, "UpdateServer", "Files", "RegTestLocked.dll"), "new")
             File.Copy(exe, newer, True)
             File.Copy(exe, equal, True)
+            Directory.CreateDirectory(locked)
             Environment.SetEnvironmentVariable("BRINOLIN_UPDATE_SERVER", New Uri(server).AbsoluteUri)
             Dim vc As New VersionControl, items As Integer, fetched As New List(Of Integer)
             AddHandler vc.BeforeDownLoad, Sub(s, e) items = e.NoOfDownLoadItems
             AddHandler vc.ItemDownLoaded, Sub(s, e) fetched.Add(e.CurrentDownLoadItemIndex)
             vc.CheckVersion()
-            Assert.Equal(2, items)
+            Assert.Equal(3, items)
             Assert.Equal({1}, fetched)
             Assert.Equal("new", File.ReadAllText(newer))
             Assert.Equal(File.ReadAllBytes(exe), File.ReadAllBytes(equal))
@@ -89,6 +94,8 @@ Public Class RegistrationTests
             Environment.SetEnvironmentVariable("BRINOLIN_UPDATE_SERVER", Nothing)
             File.Delete(newer)
             File.Delete(equal)
+            If Directory.Exists(locked) Then Directory.Delete(locked)
+            File.Delete(locked & ".temp")
             If Directory.Exists(server) Then Directory.Delete(server, True)
         End Try
     End Sub

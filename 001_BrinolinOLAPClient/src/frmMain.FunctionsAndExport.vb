@@ -160,6 +160,37 @@ Partial Public Class frmMain
 
                 Dim _f As Formula = _olapData.FormulaList.FindByFormulaName(_formulaName)
 
+                Dim _referredToForumla As Boolean = False
+
+                Dim _fvariable As FormulaVariable
+
+                For Each _formula In _olapData.FormulaList
+                    For Each _fvariable In _formula.FormulaVariables
+                        ' Here the match is exact equality, unlike the substring matches used
+                        ' for except-sets, filter and sort below.
+                        If _fvariable.UniqueName = _f.GetUniqueName Then
+                            _referredToForumla = True
+                        End If
+                    Next
+                Next
+
+                If _referredToForumla Then
+                    Dim _res As DialogResult = MessageBox.Show("This function is referenced by other functions." & vbCrLf & vbCrLf & "If you remove this function, the functions referencing this function will also be removed." & vbCrLf & vbCrLf & "Do you still want to delete this function?", "Claudia 2005", MessageBoxButtons.YesNo, MessageBoxIcon.Question)
+                    If _res = DialogResult.Yes Then
+                        ' Order matters: dependents must go first, because
+                        ' RemoveReferencedFunctions looks the function up by name and does
+                        ' nothing once it is gone.
+                        RemoveReferencedFunctions(_olapData, _formulaName)
+                        _olapData.RemoveFormula(_formulaName)
+                    Else
+                        ' Choosing No stops before any formula is removed, and the except-sets,
+                        ' filter and sort below stay as they are.
+                        Exit Sub
+                    End If
+                Else
+                    _olapData.RemoveFormula(_formulaName)
+                End If
+
                 Dim _dimensionContainer As DimensionContainer
                 Dim _mdxset As MDXSet
                 Dim _mdxsetlist As ArrayList
@@ -191,37 +222,6 @@ Partial Public Class frmMain
                     _olapData.SortDir = OLAPData.SortDirection.NONE
                 End If
 
-                Dim _referredToForumla As Boolean = False
-
-                Dim _fvariable As FormulaVariable
-
-                For Each _formula In _olapData.FormulaList
-                    For Each _fvariable In _formula.FormulaVariables
-                        ' Here the match is exact equality, unlike the substring matches used
-                        ' for except-sets, filter and sort above.
-                        If _fvariable.UniqueName = _f.GetUniqueName Then
-                            _referredToForumla = True
-                        End If
-                    Next
-                Next
-
-                If _referredToForumla Then
-                    Dim _res As DialogResult = MessageBox.Show("This function is referenced by other functions." & vbCrLf & vbCrLf & "If you remove this function, the functions referencing this function will also be removed." & vbCrLf & vbCrLf & "Do you still want to delete this function?", "Claudia 2005", MessageBoxButtons.YesNo, MessageBoxIcon.Question)
-                    If _res = DialogResult.Yes Then
-                        ' Order matters: dependents must go first, because
-                        ' RemoveReferencedFunctions looks the function up by name and does
-                        ' nothing once it is gone.
-                        RemoveReferencedFunctions(_olapData, _formulaName)
-                        _olapData.RemoveFormula(_formulaName)
-                    Else
-                        ' Choosing No stops before any formula is removed. The except-set,
-                        ' filter and sort clearing above has already been applied by then.
-                        Exit Sub
-                    End If
-                Else
-                    _olapData.RemoveFormula(_formulaName)
-                End If
-
                 ' Reload the content so the grid or chart no longer shows the removed
                 ' functions.
                 _frmProject.reportContainer.SelectedReport.OlapDataContainer.Content.GetOLAPData()
@@ -249,16 +249,6 @@ Partial Public Class frmMain
                 For i = od.FormulaList.Count - 1 To 0 Step -1
                     Dim _f As Formula = CType(od.FormulaList(i), Formula)
 
-                    'Fix for bug #1371
-
-                    If od.FilterTuple.IndexOf(_f.GetUniqueName) >= 0 Then
-                        od.FilterType = OLAPData.FilterMode.None
-                    End If
-
-                    If od.SortTuple.IndexOf(_f.GetUniqueName) >= 0 Then
-                        od.SortDir = OLAPData.SortDirection.NONE
-                    End If
-
                     For Each _fvar As FormulaVariable In _f.FormulaVariables
                         If _fvar.UniqueName.Equals(_formula.GetUniqueName) Then
                             ' Depth first: dependents of _f go before _f itself. The recursive
@@ -267,6 +257,14 @@ Partial Public Class frmMain
                             RemoveReferencedFunctions(od, _f.FormulaName)
 
                             'Fix for bug #1371
+
+                            If od.FilterTuple.IndexOf(_f.GetUniqueName) >= 0 Then
+                                od.FilterType = OLAPData.FilterMode.None
+                            End If
+
+                            If od.SortTuple.IndexOf(_f.GetUniqueName) >= 0 Then
+                                od.SortDir = OLAPData.SortDirection.NONE
+                            End If
 
                             Dim _dc As DimensionContainer
                             Dim _mdxset As MDXSet

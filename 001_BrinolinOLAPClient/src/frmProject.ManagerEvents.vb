@@ -200,6 +200,7 @@ Partial Public Class frmProject
                         selectedOLAPData.ClearDimension(dimensionMemberList.Dimension, dimensionMemberList.Hierarchy)
                         selectedOLAPData.NamedSetList.Clear(dimensionMemberList.Dimension, dimensionMemberList.Hierarchy)
                         selectedOLAPData.DimensionList.RemoveSlicer(dimensionMemberList.Dimension, dimensionMemberList.Hierarchy)
+                        dimensionContainer = Nothing
                     Else
 
                         ' get the dimension container in selectedItem

@@ -347,9 +347,9 @@ Public Class MDXList
                       ByVal drill As OLAPConstants.DrillAction, ByVal levelDepth As Integer)
         Try
             Dim addedMember As MDXSet
-            ' Skips creating a new set when any set already contains mdx, so repeated calls do
-            ' not grow the list.
-            If Not ExistsSet(mdx) Then
+            ' Skips creating a new set when a set with this mdx is already there, so repeated
+            ' calls do not grow the list.
+            If GetSet(mdx) Is Nothing Then
                 ' Sets built here start Active but have no Dimension or Hierarchy, so the
                 ' added event below reports Nothing for both.
                 addedMember = New MDXSet(uniqueName, mdx, drill, levelDepth)
@@ -359,8 +359,7 @@ Public Class MDXList
                 ' raise the MDXSetAdded event if necessary
                 RaiseEvent MDXSetAdded(Me, New MDXSetEventArgs(addedMember.Dimension, addedMember.Hierarchy))
             Else 'If it exists and is inactive then we want to make it active. 
-                ' Only a set whose MDX equals mdx exactly is reactivated. When ExistsSet
-                ' matched by containment alone, this returns Nothing and no events are raised.
+                ' The set whose MDX equals mdx is reactivated.
                 addedMember = GetSet(mdx)
                 If Not addedMember Is Nothing Then
                     RaiseEvent MDXSetBeforeAdded(Me, New System.EventArgs)

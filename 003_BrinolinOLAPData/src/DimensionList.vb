@@ -27,14 +27,15 @@ Imports System.Runtime.Serialization
     End Sub
 
     ''' <summary>
-    ''' Each container writes its own public properties into the same info object.
+    ''' Each container is stored as one value, named by its place in the list.
     ''' </summary>
     Public Sub GetObjectData(ByVal info As System.Runtime.Serialization.SerializationInfo, ByVal context As System.Runtime.Serialization.StreamingContext) Implements System.Runtime.Serialization.ISerializable.GetObjectData
         Try
             Dim dimContainer As DimensionContainer
             Dim iCount As Integer = 0
             For Each dimContainer In Me
-                dimContainer.GetObjectData(info, context)
+                info.AddValue(iCount.ToString, dimContainer)
+                iCount += 1
             Next
         Catch ex As Exception
             Throw New Exception(ex.Message, ex)

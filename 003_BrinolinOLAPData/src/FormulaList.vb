@@ -229,7 +229,7 @@ Public Class FormulaList
 
 				Else
 
-					If Not StrComp(currentFormula.Dimension, dimension) = 0 And StrComp(currentFormula.Hierarchy, hierarchy) = 0 Then
+					If Not (StrComp(currentFormula.Dimension, dimension) = 0 And StrComp(currentFormula.Hierarchy, hierarchy) = 0) Then
 
 						Me.Remove(currentFormula)
 					End If

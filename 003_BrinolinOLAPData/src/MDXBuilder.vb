@@ -1538,7 +1538,7 @@ Partial Public Class MDXBuilder
         End Try
     End Function
     ''' <summary>
-    ''' Prepares an Intersect on the column axis and drops formulas on the intersect dimension. A
+    ''' Prepares an Intersect on the column axis and drops formulas on every other dimension. A
     ''' slicer dimension is kept, with empty row and column removal switched off. Otherwise the
     ''' dimension is moved to the front of the column axis and every other column dimension to the
     ''' end of the row axis.

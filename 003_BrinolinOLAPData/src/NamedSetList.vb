@@ -14,19 +14,16 @@ Public Class NamedSetList
     Implements ISerializable
 
     ''' <summary>
-    ''' Restores stored values through matching public setters, as in MemberNameList. Errors
+    ''' Adds each stored set back to the list, in the order GetObjectData wrote them. Errors
     ''' come out as an Exception wrapping the original.
     ''' </summary>
     Protected Sub New(ByVal info As SerializationInfo, ByVal context As StreamingContext)
         Dim enumerator As SerializationInfoEnumerator
-        Dim mi As System.Reflection.MethodInfo
 
         Try
             enumerator = info.GetEnumerator()
             While enumerator.MoveNext()
-                Dim [property] As System.Reflection.PropertyInfo = Me.GetType().GetProperty(enumerator.Name, System.Reflection.BindingFlags.Public Or System.Reflection.BindingFlags.Instance)
-                mi = [property].GetSetMethod
-                If Not mi Is Nothing Then mi.Invoke(Me, New Object() {enumerator.Value})
+                MyBase.Add(enumerator.Value)
             End While
         Catch ex As Exception
             Throw (New Exception(ex.Message, ex))
@@ -35,16 +32,12 @@ Public Class NamedSetList
     End Sub
 
     Public Sub GetObjectData(ByVal info As SerializationInfo, ByVal context As StreamingContext) Implements ISerializable.GetObjectData
-        Dim props As System.Reflection.PropertyInfo()
-        Dim prop As System.Reflection.PropertyInfo
+        Dim i As Integer
 
         Try
-            props = Me.GetType.GetProperties(System.Reflection.BindingFlags.Public Or System.Reflection.BindingFlags.Instance)
-            For Each prop In props
-                ' Item is skipped because the indexer getter needs an index argument.
-                ' Inherited ArrayList properties are listed too, since DeclaredOnly is not
-                ' set.
-                If Not prop.Name = "Item" Then info.AddValue(prop.Name, prop.GetGetMethod().Invoke(Me, Nothing))
+            ' Each set is stored as one value, named by its place in the list.
+            For i = 0 To Me.Count - 1
+                info.AddValue(i.ToString, Me.Item(i))
             Next
         Catch ex As Exception
             Throw (New Exception(ex.Message, ex))

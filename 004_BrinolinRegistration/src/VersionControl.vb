@@ -58,7 +58,7 @@ Public Class VersionControl
                 sServerFileVer = xnVersionFile.Attributes("version").Value
                 sCurrFileVer = GetCurrentFileVersion(xnVersionFile.Attributes("name").Value)
 
-                If sServerFileVer > sCurrFileVer Then
+                If New Version(sServerFileVer) > New Version(sCurrFileVer) Then
                     UpdateDownloadItem(xnVersionFile.Attributes("name").Value)
                     bGotNewVersion = True
                     iCounter = iCounter + 1
@@ -103,7 +103,7 @@ Public Class VersionControl
             oAssembly = AssemblyName.GetAssemblyName(sDEST_DIR & sFileName)
             Return oAssembly.Version.ToString
         Catch ex As Exception
-            Return 0
+            Return "0.0"
         End Try
     End Function
 
@@ -148,7 +148,7 @@ Public Class VersionControl
                 File.Delete(sDEST_DIR & sFileNameTemp)
             End If
         Catch ex As Exception
-
+            Throw
         End Try
     End Sub
 

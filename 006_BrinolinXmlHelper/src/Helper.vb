@@ -200,6 +200,11 @@ Public Class Helper
                                 "<XML>" + _
                                     "<ExpandedMembers></ExpandedMembers>" + _
                                 "</XML>"
+            ElseIf enmDomType = DomType.Tuple Then
+                sDataString = "<?xml version=""1.0"" encoding=""utf-8"" ?>" + _
+                                "<XML>" + _
+                                    "<Tuples></Tuples>" + _
+                                "</XML>"
             ElseIf enmDomType = DomType.Notification Then
                 sDataString = "<?xml version=""1.0"" encoding=""utf-8"" ?>" + _
                                 "<XML>" + _

@@ -1246,7 +1246,7 @@ Public Class DimensionManager
                     If indexTo - 1 = _dimensions.Count - 1 Then
                         _dimensions.Add(dmc)
                     Else
-                        _dimensions.Insert(indexTo - 1, dmc)
+                        _dimensions.Insert(indexTo, dmc)
                     End If
                 End If
             End If

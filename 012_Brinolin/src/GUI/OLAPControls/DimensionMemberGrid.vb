@@ -961,6 +961,7 @@ Namespace GUI.OLAPControls
                                             Dim set1 As MDXSet = New MDXSet(d, d, OLAPConstants.DrillAction.NoDrill, t)
                                             ar.Add(set1)
                                         ElseIf (Convert.ToString(tempEmailAddress)).StartsWith("Named Set") Then
+                                            namedSet = Me._Explorer.NamedSetList().GetNamedSet(ii - Me._Explorer.GetMemberCellSet(True).Axes(0).Positions.Count() - _Explorer.SearchResultList.GetRows())
                                             Me._Explorer.NamedSetsSelected.Add(namedSet)
                                         End If
                                     Next
@@ -975,6 +976,7 @@ Namespace GUI.OLAPControls
                                             Dim set1 As MDXSet = New MDXSet(d, d, OLAPConstants.DrillAction.NoDrill, t)
                                             ar.Add(set1)
                                         ElseIf (Convert.ToString(tempEmailAddress)).StartsWith("Named Set") Then
+                                            namedSet = Me._Explorer.NamedSetList().GetNamedSet(ii - Me._Explorer.GetMemberCellSet(True).Axes(0).Positions.Count() - _Explorer.SearchResultList.GetRows())
                                             Me._Explorer.NamedSetsSelected.Add(namedSet)
                                         End If
                                     Next

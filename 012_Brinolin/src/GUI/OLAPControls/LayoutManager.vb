@@ -517,7 +517,7 @@ Public Class LayoutManager
                 For Each ctl As Control In Rows.DimensionList
                     If ctl.GetType Is GetType(Dimension) Then
                         d_ = CType(ctl, Dimension)
-                        If d_.d = dimension Then
+                        If d_.d = dimension And d_.Hierarchy = hierarchy Then
                             IsFound = True : Exit For
                         End If
                     End If

@@ -99,7 +99,7 @@ Partial Public Class frmChartOptions
             Me.cmbYAxisFormat.Text = CType(_OLAPChart.GetChartArea.AxisY, Dundas.Charting.WinControl.AxisLabels).LabelStyle.Format
 
             If CType(_OLAPChart.GetChartArea.AxisY2, Dundas.Charting.WinControl.AxisScale).Enabled = Dundas.Charting.WinControl.AxisEnabled.True Then
-                Me.cmbXAxisFormat.Text = CType(_OLAPChart.GetChartArea.AxisY2, Dundas.Charting.WinControl.AxisLabels).LabelStyle.Format
+                Me.cmbYAxisFormat.Text = CType(_OLAPChart.GetChartArea.AxisY2, Dundas.Charting.WinControl.AxisLabels).LabelStyle.Format
             End If
 
             ' Series.Count is used as a Boolean, so this runs only when there is at least one
