@@ -230,4 +230,26 @@ Public Class CalculationJobsTests
         Client.AssertNoErrors()
     End Sub
 
+    ' Calculation > Subtract with its two members clicked in the Measures explorer, as the dimension manager
+    ' fills the open function editor: OK adds the function with Store Sales - Store Cost.
+    <Fact>
+    Public Sub SubtractFilledFromTheDimensionManagerIsAdded()
+        Dim g As OLAPGrid = NewSheet()
+        Client.Click("Dimension Manager", "Maximize Dimensions")
+        Dim measures As DimensionMemberContainer = Client.Run(Function() Client.Main._frmProject._DimensionManager.GetDimension("Measures", String.Empty))
+        Client.Click("Calculation", "Subtract")
+        Dim f As frmAddFormula = Client.Run(Function() Application.OpenForms.OfType(Of frmAddFormula)().First())
+        Client.Run(Sub()
+                       f.cmbDimensions.SelectedItem = f.cmbDimensions.Items.Cast(Of DimensionGroup)().First(Function(d) d.Dimension = "Measures")
+                       f.txtFomulaName.Text = "Gap"
+                       f.flxVariables.Select(1, 1)
+                   End Sub)
+        MemberJobsTests.ClickRow(measures, "Store Sales")
+        MemberJobsTests.ClickRow(measures, "Store Cost")
+        Client.Run(Sub() f.cmdOK.PerformClick())
+        Client.AssertNoErrors()
+        Assert.Empty(Client.TakeMessages())
+        Assert.Equal("Measures", Client.Run(Function() g.OLAPData.FormulaList.FindByFormulaName("Gap").Dimension))
+    End Sub
+
 End Class

@@ -12,7 +12,7 @@ Public Class MemberJobsTests
     End Function
 
     ' A mouse press on the explorer row showing this member caption or named set row text (clicks = 2: double-click).
-    Private Shared Sub ClickRow(ByVal ex As DimensionMemberContainer, ByVal text As String, Optional ByVal clicks As Integer = 1)
+    Friend Shared Sub ClickRow(ByVal ex As DimensionMemberContainer, ByVal text As String, Optional ByVal clicks As Integer = 1)
         Client.Run(Sub()
                        Dim g As DimensionMemberGrid = ex.MemberGrid
                        For r As Integer = 0 To g.Rows.Count - 1

@@ -119,13 +119,13 @@ Partial Public Class frmProject
             For Each frm In OwnedForms
                 If frm.GetType Is GetType(frmAddFormula) Then
                     CType(frm, frmAddFormula).SetText(e.MDX)
-                    CType(frm, frmAddFormula).cmbDimensions.SelectedItem = e.Dimension
+                    CType(frm, frmAddFormula).cmbDimensions.SelectedItem = CType(frm, frmAddFormula).cmbDimensions.Items.Cast(Of Brinolin.GUI.OLAPControls.DimensionGroup)().FirstOrDefault(Function(g) g.Dimension = e.Dimension)
                 End If
             Next
             For Each frm In usrfrmReportContainer.OwnedForms
                 If frm.GetType Is GetType(frmAddFormula) Then
                     CType(frm, frmAddFormula).SetText(e.MDX)
-                    CType(frm, frmAddFormula).cmbDimensions.SelectedItem = e.Dimension
+                    CType(frm, frmAddFormula).cmbDimensions.SelectedItem = CType(frm, frmAddFormula).cmbDimensions.Items.Cast(Of Brinolin.GUI.OLAPControls.DimensionGroup)().FirstOrDefault(Function(g) g.Dimension = e.Dimension)
                 End If
             Next
 

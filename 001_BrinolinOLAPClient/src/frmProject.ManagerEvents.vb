@@ -102,7 +102,7 @@ Partial Public Class frmProject
                 End If
                 If f.GetType Is GetType(Brinolin.GUI.OLAPControls.frmAddFormula) Then
                     CType(f, Brinolin.GUI.OLAPControls.frmAddFormula).SetText(e.UniqueName)
-                    CType(f, Brinolin.GUI.OLAPControls.frmAddFormula).cmbDimensions.SelectedItem = e.Dimension
+                    CType(f, Brinolin.GUI.OLAPControls.frmAddFormula).cmbDimensions.SelectedItem = CType(f, Brinolin.GUI.OLAPControls.frmAddFormula).cmbDimensions.Items.Cast(Of Brinolin.GUI.OLAPControls.DimensionGroup)().FirstOrDefault(Function(g) g.Dimension = e.Dimension)
                 End If
             Next f
             For Each f In usrfrmReportContainer.OwnedForms
@@ -114,7 +114,7 @@ Partial Public Class frmProject
                 End If
                 If f.GetType Is GetType(Brinolin.GUI.OLAPControls.frmAddFormula) Then
                     CType(f, Brinolin.GUI.OLAPControls.frmAddFormula).SetText(e.UniqueName)
-                    CType(f, Brinolin.GUI.OLAPControls.frmAddFormula).cmbDimensions.SelectedItem = e.Dimension
+                    CType(f, Brinolin.GUI.OLAPControls.frmAddFormula).cmbDimensions.SelectedItem = CType(f, Brinolin.GUI.OLAPControls.frmAddFormula).cmbDimensions.Items.Cast(Of Brinolin.GUI.OLAPControls.DimensionGroup)().FirstOrDefault(Function(g) g.Dimension = e.Dimension)
                 End If
             Next f
         Catch ex As Exception
@@ -143,13 +143,13 @@ Partial Public Class frmProject
             For Each f In Me.OwnedForms
                 If f.GetType Is GetType(Brinolin.GUI.OLAPControls.frmAddFormula) Then
                     CType(f, Brinolin.GUI.OLAPControls.frmAddFormula).SetText(e.MDX)
-                    CType(f, Brinolin.GUI.OLAPControls.frmAddFormula).cmbDimensions.SelectedItem = e.Dimension
+                    CType(f, Brinolin.GUI.OLAPControls.frmAddFormula).cmbDimensions.SelectedItem = CType(f, Brinolin.GUI.OLAPControls.frmAddFormula).cmbDimensions.Items.Cast(Of Brinolin.GUI.OLAPControls.DimensionGroup)().FirstOrDefault(Function(g) g.Dimension = e.Dimension)
                 End If
             Next f
             For Each f In usrfrmReportContainer.OwnedForms
                 If f.GetType Is GetType(Brinolin.GUI.OLAPControls.frmAddFormula) Then
                     CType(f, Brinolin.GUI.OLAPControls.frmAddFormula).SetText(e.MDX)
-                    CType(f, Brinolin.GUI.OLAPControls.frmAddFormula).cmbDimensions.SelectedItem = e.Dimension
+                    CType(f, Brinolin.GUI.OLAPControls.frmAddFormula).cmbDimensions.SelectedItem = CType(f, Brinolin.GUI.OLAPControls.frmAddFormula).cmbDimensions.Items.Cast(Of Brinolin.GUI.OLAPControls.DimensionGroup)().FirstOrDefault(Function(g) g.Dimension = e.Dimension)
                 End If
             Next f
         Catch ex As Exception
