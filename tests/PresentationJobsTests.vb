@@ -299,35 +299,20 @@ Public Class PresentationJobsTests
     <Fact>
     Public Sub ColourListsNameEachColourOnce()
         NewReport("New Chart", "[Measures].[Unit Sales]")
-        Dim lists As New List(Of ComboBox)
-        Dim counts As Func(Of Integer()) = Function() lists.SelectMany(Function(c) {c.Items.Count, c.Items.Cast(Of Object).Distinct().Count()}).ToArray()
-        Dim seen As New List(Of Integer())
-        Client.Answer(Of Brinolin.frmChartSumStyle)(Sub(f)
-                                                        lists.AddRange({f.cmbBorderColor, f.cmbBackColor})
-                                                        seen.Add(counts())
+        Dim opened As Integer, repeating As New List(Of String)
+        Dim check As Action(Of Form, ComboBox()) = Sub(f, lists)
+                                                        opened += 1
+                                                        repeating.AddRange(From c In lists Where c.Items.Count <> c.Items.Cast(Of Object).Distinct().Count() Select c.Name)
                                                         f.Close()
-                                                    End Sub)
+                                                    End Sub
+        Client.Answer(Of Brinolin.frmChartSumStyle)(Sub(f) check(f, {f.cmbBorderColor, f.cmbBackColor}))
         Client.Click("Chart", "Chart Sum Styles")
-        Client.Answer(Of frmChartOptions)(Sub(f)
-                                              lists.Clear()
-                                              lists.AddRange({f.cmbChartAppearanceColor1, f.cmbChartAreaAppearanceColor1, f.cmbChartAreaAppearanceColor2})
-                                              seen.Add(counts())
-                                              f.Close()
-                                          End Sub)
+        Client.Answer(Of frmChartOptions)(Sub(f) check(f, {f.cmbChartAppearanceColor1, f.cmbChartAreaAppearanceColor1, f.cmbChartAreaAppearanceColor2}))
         Client.Click("Chart", "Chart Options")
-        Client.Answer(Of Brinolin.frmIntelliSelect)(Sub(f)
-                                                        lists.Clear()
-                                                        lists.Add(f.cmbColor)
-                                                        seen.Add(counts())
-                                                        f.Close()
-                                                    End Sub)
+        Client.Answer(Of Brinolin.frmIntelliSelect)(Sub(f) check(f, {f.cmbColor}))
         Client.Click("Dimension Manager", "IntelliSelect")
-        Assert.Equal(3, seen.Count)
-        For Each c As Integer() In seen
-            For i As Integer = 0 To c.Length - 1 Step 2
-                Assert.Equal(c(i + 1), c(i))
-            Next
-        Next
+        Assert.Equal(3, opened)
+        Assert.Empty(repeating)
         Client.AssertNoErrors()
     End Sub
 
